@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty class with no state or behaviour of its own.
+''' </summary>
+Public Class MainLayoutViewModel
+
+End Class

@@ -1,0 +1,20 @@
+Imports System.Globalization
+Imports System.Windows.Data
+
+Namespace Converters
+Public Class Point3Converter
+    Implements IValueConverter
+
+    ''' <summary>
+    ''' Returns 30% of the bound value, e.g. 200 gives 60. The late-bound multiply needs a numeric
+    ''' value.
+    ''' </summary>
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
+        Return value * 0.3
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return value * 1.3
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,20 @@
+Imports System.Globalization
+Imports System.Windows.Data
+
+Namespace Converters
+Public Class Point85Converter
+    Implements IValueConverter
+
+    ''' <summary>
+    ''' Returns 85% of the bound value, e.g. 200 gives 170. The late-bound multiply needs a numeric
+    ''' value.
+    ''' </summary>
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
+        Return value * 0.85
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return value * 1.85
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Partial Public Class TriviaGameAppUserControl
+    Inherits System.Windows.Controls.UserControl
+
+
+End Class

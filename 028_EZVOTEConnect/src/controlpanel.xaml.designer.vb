@@ -1,0 +1,65 @@
+Partial Public Class ControlPanel
+    Inherits System.Windows.Window
+    Implements System.IDisposable
+
+    Friend WithEvents DownloadTemplatesPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents DownloadTemplatesStatusTextBlock As System.Windows.Controls.TextBlock
+    Friend WithEvents ResumeSessionPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionRestoringTopicListMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionSetParticipantGroupMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionGettingSessionInformationMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionStartingOnlineSessionMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionOpeningPollMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents ResumeSessionFinalMsg As System.Windows.Controls.StackPanel
+    Friend WithEvents UploadPollsPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents UploadPollsStatusTextBlock As System.Windows.Controls.TextBlock
+    Friend WithEvents InitializeHardwarePopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents InitializeHardwareStatusTextBlock As System.Windows.Controls.TextBlock
+    Friend WithEvents CreatePollPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents CreatePollStatusTextBlock As System.Windows.Controls.TextBlock
+    Friend WithEvents MetadataPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents MetadataListBox As System.Windows.Controls.ItemsControl
+    Friend WithEvents ReviewPLBody As System.Windows.Controls.StackPanel
+    Friend WithEvents hicLateComers As System.Windows.Controls.ItemsControl
+    Friend WithEvents hicParticipants As System.Windows.Controls.ItemsControl
+    Friend WithEvents tbNoLateComers As System.Windows.Controls.TextBlock
+    Friend WithEvents tbNoParticipantExists As System.Windows.Controls.TextBlock
+    Friend WithEvents btnSwapColumns As System.Windows.Controls.Button
+    Friend WithEvents SaveDataPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents btnDontSaveData As System.Windows.Controls.Button
+    Friend WithEvents btnSaveDataCancel As System.Windows.Controls.Button
+    Friend WithEvents AnywhereHardwarePromptPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents CreatePlaylistPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents txtPlaylistName As System.Windows.Controls.TextBox
+    Friend WithEvents txtDescription As System.Windows.Controls.TextBox
+    Friend WithEvents TimelineFiltersPopupBody As System.Windows.Controls.StackPanel
+    Friend WithEvents ProgressBarSlider As System.Windows.Shapes.Rectangle
+    Friend WithEvents ProgressBarTranslateTransform As System.Windows.Media.TranslateTransform
+    Friend WithEvents GenericPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents HidePopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents AuthenticationPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents DownloadTemplatesPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents InitializeHardwarePopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents CreatePollPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents MetadataPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents ProxySettingsPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents ElectionEndSessionFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents EndSessionFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents btnReviewPL As System.Windows.Controls.Button
+    Friend WithEvents btnCheckLateComers As System.Windows.Controls.Button
+    Friend WithEvents btnImportPL As System.Windows.Controls.Button
+    Friend WithEvents btnSaveCurrentPL As System.Windows.Controls.Button
+    Friend WithEvents btnStartNextTemplate As System.Windows.Controls.Button
+    Friend WithEvents CreatePlaylistPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents btnSavePlaylist As System.Windows.Controls.Button
+    Friend WithEvents TimelineFiltersPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents CloseAppPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents btnGoToStart As System.Windows.Controls.Button
+    Friend WithEvents btnExitApp As System.Windows.Controls.Button
+    Friend WithEvents CloseElectionAppPopupFooter As System.Windows.Controls.StackPanel
+    Friend WithEvents ElectionAutoSaveMsg As System.Windows.Controls.TextBlock
+    Friend WithEvents SettingSidebar As System.Windows.Controls.Grid
+    Friend WithEvents SettingsPopup As System.Windows.Controls.Image
+    Friend WithEvents TutorialBtn1 As System.Windows.Controls.Button
+    Friend WithEvents AnywherePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
+End Class

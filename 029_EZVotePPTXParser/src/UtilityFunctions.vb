@@ -1,0 +1,24 @@
+Imports System.Runtime.CompilerServices
+Imports System.IO
+Imports EZVotePPTXParser.Enums
+
+Public Class UtilityFunctions
+
+    Public Shared Function GetContentString(ByRef fileContent As Ionic.Zip.ZipEntry) As String
+        Try
+            Using ms = New MemoryStream()
+                fileContent.Extract(ms)
+                ' Extract leaves the stream at its end, so it is rewound before reading.
+                ms.Position = 0
+                Dim sr = New StreamReader(ms)
+                Return sr.ReadToEnd()
+            End Using
+
+        Catch ex As Exception
+            ' Any extraction or read failure returns an empty string, which looks the same as
+            ' an empty entry.
+            Return String.Empty
+        End Try
+    End Function
+
+End Class

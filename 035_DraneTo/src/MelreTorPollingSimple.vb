@@ -1,0 +1,5 @@
+''' <summary>
+''' Has no members, so an instance holds no state.
+''' </summary>
+Public Class MelreTorPollingSimple
+End Class
