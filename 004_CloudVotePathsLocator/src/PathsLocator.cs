@@ -33,6 +33,8 @@ namespace CloudVotePathsLocator
         private static string settings = $"Settings";
         private static string townvote = $"TownVote";
         private static string coreStr = $"Core";
+        private static string licensesStr = $"Licenses";
+        private static string tempStr = $"Temp";
         private static string archivedShadowPptxFilesConnectStr = $"ArchivedPPTXFilesConvertedToSessions";
 
         /// <summary>
@@ -81,6 +83,42 @@ namespace CloudVotePathsLocator
             ConnectAppSettings,
             TownvoteSettings,
             EzvoteCore,
+            BrandLogoImage,
+            CloudLocalCachedLogoFolder,
+            CloudVoteAppRoot,
+            CloudVoteCachedLogo,
+            Configuration,
+            EZVoteDefaultInstallationPath,
+            ElectionData,
+            HardwarePollingManagerHiddenFolder,
+            ImportSlideImageFolder,
+            ImportedPPTXImageFiles,
+            Licenses,
+            LocalLockBoxFolder,
+            LocalSessionsFolder,
+            Logs,
+            RoamingLockBoxFolder,
+            RoamingSessionsFolder,
+            Temp,
+            TownVoteFolder,
+            Tutorial_Video,
+            UserAppDataFolder,
+            UserRoamingDataFolder,
+            MelreTor,
+            ToCloudVote,
+            DataCache,
+            LocalAppData,
+            LocalCacheRoot,
+            Sessions,
+            SessionsCache,
+            ExcelHTMLReportsDirectory,
+            LogFolder,
+            CloudVoteImportDirectory,
+            QuestionResponseSummaries,
+            ImportedParticipantsListFolder,
+            ProgramData,
+            DorravoLockboxPath,
+            UserProfile,
         }
         /// <summary>
         /// Every non-empty result ends with a backslash, so callers can append a file name
@@ -97,9 +135,15 @@ namespace CloudVotePathsLocator
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\";
                     break;
                 case LocationNames.SessionFolderRoot:
+                case LocationNames.LocalSessionsFolder:
+                case LocationNames.DataCache:
+                case LocationNames.LocalCacheRoot:
+                case LocationNames.Sessions:
+                case LocationNames.SessionsCache:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{sessionStr}\";
                     break;
                 case LocationNames.OldSessionFolderRoot:
+                case LocationNames.RoamingSessionsFolder:
                     // The Old* locations sit under Documents rather than local application data,
                     // so old and current data can live side by side.
                     locationPath = $@"{myDocumentsFolderPath}\{dorravoStr}\{sessionStr}\";
@@ -116,41 +160,56 @@ namespace CloudVotePathsLocator
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{archivedShadowPptxFilesConnectStr}\";
                     break;
                 case LocationNames.CloudVoteImportedImages:
+                case LocationNames.ImportSlideImageFolder:
+                case LocationNames.ImportedPPTXImageFiles:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{importedImageStr}\";
                     break;
                 case LocationNames.AutoSavedPl:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{autoSavedStr}\";
                     break;
                 case LocationNames.BrandLogoCache:
+                case LocationNames.BrandLogoImage:
+                case LocationNames.CloudLocalCachedLogoFolder:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{brandlogoCacheStr}\";
                     break;
                 case LocationNames.OldBrandLogoCache:
+                case LocationNames.CloudVoteCachedLogo:
                     locationPath = $@"{myDocumentsFolderPath}\{dorravoStr}\{resourcesStr}\{brandlogoCacheStr}\";
                     break;
                 case LocationNames.BrandLogoDefault:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{brandlogoDefaultStr}\";
                     break;
                 case LocationNames.LockboxLocation:
+                case LocationNames.LocalLockBoxFolder:
+                case LocationNames.DorravoLockboxPath:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{lockboxLocationStr}\";
                     break;
                 case LocationNames.OldLockboxLocation:
+                case LocationNames.RoamingLockBoxFolder:
                     locationPath = $@"{myDocumentsFolderPath}\{dorravoStr}\{lockboxLocationStr}\";
                     break;
                 case LocationNames.CloudVoteLogging:
+                case LocationNames.Logs:
+                case LocationNames.LogFolder:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{logsStr}\";
                     break;
                 case LocationNames.EZPresenterFeedLogging:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezPresenterFeedStr}\{logsStr}\";
                     break;
                 case LocationNames.MelreTorLogging:
+                case LocationNames.MelreTor:
                     // This folder is nested inside the CloudVoteLogging folder, so cleaning that
                     // log folder also removes these logs.
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{logsStr}\{melreTorStr}\";
                     break;
                 case LocationNames.Reports:
+                case LocationNames.ExcelHTMLReportsDirectory:
+                case LocationNames.QuestionResponseSummaries:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{reportsStr}\";
                     break;
                 case LocationNames.CloudvoteImport:
+                case LocationNames.CloudVoteImportDirectory:
+                case LocationNames.ImportedParticipantsListFolder:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{importStr}\";
                     break;
                 case LocationNames.FFmpeg:
@@ -160,23 +219,54 @@ namespace CloudVotePathsLocator
                     locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteConnectStr}\{resourcesStr}\{townVoteDemoPLs}\";
                     break;
                 case LocationNames.TutorialMedia:
+                case LocationNames.Tutorial_Video:
                     // TutorialMedia is the Resources folder itself, and TownVoteDemoPLs is a
                     // subfolder of it.
                     locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteConnectStr}\{resourcesStr}\";
                     break;
                 case LocationNames.DorravoProgramDataRoot:
+                case LocationNames.ProgramData:
                     locationPath = $@"{programDataFolderPath}\{dorravoStr}\";
                     break;
                 case LocationNames.ConnectAppSettings:
+                case LocationNames.Configuration:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{settings}\";
                     break;
                 case LocationNames.TownvoteSettings:
+                case LocationNames.ElectionData:
+                case LocationNames.TownVoteFolder:
                     // This folder is a child of ConnectAppSettings, so deleting that settings
                     // folder also removes it.
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{settings}\{townvote}\";
                     break;
                 case LocationNames.EzvoteCore:
                     locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteStr}\{coreStr}\";
+                    break;
+                case LocationNames.CloudVoteAppRoot:
+                case LocationNames.ToCloudVote:
+                    locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\";
+                    break;
+                case LocationNames.HardwarePollingManagerHiddenFolder:
+                    locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{melreTorStr}\";
+                    break;
+                case LocationNames.Licenses:
+                    locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{licensesStr}\";
+                    break;
+                case LocationNames.Temp:
+                    locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{tempStr}\";
+                    break;
+                case LocationNames.EZVoteDefaultInstallationPath:
+                    locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteStr}\";
+                    break;
+                case LocationNames.UserAppDataFolder:
+                case LocationNames.LocalAppData:
+                    locationPath = $@"{localAppDataFolderPath}\";
+                    break;
+                case LocationNames.UserRoamingDataFolder:
+                    locationPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)}\";
+                    break;
+                case LocationNames.UserProfile:
+                    locationPath = $@"{Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)}\";
                     break;
                 default:
                     break;
