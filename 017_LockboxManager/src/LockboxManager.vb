@@ -110,20 +110,13 @@ Public Class LockboxManager
     End Function
 
     ''' <summary>
-    ''' With subscriptionId 42 this reads "TemplatesLastSyncDate42" first, then
-    ''' "42TemplatesLastSyncDate".
+    ''' With subscriptionId 42 this reads "TemplatesLastSyncDate42"; with no date stored it
+    ''' returns Date.MinValue.
     ''' </summary>
     Public Function GetTemplatesLastSyncDate(subscriptionId As Integer) As Date
         Dim reply As Date = Nothing
         Try
             reply = MyLockbox.GetDateTime("TemplatesLastSyncDate" & subscriptionId)
-            ' For a Date, Nothing is Date.MinValue, so a stored MinValue is treated as absent and
-            ' the second key is tried.
-            If reply = Nothing Then
-                ' Only the prefix form is written by PutTemplatesLastSyncDate, so the suffix form
-                ' is only ever read here.
-                reply = MyLockbox.GetDateTime("" & subscriptionId & "TemplatesLastSyncDate")
-            End If
         Catch ex As Exception
             Throw New Exception("GetTemplatesLastSyncDate: ", ex)
         End Try

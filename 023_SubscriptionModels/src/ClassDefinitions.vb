@@ -498,6 +498,23 @@ End Class
         BrivoLor_v1 = 18            '= "BrivoLor.1" 
         CloudVote_v1 = 19           '= "CloudVote.1" 
         CloudVotePro_v1 = 20        '= "CloudVotePro.1" 
+        ConnectWinClient = 21       'the desktop connect client
+        PresenterForDesktop = 22
+        KaMoWa = 23
+        QwikCount = 24
+        ' Names the callers use for the same apps.
+        Undefined = Unknown
+        EZPresenter = EZPresenter_v1
+        EZPollIt = EZPollIt_v1
+        EZEval = EZEval_v1
+        EZCategories = EZCategories_v1
+        EZTrivia = EZTrivia_v1
+        EZScholar = EZScholar_v1
+        TownVote = TownVote_v1
+        TelveNex = TelveNex_v1
+        SynelixPresenter = Synelix_v1
+        BrivoLorPresenter = BrivoLor_v1
+        DESKTOP_APP = ConnectWinClient
     End Enum
 #End Region
 

@@ -254,32 +254,32 @@ namespace ClassConverter
             switch (chartValueType)
             {
                 case "Absolute":
-                    return TemplateSettings.ChartValueTypeEnum.Absolute;
+                    return TemplateSettings.ChartValueTypeEnum.Numeric;
 
                 case "Percent":
-                    return TemplateSettings.ChartValueTypeEnum.Percent;
+                    return TemplateSettings.ChartValueTypeEnum.Percentage;
 
                 default:
-                    return TemplateSettings.ChartValueTypeEnum.Percent;
+                    return TemplateSettings.ChartValueTypeEnum.Percentage;
             }
         }
 
         /// <summary>
-        /// The service only knows "Percent" and "Absolute", so Raw and any other value go out as
-        /// "Percent". A Raw setting therefore comes back as Percent after a round trip.
+        /// The service only knows "Percent" and "Absolute", so None and any other value go out as
+        /// "Percent". A None setting therefore comes back as Percentage after a round trip.
         /// </summary>
         private string GetChartValueTypeString(TemplateSettings.ChartValueTypeEnum chartValueType)
         {
             switch (chartValueType)
             {
-                // Raw has no string of its own on the service side.
-                case TemplateSettings.ChartValueTypeEnum.Raw:
+                // None has no string of its own on the service side.
+                case TemplateSettings.ChartValueTypeEnum.None:
                     return "Percent";
 
-                case TemplateSettings.ChartValueTypeEnum.Percent:
+                case TemplateSettings.ChartValueTypeEnum.Percentage:
                     return "Percent";
 
-                case TemplateSettings.ChartValueTypeEnum.Absolute:
+                case TemplateSettings.ChartValueTypeEnum.Numeric:
                     return "Absolute";
 
                 default:
