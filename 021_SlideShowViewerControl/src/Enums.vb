@@ -9,6 +9,10 @@ Public NotInheritable Class Enums
     Enum LabelTypeEnumeration
         Alpha
         Numeric
+        Number
+        Percentage
+        AxisLabelOnly
+        AxisLabelAndPercentage
     End Enum
     Enum SerieDataValueMemberType
         Number
@@ -25,6 +29,8 @@ Public NotInheritable Class Enums
         FromBottom
         Fade
         None
+        SlideDown = FromTop
+        Transparent = Fade
     End Enum
     ''' <summary>
     ''' Used to identify a Results Transition type.
@@ -49,6 +55,10 @@ Public NotInheritable Class Enums
         Top
         Bottom
         Center
+        TopLeft = Top
+        BottomLeft = Bottom
+        BottomCenter = Bottom
+        BelowGraph = Bottom
     End Enum
     ''' <summary>
     ''' Used to identify a results location.
@@ -60,6 +70,7 @@ Public NotInheritable Class Enums
         Right
         Left
         Center
+        Top
     End Enum
     ''' <summary>
     ''' Used to identify a response grid location. Either Top Bottom or Center.
@@ -106,6 +117,13 @@ Public NotInheritable Class Enums
         Playing
         Paused
         Unloaded
+        Opening
+        Buffering
+        MEDIA_STATE_ENDED
+        NoMedia = None
+        MEDIA_STATE_STOPPED = Stopped
+        MEDIA_STATE_PLAYING = Playing
+        MEDIA_STATE_PAUSED = Paused
     End Enum
     ''' <summary>
     ''' Determines what kind of serie is rendering in the Chart
@@ -125,5 +143,21 @@ Public NotInheritable Class Enums
         BarChart
         ColumnChart
         PieChart
+        Donut
+        StackedBar
+        StackedColumn
+        CTNone = NoChart
+        None = NoChart
+        Unset = NoChart
+        Bar = BarChart
+        Column = ColumnChart
+        Pie = PieChart
+    End Enum
+    ''' <summary>
+    ''' Which series of the chart is being set: the main one or the comparison.
+    ''' </summary>
+    Enum ChartSerieTypeEnumeration
+        ChartSerieType
+        ComparisonSerieType
     End Enum
 End Class

@@ -120,6 +120,19 @@ Public Class ScoreShooter
         End Set
     End Property
 
+    ''' <summary>
+    ''' The host's countdown value, bound from its own view model.
+    ''' </summary>
+    Public Shared ReadOnly TimerValueProperty As DependencyProperty = DependencyProperty.Register("TimerValue", GetType(Integer), GetType(ScoreShooter), New PropertyMetadata(0))
+    Public Property TimerValue() As Integer
+        Get
+            Return CInt(GetValue(TimerValueProperty))
+        End Get
+        Set(ByVal value As Integer)
+            SetValue(TimerValueProperty, value)
+        End Set
+    End Property
+
     Private ShootingTextStoryboard As Storyboard = New Storyboard
     Private RandomFactor As Integer = 0
 

@@ -25,6 +25,7 @@ Public Class ScoreWriter
     Enum ScoreRevealTypeEnumeration
         WriteScores
         EraseScores
+        RevealScoreSlowly
     End Enum
 #End Region
 
@@ -265,7 +266,7 @@ Public Class ScoreWriter
 
             ' Play the selected storyboard
             Select Case ScoreRevealType
-                Case ScoreWriter.ScoreRevealTypeEnumeration.WriteScores
+                Case ScoreWriter.ScoreRevealTypeEnumeration.WriteScores, ScoreWriter.ScoreRevealTypeEnumeration.RevealScoreSlowly
                     ' Stop the RevealingTextStoryboard to reset the timeline just in case it had already completed
                     RevealingTextStoryboard.Stop()
                     ' Only one sprite grid is visible at a time. The other is Hidden, so it keeps
