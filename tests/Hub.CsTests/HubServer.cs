@@ -1,0 +1,62 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+
+namespace Hub.CsTests
+{
+    /// <summary>Runs the replacement hub (stubs/PollHubServer) on 127.0.0.1 on a free port.</summary>
+    public sealed class HubServer : IDisposable
+    {
+        private Process _process;
+        public int Port { get; }
+        public string Url => "http://127.0.0.1:" + Port + "/";
+
+        public HubServer()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            Port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            Start();
+        }
+
+        private static string ServerDll()
+        {
+            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+            while (dir != null && !Directory.Exists(Path.Combine(dir.FullName, "stubs", "PollHubServer", "bin"))) dir = dir.Parent;
+            if (dir == null) throw new FileNotFoundException("stubs/PollHubServer is not built.");
+            return new DirectoryInfo(Path.Combine(dir.FullName, "stubs", "PollHubServer", "bin"))
+                .GetFiles("PollHubServer.dll", SearchOption.AllDirectories).OrderByDescending(f => f.LastWriteTimeUtc).First().FullName;
+        }
+
+        public void Start()
+        {
+            var dll = ServerDll();
+            _process = Process.Start(new ProcessStartInfo(Environment.GetEnvironmentVariable("DOTNET_HOST_PATH") ?? "dotnet", $"\"{dll}\" --port {Port}")
+            {
+                UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true, WorkingDirectory = Path.GetDirectoryName(dll),
+            });
+            _process.BeginOutputReadLine();
+            _process.BeginErrorReadLine();
+            for (var until = DateTime.UtcNow.AddSeconds(30); DateTime.UtcNow < until; Thread.Sleep(100))
+            {
+                try { using (new TcpClient("127.0.0.1", Port)) return; } catch (SocketException) { }
+            }
+            throw new TimeoutException("The replacement hub did not start.");
+        }
+
+        public void Stop()
+        {
+            if (_process == null) return;
+            try { if (!_process.HasExited) { _process.Kill(); _process.WaitForExit(10000); } } catch (InvalidOperationException) { }
+            _process.Dispose();
+            _process = null;
+        }
+
+        public void Dispose() => Stop();
+    }
+}

@@ -1,0 +1,207 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Threading.Tasks;
+using MelreTor.ViewModels.Setting;
+using MelreTor.ViewModels.Subscription;
+using Microsoft.AspNetCore.SignalR.Client;
+using Microsoft.Extensions.DependencyInjection;
+using PollHubProxyForWPF;
+using PollModels;
+using Xunit;
+
+namespace Hub.CsTests
+{
+    /// <summary>
+    /// PollHubProxy against the replacement hub, with the hub's addresses in an appConfig.xml as the
+    /// program keeps them. Web participants are plain SignalR connections.
+    /// </summary>
+    public class PollHubProxyTests : IClassFixture<HubServer>, IDisposable
+    {
+        private readonly HubServer _server;
+        private readonly string _folder = Path.Combine(Path.GetTempPath(), "HubCsTests_" + Guid.NewGuid().ToString("N"));
+        private readonly string _joinKey = "JK" + Guid.NewGuid().ToString("N").Substring(0, 8);
+        private readonly List<IDisposable> _open = new List<IDisposable>();
+
+        public PollHubProxyTests(HubServer server)
+        {
+            _server = server;
+            Directory.CreateDirectory(_folder);
+        }
+
+        public void Dispose()
+        {
+            _open.ForEach(d => d.Dispose());
+            Directory.Delete(_folder, true);
+        }
+
+        private string WriteAppConfig(HubServer server)
+        {
+            var path = Path.Combine(_folder, "appConfig.xml");
+            new ObjectSerializer().SerializeToFile(new SubscriptionSettingsGetViewModel
+            {
+                Settings = new List<SettingGetViewModel>
+                {
+                    new SettingGetViewModel { Key = PollHubConstants.PollingHubConnectionURLKey, Value = server.Url + "pollingHub" },
+                    new SettingGetViewModel { Key = PollHubConstants.PollingHubServiceURLKey, Value = server.Url },
+                },
+            }, path);
+            return path;
+        }
+
+        private Credential Credential => new Credential { JoinAccessKey = _joinKey, MaxParticipants = 50 };
+
+        private PollHubProxy Connect(HubServer server)
+        {
+            var proxy = new PollHubProxy { AppConfigXMLFilePath = WriteAppConfig(server) };
+            proxy.InitializeHubConnection();
+            _open.Add(new Disposer(() => proxy._Retry = false));
+            return proxy;
+        }
+
+        /// <summary>An operator whose session is active and whose slideshow has started.</summary>
+        private PollHubProxy StartSession()
+        {
+            var proxy = Connect(_server);
+            var started = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+            proxy.ActivatePollingSession(Credential, "0");
+            proxy.InitializeSlideshow(Credential, "17", 42, true);
+            Wait(started);
+            return proxy;
+        }
+
+        private HubConnection Participant(HubServer server)
+        {
+            var c = new HubConnectionBuilder().WithUrl(server.Url + "pollingHub").AddNewtonsoftJsonProtocol().Build();
+            c.StartAsync().Wait();
+            _open.Add(new Disposer(() => c.DisposeAsync().AsTask().Wait()));
+            return c;
+        }
+
+        private int Join(HubConnection participant, string uniqueId) =>
+            participant.InvokeAsync<int>("JoinPollingSession", _joinKey,
+                new List<GetPLJoinSessionDataVM> { new GetPLJoinSessionDataVM { ParticipantUniqueId = uniqueId, Key = "Name", Value = "Name of " + uniqueId } }).Result;
+
+        private static Task<T> Expect<T>(Action<Action<T>> subscribe)
+        {
+            var tcs = new TaskCompletionSource<T>(TaskCreationOptions.RunContinuationsAsynchronously);
+            subscribe(v => tcs.TrySetResult(v));
+            return tcs.Task;
+        }
+
+        private static T Wait<T>(Task<T> task)
+        {
+            Assert.True(task.Wait(TimeSpan.FromSeconds(30)), "The hub did not answer in time.");
+            return task.Result;
+        }
+
+        private sealed class Disposer : IDisposable
+        {
+            private readonly Action _dispose;
+            public Disposer(Action dispose) { _dispose = dispose; }
+            public void Dispose() => _dispose();
+        }
+
+        [Fact]
+        public void ActivatingASessionStartsItOnTheHub()
+        {
+            var proxy = Connect(_server);
+            Assert.Equal(HubConnectionState.Connected, proxy.HubState);
+            var activated = Expect<bool>(h => proxy.OnActivatePollingSessionComplete += () => h(true));
+            var started = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+            var service = new PollingHubService { AppConfigXMLFilePath = proxy.AppConfigXMLFilePath };
+            Assert.False(service.IsSessionRunning(_joinKey));
+
+            proxy.ActivatePollingSession(Credential, "0");
+            proxy.InitializeSlideshow(Credential, "17", 42, true);
+
+            Wait(activated);
+            Wait(started);
+            Assert.Equal(_joinKey, proxy.PollingViewModel.AccessKey);
+            Assert.True(service.IsSessionRunning(_joinKey));
+        }
+
+        [Fact]
+        public void ParticipantJoinsAndVotesAndTheOperatorSeesIt()
+        {
+            var proxy = StartSession();
+            var joined = Expect<List<GetPLJoinSessionDataVM>>(h => proxy.NewParticipantJoined += (id, data, finished, joinData) => h(joinData));
+            var pollStarted = Expect<MelreTor.ViewModels.PollingHub.SlideVoteViewModel>(h => proxy.OnPollStart += h);
+            var vote = Expect<Tuple<string, int>>(h => proxy.SaveVoteEvent += (key, ans, at) => h(Tuple.Create(key, ans)));
+            var count = Expect<Tuple<int, bool>>(h => proxy.OnUpdateResponseCount += (n, overrideTotal) => h(Tuple.Create(n, overrideTotal)));
+
+            var participant = Participant(_server);
+            var participantId = Join(participant, "P-1");
+            Assert.Equal("P-1", Wait(joined)[0].ParticipantUniqueId);
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, "");
+            Wait(pollStarted);
+            participant.InvokeAsync("SubmitResponse", _joinKey, participantId, 2).Wait();
+
+            Assert.Equal(Tuple.Create("P-1", 2), Wait(vote));
+            Assert.Equal(Tuple.Create(1, false), Wait(count));
+            var service = new PollingHubService { AppConfigXMLFilePath = proxy.AppConfigXMLFilePath };
+            Assert.Equal(new List<int> { 2 }, service.GetCurrentSlideResponses(_joinKey)["P-1"]);
+            Assert.Contains("Name of P-1", service.GetPLJoinedParticipantInfo(participantId.ToString(), _joinKey)["message"].ToString());
+        }
+
+        [Fact]
+        public void NextAndPreviousSlideAreAnnounced()
+        {
+            var proxy = StartSession();
+            var next = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
+            var prev = Expect<string>(h => proxy.OnPrevSlide += (ref string url) => h(url));
+
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
+            Assert.EndsWith("/slides/2", Wait(next));
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, false, null, "");
+            Assert.EndsWith("/slides/1", Wait(prev));
+        }
+
+        [Fact]
+        public void ClosingPollingReportsResponsesPerAnswer()
+        {
+            var proxy = StartSession();
+            var pollStarted = Expect<bool>(h => proxy.OnPollStart += v => h(true));
+            var closed = Expect<Dictionary<int, int>>(h => proxy.OnClosePolling += h);
+            var votes = 0;
+            var bothVotes = Expect<bool>(h => proxy.SaveVoteEvent += (key, ans, at) => { if (System.Threading.Interlocked.Increment(ref votes) == 2) h(true); });
+            var first = Participant(_server);
+            var second = Participant(_server);
+            var firstId = Join(first, "P-1");
+            var secondId = Join(second, "P-2");
+
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, "");
+            Wait(pollStarted);
+            first.InvokeAsync("SubmitResponse", _joinKey, firstId, 1).Wait();
+            second.InvokeAsync("SubmitResponse", _joinKey, secondId, 1).Wait();
+            Wait(bothVotes);
+            proxy.SendClickerParticipantResponse(new ClickerParticipantResponseViewModel { AccessKey = _joinKey, ParticipantUniqueId = "KP-9", AnswerOrdinal = 2, Timestamp = DateTime.UtcNow });
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Stopped, false, new Dictionary<int, double> { { 3, 2 } }, _joinKey);
+
+            Assert.Equal(new Dictionary<int, int> { { 1, 2 }, { 2, 1 }, { 3, 2 } }, Wait(closed));
+        }
+
+        [Fact]
+        public void LostConnectionIsRetriedAndRestored()
+        {
+            using (var server = new HubServer())
+            {
+                var proxy = Connect(server);
+                var retrying = Expect<int>(h => proxy.RetryAttemptCount += h);
+                var reconnected = Expect<bool>(h => proxy.OnReconnected += () => h(true));
+
+                server.Stop();
+                Assert.Equal(1, Wait(retrying));
+                server.Start();
+                Wait(reconnected);
+                Assert.Equal(HubConnectionState.Connected, proxy.HubState);
+
+                var disconnected = Expect<bool>(h => proxy.OnDisconnected += () => h(true));
+                proxy._Retry = false;
+                server.Stop();
+                Wait(disconnected);
+                Assert.Equal(HubConnectionState.Disconnected, proxy.HubState);
+            }
+        }
+    }
+}
