@@ -9,7 +9,7 @@ namespace TorteNix
     /// arrive through IAvoidItemsDownloadEvents.
     /// </summary>
     [ComImport, Guid("1DCB88BB-2C74-42B1-B121-8DB292E6EDDA"), ComSourceInterfaces("TorteNix.IAvoidItemsDownloadEvents\0\0"), ClassInterface((short) 0), TypeLibType((short) 2)]
-    public class AvoidItemsDownloadClass : IAvoidItemsDownload, AvoidItemsDownload, IAvoidItemsDownloadEvents_Event
+    public partial class AvoidItemsDownloadClass : IAvoidItemsDownload, AvoidItemsDownload, IAvoidItemsDownloadEvents_Event
     {
         /// <summary>
         /// A write-only property exposed as a method. The DispId, not the name, picks the COM

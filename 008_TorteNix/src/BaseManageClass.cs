@@ -9,7 +9,7 @@ namespace TorteNix
     /// the IBaseManageEvents source.
     /// </summary>
     [ComImport, Guid("9DA7300B-998E-4CD2-9533-779E88CB1703"), TypeLibType((short) 2), ClassInterface((short) 0), ComSourceInterfaces("TorteNix.IBaseManageEvents\0\0")]
-    public class BaseManageClass : IBaseManage, BaseManage, IBaseManageEvents_Event
+    public partial class BaseManageClass : IBaseManage, BaseManage, IBaseManageEvents_Event
     {
         /// <summary>
         /// The DispId, not the order of declaration, decides which COM member runs. Each value must

@@ -9,7 +9,7 @@ namespace TorteNix
     /// BatchScoreClass or BatchVoteClass. Do not copy attributes between these classes.
     /// </summary>
     [ComImport, Guid("C20303BA-6779-494B-B2A6-FC567EE1571E"), TypeLibType((short) 2), ComSourceInterfaces("TorteNix.IBatchEvaluationEvents\0\0"), ClassInterface((short) 0)]
-    public class BatchEvaluationClass : IBatchEvaluation, BatchEvaluation, IBatchEvaluationEvents_Event
+    public partial class BatchEvaluationClass : IBatchEvaluation, BatchEvaluation, IBatchEvaluationEvents_Event
     {
         [DispId(0xc9), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void let_BaseConnection([In, MarshalAs(UnmanagedType.Interface)] BaseConnection Value);

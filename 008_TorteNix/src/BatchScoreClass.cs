@@ -9,7 +9,7 @@ namespace TorteNix
     /// order. Only the DispId decides which COM member a call reaches.
     /// </summary>
     [ComImport, Guid("0E1AD282-95E5-408C-A492-1FE248480B9D"), TypeLibType((short) 2), ComSourceInterfaces("TorteNix.IBatchScoreEvents\0\0"), ClassInterface((short) 0)]
-    public class BatchScoreClass : IBatchScore, BatchScore, IBatchScoreEvents_Event
+    public partial class BatchScoreClass : IBatchScore, BatchScore, IBatchScoreEvents_Event
     {
         [DispId(0xc9), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void let_BaseConnection([In, MarshalAs(UnmanagedType.Interface)] BaseConnection Value);

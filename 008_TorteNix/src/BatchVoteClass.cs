@@ -9,7 +9,7 @@ namespace TorteNix
     /// other batch classes.
     /// </summary>
     [ComImport, ClassInterface((short) 0), ComSourceInterfaces("TorteNix.IBatchVoteEvents\0\0"), Guid("9C073C76-1CAD-4E20-BE1C-16CFAD8DA338"), TypeLibType((short) 2)]
-    public class BatchVoteClass : IBatchVote, BatchVote, IBatchVoteEvents_Event
+    public partial class BatchVoteClass : IBatchVote, BatchVote, IBatchVoteEvents_Event
     {
         [DispId(0xc9), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void let_BaseConnection([In, MarshalAs(UnmanagedType.Interface)] BaseConnection Value);

@@ -6,7 +6,7 @@ namespace TorteNix {
     /// </summary>
     [global::System.Runtime.InteropServices.ClassInterfaceAttribute(global::System.Runtime.InteropServices.ClassInterfaceType.None)]
     [global::System.Runtime.InteropServices.TypeLibTypeAttribute(global::System.Runtime.InteropServices.TypeLibTypeFlags.FHidden)]
-    public sealed class IBaseManageEvents_SinkHelper : IBaseManageEvents {
+    public sealed partial class IBaseManageEvents_SinkHelper : IBaseManageEvents {
         public IBaseManageEvents_BasicFeatureEventHandler m_BasicFeatureDelegate;
 
         public IBaseManageEvents_BaseConfigEventHandler m_BaseConfigDelegate;

@@ -10,7 +10,7 @@ namespace TorteNix
 	/// connection point. Each subscription gets its own sink helper and its own Advise cookie, so
 	/// handlers are advised and unadvised one at a time.
 	/// </summary>
-	internal sealed class IBaseManageEvents_EventProvider : IBaseManageEvents_Event, IDisposable
+	internal sealed partial class IBaseManageEvents_EventProvider : IBaseManageEvents_Event, IDisposable
 	{
 		/// <summary>
 		/// Set once by the constructor and never cleared. Init needs it whenever the connection

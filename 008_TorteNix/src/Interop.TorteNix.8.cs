@@ -6,7 +6,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.Guid("C05BE959-02F5-4BC8-A940-C9C6CA848388")]
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class BusinessResearchClass : TorteNix.IBusinessResearch, TorteNix.BusinessResearch, TorteNix.IBusinessResearchEvents_Event
+    public partial class BusinessResearchClass : TorteNix.IBusinessResearch, TorteNix.BusinessResearch, TorteNix.IBusinessResearchEvents_Event
     {
 
         //
@@ -67,7 +67,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IChoicesEvents))]
-    public class ChoicesClass : TorteNix.IChoices, TorteNix.Choices, TorteNix.IChoicesEvents_Event
+    public partial class ChoicesClass : TorteNix.IChoices, TorteNix.Choices, TorteNix.IChoicesEvents_Event
     {
 
         //
@@ -105,7 +105,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IClozeEvents))]
-    public class ClozeClass : TorteNix.ICloze, TorteNix.Cloze, TorteNix.IClozeEvents_Event
+    public partial class ClozeClass : TorteNix.ICloze, TorteNix.Cloze, TorteNix.IClozeEvents_Event
     {
 
         //
@@ -145,7 +145,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IDataCaptureEvents))]
-    public class DataCaptureClass : TorteNix.IDataCapture, TorteNix.DataCapture, TorteNix.IDataCaptureEvents_Event
+    public partial class DataCaptureClass : TorteNix.IDataCapture, TorteNix.DataCapture, TorteNix.IDataCaptureEvents_Event
     {
 
         //
@@ -195,7 +195,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IDeskBrandEvents))]
-    public class DeskBrandClass : TorteNix.IDeskBrand, TorteNix.DeskBrand, TorteNix.IDeskBrandEvents_Event
+    public partial class DeskBrandClass : TorteNix.IDeskBrand, TorteNix.DeskBrand, TorteNix.IDeskBrandEvents_Event
     {
 
         //
@@ -275,7 +275,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IElectionEvents))]
-    public class ElectionClass : TorteNix.IElection, TorteNix.Election, TorteNix.IElectionEvents_Event
+    public partial class ElectionClass : TorteNix.IElection, TorteNix.Election, TorteNix.IElectionEvents_Event
     {
 
         //
@@ -339,7 +339,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IEvaluationEvents))]
-    public class EvaluationClass : TorteNix.IEvaluation, TorteNix.Evaluation, TorteNix.IEvaluationEvents_Event
+    public partial class EvaluationClass : TorteNix.IEvaluation, TorteNix.Evaluation, TorteNix.IEvaluationEvents_Event
     {
 
         //
@@ -400,7 +400,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IEvaluationRuleExplainEvents))]
-    public class EvaluationRuleExplainClass : TorteNix.IEvaluationRuleExplain, TorteNix.EvaluationRuleExplain, TorteNix.IEvaluationRuleExplainEvents_Event
+    public partial class EvaluationRuleExplainClass : TorteNix.IEvaluationRuleExplain, TorteNix.EvaluationRuleExplain, TorteNix.IEvaluationRuleExplainEvents_Event
     {
 
         //
@@ -443,7 +443,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IExaminationEvents))]
-    public class ExaminationClass : TorteNix.IExamination, TorteNix.Examination, TorteNix.IExaminationEvents_Event
+    public partial class ExaminationClass : TorteNix.IExamination, TorteNix.Examination, TorteNix.IExaminationEvents_Event
     {
 
         //
@@ -526,7 +526,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IFileDownloadEvents))]
-    public class FileDownloadClass : TorteNix.IFileDownload, TorteNix.FileDownload, TorteNix.IFileDownloadEvents_Event
+    public partial class FileDownloadClass : TorteNix.IFileDownload, TorteNix.FileDownload, TorteNix.IFileDownloadEvents_Event
     {
 
         //
@@ -562,7 +562,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IGradeEvents))]
-    public class GradeClass : TorteNix.IGrade, TorteNix.Grade, TorteNix.IGradeEvents_Event
+    public partial class GradeClass : TorteNix.IGrade, TorteNix.Grade, TorteNix.IGradeEvents_Event
     {
 
         //
@@ -601,7 +601,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IHardwareMonitorEvents))]
-    public class HardwareMonitorClass : TorteNix.IHardwareMonitor, TorteNix.HardwareMonitor, TorteNix.IHardwareMonitorEvents_Event
+    public partial class HardwareMonitorClass : TorteNix.IHardwareMonitor, TorteNix.HardwareMonitor, TorteNix.IHardwareMonitorEvents_Event
     {
 
         //
@@ -623,7 +623,7 @@ namespace TorteNix
     [System.Runtime.InteropServices.TypeLibType(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces(typeof(TorteNix.IHardwareTestEvents))]
-    public class HardwareTestClass : TorteNix.IHardwareTest, TorteNix.HardwareTest, TorteNix.IHardwareTestEvents_Event
+    public partial class HardwareTestClass : TorteNix.IHardwareTest, TorteNix.HardwareTest, TorteNix.IHardwareTestEvents_Event
     {
 
         //

@@ -12,7 +12,7 @@ namespace TorteNix
     [ComSourceInterfacesAttribute("TorteNix.IHomeworkEvents\0\0")]
     [TypeLibTypeAttribute(TypeLibTypeFlags.FCanCreate)]
     [ComImportAttribute()]
-    public class HomeworkClass : IHomework, Homework, IHomeworkEvents_Event
+    public partial class HomeworkClass : IHomework, Homework, IHomeworkEvents_Event
     {
         /// <summary>
         /// InternalCall with extern means each call is forwarded through COM interop; changing a
@@ -113,6 +113,12 @@ namespace TorteNix
 
         [DispIdAttribute(202)]
         void Close();
+
+        /// <summary>
+        /// Newer SDK: the IP address of a base reached over TCP/IP, set before Open.
+        /// </summary>
+        [DispIdAttribute(203)]
+        string BaseIP { [param: In, MarshalAs(UnmanagedType.BStr)] set; }
     }
 
     [ComImportAttribute()]
@@ -266,6 +272,15 @@ namespace TorteNix
 
         [DispIdAttribute(229)]
         void SetGatewayAddress([In] int BaseID, [In, MarshalAs(UnmanagedType.BStr)] string Address);
+
+        /// <summary>
+        /// Newer SDK: lets the base move to another channel on interference (ChannelAutoChange event).
+        /// </summary>
+        [DispIdAttribute(230)]
+        void AutoChangeChannel([In] int BaseID);
+
+        [DispIdAttribute(231)]
+        BaseConnection BaseConnection { [return: MarshalAs(UnmanagedType.Interface)] get; [param: In, MarshalAs(UnmanagedType.Interface)] set; }
     }
 
     [ComImportAttribute()]
@@ -331,6 +346,19 @@ namespace TorteNix
 
         [DispIdAttribute(214)]
         void BaseGatewayAddress([In] int BaseID, [In, MarshalAs(UnmanagedType.BStr)] string Address);
+
+        /// <summary>
+        /// Newer SDK: interference found on a channel, the channel changed on its own, and the
+        /// model information with the versions as text.
+        /// </summary>
+        [DispIdAttribute(215)]
+        void ChannelInterference([In] int BaseID, [In] int ChannelNo);
+
+        [DispIdAttribute(216)]
+        void ChannelAutoChange([In] int BaseID, [In] int ChannelNo);
+
+        [DispIdAttribute(217)]
+        void BaseModelInfoEx([In] int BaseID, [In] int HModel, [In, MarshalAs(UnmanagedType.BStr)] string HVer, [In, MarshalAs(UnmanagedType.BStr)] string SVer, [In, MarshalAs(UnmanagedType.BStr)] string HSerial);
     }
     [ComVisibleAttribute(false)]
     public delegate void IBaseManageEvents_BaseAddConfigEventHandler([In] int BaseID, [In] int MatchMode, [In, MarshalAs(UnmanagedType.BStr)] string BaseName);

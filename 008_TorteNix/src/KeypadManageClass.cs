@@ -14,7 +14,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("AD5A0A89-982C-4313-99D2-558EE9730057")]
     [ComImport]
-    public class KeypadManageClass : IKeypadManage, KeypadManage, IKeypadManageEvents_Event {
+    public partial class KeypadManageClass : IKeypadManage, KeypadManage, IKeypadManageEvents_Event {
         /// <summary>
         /// Property setter named by COM convention; assign the shared base connection first, since
         /// every other call on this object goes through it.

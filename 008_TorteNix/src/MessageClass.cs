@@ -13,7 +13,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("A3B9ABCA-D6F4-4371-9A9B-326397194CDA")]
     [ComImport()]
-    public class MessageClass : IMessage, Message, IMessageEvents_Event {
+    public partial class MessageClass : IMessage, Message, IMessageEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

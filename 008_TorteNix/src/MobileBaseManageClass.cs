@@ -13,7 +13,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("43BE7D8F-85BF-4E5F-8D46-F53AFC87FD57")]
     [ComImport]
-    public class MobileBaseManageClass : IMobileBaseManage, MobileBaseManage, IMobileBaseManageEvents_Event {
+    public partial class MobileBaseManageClass : IMobileBaseManage, MobileBaseManage, IMobileBaseManageEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

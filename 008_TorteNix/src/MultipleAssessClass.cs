@@ -13,7 +13,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("E861D411-F7F1-4F49-AE77-FC170D82767B")]
     [ComImport]
-    public class MultipleAssessClass : IMultipleAssess, MultipleAssess, IMultipleAssessEvents_Event {
+    public partial class MultipleAssessClass : IMultipleAssess, MultipleAssess, IMultipleAssessEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

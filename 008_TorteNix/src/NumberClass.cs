@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("C9777C87-6480-4C2A-BAD7-CF3A3B9B643A")]
     [ComImport]
-    public class NumberClass : INumber, Number, INumberEvents_Event {
+    public partial class NumberClass : INumber, Number, INumberEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

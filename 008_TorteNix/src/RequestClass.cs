@@ -13,7 +13,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("9CFED6A6-0397-4AB6-B9E4-D788A80C061F")]
     [ComImport]
-    public class RequestClass : IRequest, Request, IRequestEvents_Event {
+    public partial class RequestClass : IRequest, Request, IRequestEvents_Event {
         /// <summary>
         /// Without this assignment the object has no base to talk to.
         /// </summary>

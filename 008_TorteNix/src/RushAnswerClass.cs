@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("600AE08E-1704-4D35-883D-81B217789830")]
     [ComImport]
-    public class RushAnswerClass : IRushAnswer, RushAnswer, IRushAnswerEvents_Event {
+    public partial class RushAnswerClass : IRushAnswer, RushAnswer, IRushAnswerEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("03F0D2EC-462A-4243-9098-F7A4E2D8299C")]
     [ComImport]
-    public class ScoreClass : IScore, Score, IScoreEvents_Event {
+    public partial class ScoreClass : IScore, Score, IScoreEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

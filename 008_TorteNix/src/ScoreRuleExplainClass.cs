@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("E9873D71-FCF5-4594-9DCA-46FFA62C133B")]
     [ComImport]
-    public class ScoreRuleExplainClass : IScoreRuleExplain, ScoreRuleExplain, IScoreRuleExplainEvents_Event {
+    public partial class ScoreRuleExplainClass : IScoreRuleExplain, ScoreRuleExplain, IScoreRuleExplainEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

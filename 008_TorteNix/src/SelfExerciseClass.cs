@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("144A869E-CABA-43F7-B08C-B03536D3F678")]
     [ComImport]
-    public class SelfExerciseClass : ISelfExercise, SelfExercise, ISelfExerciseEvents_Event {
+    public partial class SelfExerciseClass : ISelfExercise, SelfExercise, ISelfExerciseEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

@@ -12,7 +12,7 @@ namespace TorteNix {
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [Guid("0AE995DA-A7BE-47E1-ADF1-D75249CF7311")]
     [ComImport]
-    public class SequenceClass : ISequence, Sequence, ISequenceEvents_Event {
+    public partial class SequenceClass : ISequence, Sequence, ISequenceEvents_Event {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [SpecialName]
         [DispId(201)]

@@ -10,7 +10,7 @@ namespace TorteNix
     /// interface named in the string.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("TorteNix.ISignInEvents\0\0"), Guid("9C74A8C8-0F87-40EF-9AD3-D38247D71F32")]
-    public class SignInClass : ISignIn, SignIn, ISignInEvents_Event
+    public partial class SignInClass : ISignIn, SignIn, ISignInEvents_Event
     {
         /// <summary>
         /// SpecialName marks this as the write-only setter of the BaseConnection property; DispId
@@ -68,7 +68,7 @@ namespace TorteNix
     /// Stop.
     /// </summary>
     [ComImport, Guid("0AADFD83-E3A5-42AC-AB60-F4610C0047AD"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("TorteNix.ITrueFalseEvents\0\0")]
-    public class TrueFalseClass : ITrueFalse, TrueFalse, ITrueFalseEvents_Event
+    public partial class TrueFalseClass : ITrueFalse, TrueFalse, ITrueFalseEvents_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), SpecialName]
         [DispId(201)]
@@ -83,7 +83,7 @@ namespace TorteNix
         public extern virtual string Stop();
     }
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("TorteNix.IVoteEvents\0\0"), Guid("DEE80918-7179-40B1-99D9-F6FE6882FD59")]
-    public class VoteClass : IVote, Vote, IVoteEvents_Event
+    public partial class VoteClass : IVote, Vote, IVoteEvents_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), SpecialName]
         [DispId(201)]
@@ -105,7 +105,7 @@ namespace TorteNix
         public extern virtual void ShowResult([In] int KeyID, [In] int PassStatus, [In] int NoKey, [In] int Yes, [In] int No, [In] int Abs);
     }
     [ComImport, ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("TorteNix.IWordStockEvents\0\0"), Guid("049FAA79-4037-400D-83BA-AB92E80D92B0"), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class WordStockClass : IWordStock, WordStock, IWordStockEvents_Event
+    public partial class WordStockClass : IWordStock, WordStock, IWordStockEvents_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), SpecialName]
         [DispId(201)]

@@ -66,5 +66,7 @@ namespace rf21xAPILib
         void rf21x_GetRawData([In] IntPtr messagePointer, [In, MarshalAs(UnmanagedType.BStr)] ref string buffer, [In, Out] ref int length);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x17)]
         bool rf21x_ResetDeviceSerialNumber([In] IntPtr devicePointer, [In, MarshalAs(UnmanagedType.BStr)] string port);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x18)]
+        int rf21x_ClearMessageBuffer([In] IntPtr devicePointer);
     }
 }

@@ -61,5 +61,7 @@ namespace rf21xAPILib
         public virtual extern void rf21x_GetRawData([In] IntPtr messagePointer, [In, MarshalAs(UnmanagedType.BStr)] ref string buffer, [In, Out] ref int length);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x17)]
         public virtual extern bool rf21x_ResetDeviceSerialNumber([In] IntPtr devicePointer, [In, MarshalAs(UnmanagedType.BStr)] string port);
+        [MethodImpl(MethodImplOptions.InternalCall), DispId(0x18)]
+        public virtual extern int rf21x_ClearMessageBuffer([In] IntPtr devicePointer);
     }
 }

@@ -3,11 +3,9 @@ Imports NorroDex
 
 ''' <summary>
 ''' ComClass generates the _ResponseSimple interface, which ResponseSimpleClassFactory looks up by
-''' that exact name. Renaming the class changes the generated name. The Guid here must match
-''' ClassId.
+''' that exact name. Renaming the class changes the generated name. The first ComClass argument
+''' must match ClassId.
 ''' </summary>
-<Runtime.InteropServices.Guid("a481a29a-921a-408c-a371-a39d81a754e5")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("a481a29a-921a-408c-a371-a39d81a754e5", "02f13362-490a-4089-9237-52c1a73424ac", "6916a605-c538-44aa-99ac-dc72246c41a1")>
 <Runtime.InteropServices.ComVisible(True)>
 Public Class ResponseSimple : Inherits ReferenceCountedObject

@@ -1,12 +1,10 @@
 Imports NorroDex
 
 ''' <summary>
-''' The Guid attribute, the first ComClass argument and ClassId repeat one value, and all three have
-''' to stay equal. ClassInterfaceType.None stops .NET from adding its own class interface, so
-''' clients see only the one ComClass generates.
+''' The first ComClass argument and ClassId repeat one value, and both have to stay equal. ComClass
+''' gives the class its Guid and keeps .NET from adding its own class interface, so clients see only
+''' the one ComClass generates.
 ''' </summary>
-<Runtime.InteropServices.Guid("25fab5dd-0ab8-4d12-b02e-1db01c829039")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("25fab5dd-0ab8-4d12-b02e-1db01c829039",
     "bd8d0f01-93ad-4be4-a14c-909ccb2c4ced",
     "916210e2-3c2c-457e-a6b2-dcd81de8da4f")>

@@ -230,7 +230,7 @@ Public Class BaseControllerSimple
     ''' straight through.
     ''' </summary>
     Function ConnectEnjoy(deviceType As EnumsSimple.EnjoyDeviceType, portAddress As String, minID As Integer, maxID As Integer) As Boolean
-        Return _BaseControllerObj.ConnectEnjoy(NorroDex.Enums.EnjoyDeviceType.Base, portAddress, minID, maxID)
+        Return _BaseControllerObj.ConnectEnjoy(CType(deviceType, NorroDex.Enums.EnjoyDeviceType), portAddress, minID, maxID)
     End Function
 
     Sub ConnectAllMyVoteBases()

@@ -245,7 +245,7 @@ Public Class BaseControllerSimple
     End Sub
 
     Public Function ConnectEnjoy(ByVal deviceType As EnumsSimple.EnjoyDeviceType, ByVal portAddress As String, ByVal minID As Integer, ByVal maxID As Integer) As Boolean
-        Return _BaseControllerObj.ConnectEnjoy(LorriDex.EnumsSimple.EnjoyDeviceType.Enjoy, portAddress, minID, maxID)
+        Return _BaseControllerObj.ConnectEnjoy(CType(deviceType, LorriDex.EnumsSimple.EnjoyDeviceType), portAddress, minID, maxID)
     End Function
 
     Public Sub ConnectAllMyVoteBases()

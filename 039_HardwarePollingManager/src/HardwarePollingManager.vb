@@ -61,6 +61,11 @@ Public Class HardwarePollingManager
         End Set
     End Property
     Private _DemoMode As Boolean = False
+    ''' <summary>
+    ''' True when only one person votes at a time (the election screens then keep their list as it is).
+    ''' </summary>
+    Public Property SinglePersonVotingMode As Boolean
+
     Public Property DemoMode() As Boolean
         Get
             Return _DemoMode
@@ -163,10 +168,14 @@ Public Class HardwarePollingManager
         End Try
     End Sub
 
-    Public Sub New(EnableLogging As Boolean, LogPath As String, IsLicenseDemo As Boolean)
+    ''' <summary>
+    ''' The form the program uses: New(True, folder, demo) or, by name, New(isOffline:=True,
+    ''' HiddenFolderPath:=folder, isDemoMode:=demo). The first flag turns logging on, into the folder.
+    ''' </summary>
+    Public Sub New(isOffline As Boolean, HiddenFolderPath As String, isDemoMode As Boolean)
         Try
-            MyBaseController = New BaseControllerSimple(IsLicenseDemo, Demo_Mode_Response_Limit)
-            NewHardwarePollingManager(EnableLogging, LogPath)
+            MyBaseController = New BaseControllerSimple(isDemoMode, Demo_Mode_Response_Limit)
+            NewHardwarePollingManager(isOffline, HiddenFolderPath)
 
         Catch ex As Exception
             HandleException(ex, "HardwarePollingManager.New(EnableLogging,LogPath)")
@@ -245,7 +254,7 @@ Public Class HardwarePollingManager
                     TargetLogPath = PathsLocator.GetFolderPath(PathsLocator.LocationNames.MelreTor)
                 End If
                 ConfigSimple.LogDirectoryPath = TargetLogPath
-                ConfigSimple.LogTarget = DraneTo.EnumsSimple.Target.File
+                ConfigSimple.LogTarget = DraneTo.EnumsSimple.Target.Text
             Else
                 ConfigSimple.LogTarget = DraneTo.EnumsSimple.Target.None
             End If
@@ -279,13 +288,13 @@ Public Class HardwarePollingManager
     ''' </summary>
     Private Sub BaseAddConfigHandler(baseID As Long, matchMode As DraneTo.EnumsSimple.BaseMatchMode, baseName As String)
         Try
-            If matchMode = DraneTo.EnumsSimple.BaseMatchMode.mmDefault Then
+            If matchMode = DraneTo.EnumsSimple.BaseMatchMode.DefaultMatchMode Then
                 RaiseEvent MyVoteMatchModeReceived(baseID, "Default")
-            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.mmMatchMode Then
+            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.FixedMatch Then
                 RaiseEvent MyVoteMatchModeReceived(baseID, "Match Mode")
-            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.mmFreeMode Then
+            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.FreeNoMatch Then
                 RaiseEvent MyVoteMatchModeReceived(baseID, "Free Mode")
-            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.mmAutoMode Then
+            ElseIf matchMode = DraneTo.EnumsSimple.BaseMatchMode.DynamicMatch Then
                 RaiseEvent MyVoteMatchModeReceived(baseID, "Auto Mode")
             End If
 
@@ -439,7 +448,7 @@ Public Class HardwarePollingManager
                 Dim NewPollConfig As New QuestionTypes.SequenceSimple
                 NewPollConfig.OptionalN = 10
                 NewPollConfig.OptionalCount = 2
-                NewPollConfig.lessEnabled = DraneTo.EnumsSimple.LessEnabled.leBoth
+                NewPollConfig.lessEnabled = DraneTo.EnumsSimple.LessEnabled.Repeated
 
                 _Loger.LogInformation("OpenPolling", "Open multi digit polling for Multi Vote Slide")
                 ActivePollHeader.PollID = MyBaseController.OpenPolling(NewPollConfig)
@@ -899,7 +908,10 @@ Public Class HardwarePollingManager
             ' is False; in demo mode it keeps its previous value.
             InitializePollingSession()
 
-            MyBaseController.SetBasicFeature(DraneTo.EnumsSimple.DeviceType.dtKeypad, 3, 0, 3, 0, 1)
+            ' The keypad features go to each base; the controller passes them on to MyVote bases only.
+            For Each MelreTorBase In MyBaseController.GetBases(False)
+                MyBaseController.SetBasicFeature(MelreTorBase.BaseID, 3, 0, 3, 0, 1)
+            Next
             RaiseEvent HardwareInitializationComplete(BaseSerialNumbers, DisabledBaseSerialNumbers)
 
         Catch ex As Exception
@@ -914,7 +926,7 @@ Public Class HardwarePollingManager
 
             If (MelreTorBases IsNot Nothing) Then
                 For Each MelreTorBase In MelreTorBases
-                    If MyBaseController.GetBaseType(MelreTorBase.BaseID) = DraneTo.EnumsSimple.BaseType.btMYVOTE Then
+                    If MyBaseController.GetBaseType(MelreTorBase.BaseID) = DraneTo.EnumsSimple.BaseType.MyVote Then
                         Return True
                     End If
                 Next
@@ -949,13 +961,13 @@ Public Class HardwarePollingManager
                     .PollingMode = PollingMode
                 }
             RaiseEvent OnBaseProperties(OnBasePropertiesModel)
-            If (BaseType = DraneTo.EnumsSimple.BaseType.btMYVOTE) Then
+            If (BaseType = DraneTo.EnumsSimple.BaseType.MyVote) Then
                 MyBaseController.GetConfig(TargetBaseID.ToString())
 
-            ElseIf (BaseType = DraneTo.EnumsSimple.BaseType.btPROVOTE) Then
+            ElseIf (BaseType = DraneTo.EnumsSimple.BaseType.ProVotePort) Then
 
                 RaiseEvent ProVoteConnected(PortAddress, TargetBaseAddress, TargetBaseID, PollingGroups.OneToHundred, PollingGroups.HundredOneToTwoHundred, PollingGroups.TwoHundredOneToThreeHundred, PollingGroups.ThreeHundredOneToFourHundred, PollingGroups.FourHundredOneToFiveHundred)
-            ElseIf (BaseType = DraneTo.EnumsSimple.BaseType.btEnjoy) Then
+            ElseIf (BaseType = DraneTo.EnumsSimple.BaseType.Enjoy) Then
                 RaiseEvent EnjoyConnected(PortAddress, TargetBaseAddress, TargetBaseSerialNumber)
             End If
 
@@ -1033,7 +1045,7 @@ Public Class HardwarePollingManager
 
     Private Sub EnableDefaultLogging()
         Try
-            ConfigSimple.LogTarget = DraneTo.EnumsSimple.Target.File
+            ConfigSimple.LogTarget = DraneTo.EnumsSimple.Target.Text
             ConfigSimple.LogDirectoryPath = PathsLocator.GetFolderPath(PathsLocator.LocationNames.MelreTor)
         Catch ex As Exception
             HandleException(ex, "HardwarePollingManager.EnableDefaultLogging()")

@@ -380,7 +380,7 @@ Public Class BaseController
 
             InstantiateMyVoteObject()
 
-            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) AndAlso myVoteBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.MYVOTE_KEY, myVoteBaseObj)
                 End SyncLock
@@ -405,7 +405,7 @@ Public Class BaseController
         Try
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - start Connecting Enjoy portAddress: " & portAddress & " - ")
             InstantiateEnjoyObject()
-            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) AndAlso enjoyBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.ENJOY_KEY, enjoyBaseObj)
                 End SyncLock
@@ -1621,7 +1621,7 @@ Public Class BaseController
         Try
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - start Connecting Enjoy portAddress: " & portAddress & " - ")
             InstantiateEnjoyObject()
-            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) AndAlso enjoyBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.ENJOY_KEY, enjoyBaseObj)
                 End SyncLock
@@ -1652,7 +1652,7 @@ Public Class BaseController
 
             InstantiateMyVoteObject()
 
-            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) AndAlso myVoteBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.MYVOTE_KEY, myVoteBaseObj)
                 End SyncLock
@@ -1679,7 +1679,7 @@ Public Class BaseController
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - start Connect Enjoy Base(s) ")
             InstantiateEnjoyObject()
 
-            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.ENJOY_KEY) AndAlso enjoyBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.ENJOY_KEY, enjoyBaseObj)
                 End SyncLock
@@ -2634,7 +2634,7 @@ Public Class BaseController
             DisconnectAllMyVoteBases()
 
             InstantiateMyVoteObject()
-            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) Then
+            If Not _baseDictionary.ContainsKey(BaseController.MYVOTE_KEY) AndAlso myVoteBaseObj IsNot Nothing Then
                 SyncLock _baseDictionary
                     _baseDictionary.Add(BaseController.MYVOTE_KEY, myVoteBaseObj)
                 End SyncLock

@@ -35,24 +35,24 @@ Friend Class DorravoEthernetPort
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property VoteList As List(Of Response)
+    Public ReadOnly Property VoteList As List(Of Response) Implements IBase.VoteList
         Get
             Return _voteList
         End Get
     End Property
 
-    Public ReadOnly Property SerialNumber() As String
+    Public ReadOnly Property SerialNumber() As String Implements IBase.SerialNumber
         Get
             Return _serialNumber
         End Get
     End Property
-    Public ReadOnly Property IsPollingOpened As Boolean
+    Public ReadOnly Property IsPollingOpened As Boolean Implements IBase.IsPollingOpened
         Get
             Return _isPollingOpened
         End Get
     End Property
 
-    Public ReadOnly Property KeypadPollingGroups As PollingGroup
+    Public ReadOnly Property KeypadPollingGroups As PollingGroup Implements IBase.KeypadPollingGroups
         Get
             Return _keypadPollingGroup
         End Get
@@ -63,7 +63,7 @@ Friend Class DorravoEthernetPort
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property BaseID() As Integer
+    Public Property BaseID() As Integer Implements IBase.BaseID
         Get
             Return _baseId
         End Get
@@ -144,7 +144,7 @@ Friend Class DorravoEthernetPort
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property BaseStatus As Enums.BaseStatus
+    Public Property BaseStatus As Enums.BaseStatus Implements IBase.BaseStatus
         Get
             Return _status
         End Get
@@ -215,7 +215,7 @@ Friend Class DorravoEthernetPort
         RaiseEvent OnBaseAcknowledge(Me.IPAddress)
     End Sub
 
-    Public Function Connect() As Boolean
+    Public Function Connect() As Boolean Implements IBase.Connect
         ' Connect wires only base properties and acknowledgements. Keypad answers reach this class
         ' only after Enable. Calling Connect twice without DisConnect attaches these handlers
         ' twice.
@@ -229,7 +229,7 @@ Friend Class DorravoEthernetPort
         Return True
     End Function
 
-    Public Sub DisConnect()
+    Public Sub DisConnect() Implements IBase.DisConnect
         RemoveHandler objPortManager.OnBaseProperties, AddressOf PortManager_OnBaseProperties
         RemoveHandler objPortManager.OnBaseAcknowledge, AddressOf PortManager_OnBaseAcknowledge
         objPortManager.DisConnect()
@@ -237,7 +237,7 @@ Friend Class DorravoEthernetPort
         _status = Enums.BaseStatus.Disconnected
     End Sub
 
-    Public Sub Enable()
+    Public Sub Enable() Implements IBase.Enable
         ' Detaching first means repeated Enable calls leave exactly one keypad handler. Without
         ' it, each answer would be added to the vote list once per call.
         Disable()
@@ -245,12 +245,12 @@ Friend Class DorravoEthernetPort
         _status = Enums.BaseStatus.Enabled
     End Sub
 
-    Public Sub Disable()
+    Public Sub Disable() Implements IBase.Disable
         RemoveHandler objPortManager.OnKeypadResponse, AddressOf PortManager_OnKeypadResponse
         _status = Enums.BaseStatus.Disabled
     End Sub
 
-    Public Sub SetBaseIdentificationProperties(ByVal baseID As String, ByVal baseAddress As String)
+    Public Sub SetBaseIdentificationProperties(ByVal baseID As String, ByVal baseAddress As String) Implements IBase.SetBaseIdentificationProperties
         objPortManager.SetBaseIdentificationProperties(Enums.MessageTypeCodes.BaseIdentificationProperties, baseID, baseAddress)
         ' The string arguments are converted only after the message is sent, so non-numeric text
         ' throws with the base already updated.
@@ -258,7 +258,7 @@ Friend Class DorravoEthernetPort
         _baseAddress = baseAddress
     End Sub
 
-    Public Sub SetGroups(ByVal objPollingGroup As PollingGroup)
+    Public Sub SetGroups(ByVal objPollingGroup As PollingGroup) Implements IBase.SetGroups
         objPortManager.SetPollingGroups(Enums.MessageTypeCodes.SessionKeypadOptions, objPollingGroup)
         Me._keypadPollingGroup = objPollingGroup
     End Sub
@@ -267,7 +267,7 @@ Friend Class DorravoEthernetPort
         objPortManager.SendSessionPollingControl(Enums.MessageTypeCodes.SessionPollingControl)
     End Sub
 
-    Public Sub SendOpenPollingMessageToBase(ByVal maxValidAnswerNumber As Integer, ByVal sessionID As String)
+    Public Sub SendOpenPollingMessageToBase(ByVal maxValidAnswerNumber As Integer, ByVal sessionID As String) Implements IBase.SendOpenPollingMessageToBase
         ' When the base is not Enabled the request is dropped without notice, and IsPollingOpened
         ' is left unchanged. Keypad options are sent before polling control. The session ID is
         ' stored in shared Config, so every base shares the last one set.
@@ -279,7 +279,7 @@ Friend Class DorravoEthernetPort
         End If
     End Sub
 
-    Public Sub SendClosePollingMessageToBase()
+    Public Sub SendClosePollingMessageToBase() Implements IBase.SendClosePollingMessageToBase
         ' Like opening, closing is sent only while Enabled; otherwise IsPollingOpened stays True.
         If Me.BaseStatus = Enums.BaseStatus.Enabled Then
             objPortManager.SendClosePollingMessage()
@@ -297,7 +297,7 @@ Friend Class DorravoEthernetPort
         Return Utility.GetPollingGroups(pollingGroups)
     End Function
 
-    Public Sub RequestBaseInformation()
+    Public Sub RequestBaseInformation() Implements IBase.RequestBaseInformation
         objPortManager.RequestBaseInformation(Enums.MessageTypeCodes.RequestBaseInformation)
     End Sub
 

@@ -49,25 +49,25 @@ Class DorravoSerialPort
     ''' Returns the live list, not a copy; lock on it while enumerating, because
     ''' PortManager_OnKeypadResponse adds to it under SyncLock on the same list.
     ''' </summary>
-    Public ReadOnly Property VoteList As List(Of Response)
+    Public ReadOnly Property VoteList As List(Of Response) Implements IBase.VoteList
         Get
             Return _voteList
         End Get
     End Property
 
-    Public ReadOnly Property SerialNumber As String
+    Public ReadOnly Property SerialNumber As String Implements IBase.SerialNumber
         Get
             Return _serialNumber
         End Get
     End Property
 
-    Public ReadOnly Property IsPollingOpened As Boolean
+    Public ReadOnly Property IsPollingOpened As Boolean Implements IBase.IsPollingOpened
         Get
             Return _isPollingOpened
         End Get
     End Property
 
-    Public Property BaseID As Integer
+    Public Property BaseID As Integer Implements IBase.BaseID
         Get
             Return _baseId
         End Get
@@ -115,7 +115,7 @@ Class DorravoSerialPort
     ''' <summary>
     ''' Always the current vote count; assigned values are ignored.
     ''' </summary>
-    Public Property VoteCount As Integer Implements IBase.VoteCount
+    Public Property VoteCount As Integer
         Get
             Return VoteList.Count
         End Get
@@ -178,7 +178,7 @@ Class DorravoSerialPort
             _status = value
         End Set
     End Property
-    Public ReadOnly Property KeypadPollingGroups As PollingGroup
+    Public ReadOnly Property KeypadPollingGroups As PollingGroup Implements IBase.KeypadPollingGroups
         Get
             Return _keypadPollingGroup
         End Get
@@ -286,7 +286,7 @@ Class DorravoSerialPort
     ''' again without DisConnect attaches each handler twice, so every event is raised twice.
     ''' Returns True whenever the port manager call returns.
     ''' </summary>
-    Public Function Connect() As Boolean
+    Public Function Connect() As Boolean Implements IBase.Connect
         AddHandler objPortManager.OnBaseProperties, AddressOf PortManager_OnBaseProperties
         AddHandler objPortManager.OnBaseAcknowledge, AddressOf PortManager_OnBaseAcknowledge
         AddHandler objPortManager.OnBaseDisconnect, AddressOf PortManager_OnBaseDisconnect
@@ -296,7 +296,7 @@ Class DorravoSerialPort
         Return True
     End Function
 
-    Public Sub DisConnect()
+    Public Sub DisConnect() Implements IBase.DisConnect
         RemoveHandler objPortManager.OnBaseProperties, AddressOf PortManager_OnBaseProperties
         RemoveHandler objPortManager.OnBaseAcknowledge, AddressOf PortManager_OnBaseAcknowledge
         RemoveHandler objPortManager.OnBaseDisconnect, AddressOf PortManager_OnBaseDisconnect
@@ -305,7 +305,7 @@ Class DorravoSerialPort
         _status = Enums.BaseStatus.Disconnected
     End Sub
 
-    Public Sub Enable()
+    Public Sub Enable() Implements IBase.Enable
         ' Detaching first keeps a repeated Enable from attaching the handler twice, which would
         ' store every vote twice. RemoveHandler on an unattached handler does nothing.
         Disable()
@@ -314,7 +314,7 @@ Class DorravoSerialPort
 
     End Sub
 
-    Public Sub Disable()
+    Public Sub Disable() Implements IBase.Disable
         RemoveHandler objPortManager.OnKeypadResponse, AddressOf PortManager_OnKeypadResponse
         _status = Enums.BaseStatus.Disabled
 
@@ -325,7 +325,7 @@ Class DorravoSerialPort
     ''' The values go to the port manager before the strings are converted, so a non-numeric value
     ''' is passed on first and then throws, leaving the local fields unchanged.
     ''' </summary>
-    Public Sub SetBaseIdentificationProperties(ByVal baseID As String, ByVal baseAddress As String)
+    Public Sub SetBaseIdentificationProperties(ByVal baseID As String, ByVal baseAddress As String) Implements IBase.SetBaseIdentificationProperties
         objPortManager.SetBaseIdentificationProperties(Enums.MessageTypeCodes.BaseIdentificationProperties, baseID, baseAddress)
         _baseId = CInt(baseID)
         _baseAddress = CLng(baseAddress)
@@ -335,7 +335,7 @@ Class DorravoSerialPort
     ''' The stored groups are what SendSessionKeypadOptions sends when a session opens, so set them,
     ''' or receive base properties, before opening.
     ''' </summary>
-    Public Sub SetGroups(ByVal objPollingGroup As PollingGroup)
+    Public Sub SetGroups(ByVal objPollingGroup As PollingGroup) Implements IBase.SetGroups
         objPortManager.SetPollingGroups(Enums.MessageTypeCodes.SessionKeypadOptions, objPollingGroup)
         _keypadPollingGroup = objPollingGroup
     End Sub
@@ -349,7 +349,7 @@ Class DorravoSerialPort
     ''' groups, then polling control. The session ID and IsPollingOpened change only after all three
     ''' sends, so a send that throws leaves both as before.
     ''' </summary>
-    Public Sub SendOpenPollingMessageToBase(ByVal maxValidAnswerNumber As Integer, ByVal sessionID As String)
+    Public Sub SendOpenPollingMessageToBase(ByVal maxValidAnswerNumber As Integer, ByVal sessionID As String) Implements IBase.SendOpenPollingMessageToBase
         If BaseStatus = Enums.BaseStatus.Enabled Then
             objPortManager.SendOpenPollingMessageToBase()
             SendSessionKeypadOptions(maxValidAnswerNumber)
@@ -362,7 +362,7 @@ Class DorravoSerialPort
     ''' <summary>
     ''' Collected votes stay in VoteList; nothing here clears them between sessions.
     ''' </summary>
-    Public Sub SendClosePollingMessageToBase()
+    Public Sub SendClosePollingMessageToBase() Implements IBase.SendClosePollingMessageToBase
         If BaseStatus = Enums.BaseStatus.Enabled Then
             objPortManager.SendClosePollingMessage()
             _isPollingOpened = False
@@ -381,7 +381,7 @@ Class DorravoSerialPort
         Return Utility.GetPollingGroups(pollingGroups)
     End Function
 
-    Public Sub RequestBaseInformation()
+    Public Sub RequestBaseInformation() Implements IBase.RequestBaseInformation
         objPortManager.RequestBaseInformation(Enums.MessageTypeCodes.RequestBaseInformation)
     End Sub
 

@@ -39,10 +39,10 @@ Friend Class Enjoy
     Private _serialNumber As String
     Private _voteList As New List(Of Response)
 
-    Public Event OnBaseAcknowledge(ByVal baseID As Long, ByVal deviceGroup As Long, ByVal deviceId As Long, ByVal hVersion As Long, ByVal sVersion As Long, ByVal hSerial As String, ByVal totalConnectedClients As Long, ByRef PollingGroup As PollingGroup) Implements IBase.OnBaseAcknowledge
+    Public Event OnBaseAcknowledge(ByVal portName As String) Implements IBase.OnBaseAcknowledge
     Public Event OnBaseProperties(portName As String, ByVal baseID As Long, ByVal deviceGroup As Long, ByVal hVersion As Long, ByVal sVersion As Long, hSerial As String, ByVal totalConnectedClients As Long, ByRef PollingGroup As PollingGroup) Implements IBase.OnBaseProperties
 
-    Public Event OnKeypadResponse(ByVal sessionID As String, ByVal portName As String, ByVal serialNumber As Long, ByVal baseID As Long, ByVal questionID As Long, ByVal keypadID As Long, ByVal eventID As Long, ByVal [on] As Long, ByVal off As Long, ByVal exitCode As Long, ByVal rawResponse As Long) Implements IBase.OnKeypadResponse
+    Public Event OnKeypadResponse(ByVal sessionID As String, ByVal portName As String, ByVal serialNumber As Long, ByVal baseID As Long, ByVal questionID As Long, ByVal keypadID As Long, ByVal eventID As Long, ByVal [on] As Long, ByVal off As Long, ByVal exitCode As Long, ByVal rawResponse As String) Implements IBase.OnKeypadResponse
     Public Event OnBaseDisconnect(ByVal baseID As Long, ByVal baseSerial As String)
 
     Public Property BaseStatus As Enums.BaseStatus Implements IBase.BaseStatus
@@ -92,7 +92,7 @@ Friend Class Enjoy
         End Set
     End Property
 
-    Public ReadOnly Property BaseIP As Long Implements IBase.BaseIP
+    Public ReadOnly Property BaseIP As Long
         Get
             Return _baseIP
         End Get
@@ -595,7 +595,7 @@ Friend Class Enjoy
     End Sub
 
 
-    Public Sub SetQuestionTypeToSignIn(ByVal signINMode As Enums.SignInMode, ByVal startMode As Enums.StartMode) Implements IBase.SetQuestionTypeToSignIn
+    Public Sub SetQuestionTypeToSignIn(ByVal signINMode As Enums.SignInMode, ByVal startMode As Enums.StartMode)
         Try
             If _baseConnected Then
 
@@ -617,7 +617,7 @@ Friend Class Enjoy
                                         optionMode As Enums.OptionsMode, ByVal _
                                         secracyMode As Enums.SecrecyMode, ByVal _
                                         maxOption As Integer, ByVal _
-                                        optionalN As Integer) Implements IBase.SetQuestionTypeToChoices
+                                        optionalN As Integer)
         Try
 
             ' Only this setter has no _baseConnected check, so choices can be set before any
@@ -637,7 +637,7 @@ Friend Class Enjoy
         End Try
     End Sub
 
-    Public Sub SetQuestionTypeToTrueFalse(ByVal trueFalseMode As Enums.TrueFalseMode, ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode) Implements IBase.SetQuestionTypeToTrueFalse
+    Public Sub SetQuestionTypeToTrueFalse(ByVal trueFalseMode As Enums.TrueFalseMode, ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode)
         Try
             If _baseConnected Then
 
@@ -656,7 +656,7 @@ Friend Class Enjoy
         End Try
     End Sub
 
-    Public Sub SetQuestionTypeToGrade(ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode, ByVal numericalGrade As Integer) Implements IBase.SetQuestionTypeToGrade
+    Public Sub SetQuestionTypeToGrade(ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode, ByVal numericalGrade As Integer)
         Try
             If _baseConnected Then
 
@@ -677,7 +677,7 @@ Friend Class Enjoy
                                          modifyMode As Enums.ModifyMode, ByVal _
                                          optionMode As Enums.OptionsMode, ByVal _
                                          secracyMode As Enums.SecrecyMode, ByVal _
-                                         optionalN As Integer, ByVal optionalCount As Integer) Implements IBase.SetQuestionTypeToSequence
+                                         optionalN As Integer, ByVal optionalCount As Integer)
         Try
             If _baseConnected Then
 
@@ -698,7 +698,7 @@ Friend Class Enjoy
         End Try
     End Sub
 
-    Public Sub SetQuestionTypeToNumber(ByVal numberMode As Enums.NumberMode, ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode, ByVal min As Integer, ByVal max As Integer, ByVal defaultN As Integer) Implements IBase.SetQuestionTypeToNumber
+    Public Sub SetQuestionTypeToNumber(ByVal numberMode As Enums.NumberMode, ByVal startMode As Enums.StartMode, ByVal modifyMode As Enums.ModifyMode, ByVal secracyMode As Enums.SecrecyMode, ByVal min As Integer, ByVal max As Integer, ByVal defaultN As Integer)
         Try
             If _baseConnected Then
                 ResetPreviousQuestionType(Enums.QuestionType.Number)
@@ -717,7 +717,7 @@ Friend Class Enjoy
         End Try
     End Sub
 
-    Public Sub SetQuestionTypeToRushAnswer(ByVal startMode As Enums.StartMode) Implements IBase.SetQuestionTypeToRushAnswer
+    Public Sub SetQuestionTypeToRushAnswer(ByVal startMode As Enums.StartMode)
         Try
             If _baseConnected Then
 
@@ -732,7 +732,7 @@ Friend Class Enjoy
     End Sub
 
 
-    Public Sub SetQuestionTypeToMessage(ByVal startMode As Enums.StartMode, ByVal messageMaxLength As Integer, ByVal messgaeKeyID As String, ByVal messageTxt As String) Implements IBase.SetQuestionTypeToMessage
+    Public Sub SetQuestionTypeToMessage(ByVal startMode As Enums.StartMode, ByVal messageMaxLength As Integer, ByVal messgaeKeyID As String, ByVal messageTxt As String)
         Try
             If _baseConnected Then
 

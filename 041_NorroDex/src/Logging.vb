@@ -19,6 +19,17 @@ Friend NotInheritable Class Logging
         End If
     End Sub
 
+    ''' <summary>
+    ''' The short forms that BaseController uses: an information entry with or without a detail.
+    ''' </summary>
+    Public Shared Sub Log(ByVal source As String, ByVal message As String)
+        Log(source, message, String.Empty, Enums.LogType.Information)
+    End Sub
+
+    Public Shared Sub Log(ByVal source As String, ByVal message As String, ByVal detail As String)
+        Log(source, message, detail, Enums.LogType.Information)
+    End Sub
+
     Private Shared Sub WriteLog(ByVal message As String, ByVal logType As Enums.LogType)
         Select Case Config.LogTarget
             Case Enums.Target.Logging

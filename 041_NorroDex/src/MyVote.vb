@@ -9,7 +9,7 @@ Partial Class MyVote : Implements IBase
                                   timeStamp As Long, batteryLevel As Long, firmwareVersionMajor As Long, firmwareVersionMinor As Long, _
                                   selectedOption As String) Implements IBase.OnKeypadResponse
 
-    Public Event OnBaseAcknowledge(ports As String, sessionID As String, baseAddress As String, ackCode As String) Implements IBase.OnBaseAcknowledge
+    Public Event OnBaseAcknowledge(ports As String) Implements IBase.OnBaseAcknowledge
 
     ''' <summary>
     ''' This will raise once for each base id
@@ -163,13 +163,13 @@ Partial Class MyVote : Implements IBase
         End Set
     End Property
 
-    Public ReadOnly Property BaseIP As Long Implements IBase.BaseIP
+    Public ReadOnly Property BaseIP As Long
         Get
             Return _baseIP
         End Get
     End Property
 
-    Public ReadOnly Property QuestionType As String Implements IBase.QuestionType
+    Public ReadOnly Property QuestionType As String
         Get
             Return currentQuestionType.ToString
         End Get
@@ -855,7 +855,7 @@ Partial Class MyVote : Implements IBase
     ''' Arms ReopenBaseConnection even when it returns False. It returns False when there is no
     ''' connection object or no base ID, and in TCP/IP mode when no IP is set.
     ''' </summary>
-    Public Function Connect() As Boolean
+    Public Function Connect() As Boolean Implements IBase.Connect
         Dim val As Boolean = False
         raiseReopenBaseConnection = True
         If _baseConnection IsNot Nothing AndAlso _baseID IsNot Nothing Then
@@ -931,7 +931,7 @@ Partial Class MyVote : Implements IBase
     ''' <summary>
     ''' Closes polling only; the SDK connection stays open until CloseBaseConnection.
     ''' </summary>
-    Public Sub DisConnect()
+    Public Sub DisConnect() Implements IBase.DisConnect
         Try
             SendClosePollingMessageToBase()
             _baseConnected = False
@@ -994,7 +994,7 @@ Partial Class MyVote : Implements IBase
     ''' <summary>
     ''' Enables every connected base; the status becomes Enabled only if a question type is set.
     ''' </summary>
-    Public Sub Enable()
+    Public Sub Enable() Implements IBase.Enable
         enabledIDList.Clear()
 
         For Each ID As String In connectedIDList
@@ -1024,7 +1024,7 @@ Partial Class MyVote : Implements IBase
 
     End Sub
 
-    Public Sub Disable()
+    Public Sub Disable() Implements IBase.Disable
         enabledIDList.Clear()
 
         DisableQuestionType()
@@ -1177,7 +1177,7 @@ Partial Class MyVote : Implements IBase
     ''' enabled. A disconnected instance starts nothing and _isPollingOpened stays false. The
     ''' session ID is set before starting so responses carry slideIndex.
     ''' </summary>
-    Public Sub SendOpenPollingMessageToBase(maxValidAnswerNumber As Integer, slideIndex As String)
+    Public Sub SendOpenPollingMessageToBase(maxValidAnswerNumber As Integer, slideIndex As String) Implements IBase.SendOpenPollingMessageToBase
         If BaseStatus <> Enums.BaseStatus.Disconnected Then
             BaseStatus = Enums.BaseStatus.Connected
             EnableQuestionType()
@@ -1191,7 +1191,7 @@ Partial Class MyVote : Implements IBase
         End If
     End Sub
 
-    Public Sub SendClosePollingMessageToBase()
+    Public Sub SendClosePollingMessageToBase() Implements IBase.SendClosePollingMessageToBase
         StopQuestionType()
         _isPollingOpened = False
     End Sub
@@ -1207,11 +1207,11 @@ Partial Class MyVote : Implements IBase
         _baseManage.GetModelInfo(baseID)
     End Sub
 
-    Public Sub SetBaseIdentificationProperties(baseID As String, baseAddress As String)
+    Public Sub SetBaseIdentificationProperties(baseID As String, baseAddress As String) Implements IBase.SetBaseIdentificationProperties
 
     End Sub
 
-    Public Sub SetGroups(objPollingGroup As PollingGroup)
+    Public Sub SetGroups(objPollingGroup As PollingGroup) Implements IBase.SetGroups
 
     End Sub
 

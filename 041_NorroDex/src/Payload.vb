@@ -391,6 +391,19 @@ Friend Class Payload
     ''' + payloadByteLength. For example, SessionPollingControl with length 4 gives 9 bytes, and
     ''' BaseReset with length 0 gives 5.
     ''' </summary>
+    ''' <summary>
+    ''' The name under which SerialPortManager reads and writes the payload bytes; the same as the
+    ''' default property PayloadByte.
+    ''' </summary>
+    Public Property [Byte](ByVal PayloadByteName As Enums.PayloadByte) As Byte
+        Get
+            Return PayloadByte(PayloadByteName)
+        End Get
+        Set(value As Byte)
+            PayloadByte(PayloadByteName) = value
+        End Set
+    End Property
+
     Public Function FormatForSending() As Byte()
         Dim CRCAsLong As Int64
         Dim PayloadLengthTally As Integer

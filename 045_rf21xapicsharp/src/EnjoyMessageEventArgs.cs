@@ -1,5 +1,5 @@
 using System;
-using rf21x_api_csharp.Enums;
+using static rf21x_api_csharp.Enums;
 
 namespace rf21x_api_csharp
 {

@@ -4,11 +4,9 @@ Imports NorroDex.QuestionTypes
 
 Namespace QuestionTypes
 ''' <summary>
-''' Keep the Guid, the first ComClass argument and ClassId equal. ComClass produces
+''' Keep the first ComClass argument and ClassId equal. ComClass produces
 ''' _RushAnswerSimple, and RushAnswerSimpleClassFactory asks for that name.
 ''' </summary>
-<Runtime.InteropServices.Guid("519002d0-6b6c-4999-970f-0cc26a185c52")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("519002d0-6b6c-4999-970f-0cc26a185c52", "6090bc54-1228-4803-962e-06c5a2b88923", "8b864c1c-63ae-4e43-bd19-684f5ca63b51")>
 <Runtime.InteropServices.ComVisible(True)>
 Public Class RushAnswerSimple : Inherits ReferenceCountedObject

@@ -4,11 +4,9 @@ Imports NorroDex.QuestionTypes
 
 Namespace QuestionTypes
 ''' <summary>
-''' The Guid, the first ComClass argument and ClassId must hold the same value. ComClass generates
+''' The first ComClass argument and ClassId must hold the same value. ComClass generates
 ''' _SequenceSimple, the name SequenceSimpleClassFactory looks up.
 ''' </summary>
-<Runtime.InteropServices.Guid("ae772e83-e01b-4fd4-a14d-bcfbae8c397f")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("ae772e83-e01b-4fd4-a14d-bcfbae8c397f", "c23412d4-0448-4590-9454-054751caf317", "4f23b824-e135-49d4-b998-391642ee16e2")>
 <Runtime.InteropServices.ComVisible(True)>
 Public Class SequenceSimple : Inherits ReferenceCountedObject

@@ -4,11 +4,9 @@ Imports NorroDex.QuestionTypes
 
 Namespace QuestionTypes
 ''' <summary>
-''' The Guid, the first ComClass argument and ClassId have to match. ComClass generates
+''' The first ComClass argument and ClassId have to match. ComClass generates
 ''' _SignInSimple, which SignInSimpleClassFactory requests by name.
 ''' </summary>
-<Runtime.InteropServices.Guid("e2040423-ed3a-4dc4-bea9-853090f74700")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("e2040423-ed3a-4dc4-bea9-853090f74700", "179be575-c50b-48c6-94c2-1d1ee1fa0096", "9600ac34-e917-4ff6-a750-af82f0f1113b")>
 <Runtime.InteropServices.ComVisible(True)>
 Public Class SignInSimple : Inherits ReferenceCountedObject

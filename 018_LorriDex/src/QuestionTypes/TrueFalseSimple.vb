@@ -4,11 +4,9 @@ Imports NorroDex.QuestionTypes
 
 Namespace QuestionTypes
 ''' <summary>
-''' The Guid, the first ComClass argument and ClassId stay one value. ComClass produces
+''' The first ComClass argument and ClassId stay one value. ComClass produces
 ''' _TrueFalseSimple, the name TrueFalseSimpleClassFactory asks for.
 ''' </summary>
-<Runtime.InteropServices.Guid("31446077-e818-42fe-b81e-274228860cde")>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass("31446077-e818-42fe-b81e-274228860cde", "a771318f-3de9-4892-824a-21b22ce40ed8", "26a5af0f-d034-4dc4-8373-0a66278855d7")>
 <Runtime.InteropServices.ComVisible(True)>
 Public Class TrueFalseSimple : Inherits ReferenceCountedObject
