@@ -55,7 +55,7 @@ Public Class CloudVoteAPIClient
     ''' Cookie value from the sign-in response that carries the two-factor flow between calls.
     ''' </summary>
     Private Shared _TwoFactorAuthToken As String = Nothing
-    Private Shared _ActiveUserCreds As LoginModel = Nothing
+    Private Shared _ActiveUserCreds As MelreTor.ViewModels.Authentication.LoginViewModel = Nothing
     Private Shared _IsAutoProxy As Boolean = True
     Private Shared _proxyAddress As String = ""
     Private Shared _Proxyport As String = ""
@@ -1271,7 +1271,7 @@ Public Class CloudVoteAPIClient
             _Loger.LogInformation("CloudVoteAPIClient.AuthenticateSessionAdminUsingAccessKey", "client object instantiated")
             ' The access key and password are kept in shared state because GetSubscription and
             ' UploadPPTX send them again later.
-            _ActiveUserCreds = New LoginModel
+            _ActiveUserCreds = New MelreTor.ViewModels.Authentication.LoginViewModel
             _ActiveUserCreds.AccessKey = TargetAccessKey
             _ActiveUserCreds.Password = TargetPassword
             _Loger.LogInformation("CloudVoteAPIClient.AuthenticateSessionAdminUsingAccessKey", "client API base address: " & _ApiBaseUri)

@@ -22,6 +22,7 @@ Imports System.ComponentModel
     Public Enum OrdinalLabelTypeEnumeration
         Alpha
         Numeric
+        Digits = Numeric
     End Enum
     ''' <summary>
     ''' Order that answer appears relative to other answers
@@ -215,13 +216,14 @@ Imports System.ComponentModel
     ''' AnswerWeight and AnswerGroupID are not copied and keep their defaults of 1 and 0.
     ''' </summary>
     Public Shared Function ConvertARAnswer(arAnswer As ARModels.Answer) As Answer
-        Dim answer As New Answer With {.AnswerIsCorrect = arAnswer.AnswerIsCorrect,
+        ' The label type goes first: AnswerOrdinal derives the label from it.
+        Dim answer As New Answer With {.OrdinalLabelType = arAnswer.OrdinalLabelType,
+            .AnswerIsCorrect = arAnswer.AnswerIsCorrect,
             .AnswerOrdinal = arAnswer.AnswerOrdinal,
             .AnswerPoints = arAnswer.AnswerPoints,
             .AnswerText = arAnswer.AnswerText,
             .LastCalculatedPercentResponseCount = arAnswer.LastCalculatedPercentResponseCount,
-            .LastCalculatedResponseCount = arAnswer.LastCalculatedResponseCount,
-            .OrdinalLabelType = arAnswer.OrdinalLabelType}
+            .LastCalculatedResponseCount = arAnswer.LastCalculatedResponseCount}
         Return answer
 
     End Function

@@ -58,6 +58,7 @@ End Class
 ''' </summary>
 <Serializable()>
 Public Class Tag
+    Public Property TagId As Integer
     Public Property Name As String = String.Empty
 End Class
 

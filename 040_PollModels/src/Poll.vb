@@ -28,6 +28,14 @@ Public Class Poll
     End Sub
 
     ''' <summary>
+    ''' All responses of the poll: the sum of the counts per answer.
+    ''' </summary>
+    Public Function TotalResponseCount() As Integer
+        If ResponsesPerAnswer Is Nothing Then Return 0
+        Return ResponsesPerAnswer.Sum()
+    End Function
+
+    ''' <summary>
     ''' The number of responses to the answer with this ordinal (from 1); 0 when the poll holds
     ''' no count for it.
     ''' </summary>

@@ -156,7 +156,7 @@ Public Class Session
     Public Property Slides As New BindingList(Of Slide)
     Public Property Polls As New BindingList(Of Poll)
     Public Property SlideGroups As New BindingList(Of SlideGroup)
-    Public Property Tags As New BindingList(Of Tag)
+    Public Property Tags As New List(Of Tag)
     Public Property MetadataKeyValuePairs As New BindingList(Of MetadataKeyValuePair)
     Public Property SearchKeyValuePairs As New BindingList(Of SearchKeyValuePair)
     Public Property NonPolledTopics As New List(Of NonPolledQuestion)
@@ -179,7 +179,7 @@ Public Class Session
     <BsonIgnore()>
     Public ReadOnly Property IsTimelineSession As Boolean
         Get
-            Return Slides IsNot Nothing AndAlso Slides.Any(Function(s) s.SlideType = Slide.SlideTypeEnumeration.Timeline)
+            Return Slides IsNot Nothing AndAlso Slides.Any(Function(s) s.IsTimeline OrElse s.SlideType = Slide.SlideTypeEnumeration.Timeline)
         End Get
     End Property
 
@@ -214,7 +214,7 @@ Public Class Session
                 Me.SlideGroups = New BindingList(Of SlideGroup)(.SlideGroups.ToList())
                 Me.MetadataKeyValuePairs = New BindingList(Of MetadataKeyValuePair)(.MetadataKeyValuePairs.ToList())
                 Me.SearchKeyValuePairs = New BindingList(Of SearchKeyValuePair)(.SearchKeyValuePairs.ToList())
-                Me.Tags = New BindingList(Of Tag)(.Tags.ToList())
+                Me.Tags = New List(Of Tag)(.Tags)
                 Me.NonPolledTopics = New List(Of NonPolledQuestion)(.NonPolledTopics)
                 Me.TemplateSettings = .TemplateSettings
                 Me.TimelineFilters = New List(Of TimelineFilter)(.TimelineFilters)
@@ -273,6 +273,25 @@ Public Class Session
         End Try
         Return Result
     End Function
+
+    ''' <summary>
+    ''' Makes the audience view show the chart the template settings ask for: the chart type
+    ''' ("bar", "column", "pie" or "none"), the background style and the answer labels.
+    ''' </summary>
+    Public Sub UpdateTemplateType()
+        Try
+            If Me.TemplateSettings Is Nothing OrElse Me.AudienceView Is Nothing Then Exit Sub
+            Dim ChartType As AudienceView.GraphTypeEnumeration
+            If [Enum].TryParse(Me.TemplateSettings.DefaultChartType, True, ChartType) Then Me.AudienceView.GraphType = ChartType
+            Dim Style As AudienceView.BackgroundStyleEnumeration
+            If [Enum].TryParse(Me.TemplateSettings.BackgroundStyle.ToString(), Style) Then Me.AudienceView.BackgroundStyle = Style
+            Me.AudienceView.AnswerLabelType = If(Me.TemplateSettings.ChartLabelType = TemplateSettings.ChartLabelTypeEnum.Numeric,
+                                                 AudienceView.AnswerLabelTypeEnumeration.Number,
+                                                 AudienceView.AnswerLabelTypeEnumeration.Alphabetic)
+        Catch ex As Exception
+            Common.HandleException("UpdateTemplateType()", ex)
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Sets the value of the pair with the same key, or adds the pair when the key is new.

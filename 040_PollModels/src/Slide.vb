@@ -109,9 +109,27 @@ Public Class Slide
     Public Property SlideVideoUrl As String = String.Empty
     Public Property SlideAudioUrl As String = String.Empty
     Public Property IsVideoSlide As Boolean
+    Public Property IsAudioSlide As Boolean
+    Public Property IsTimeline As Boolean
     Public Property VideoLengthInSeconds As Integer
     Public Property IsAnonymous As Boolean
     Public Property IsVisible As Boolean = True
+    Public Property EditorName As String = String.Empty
+    Public Property Initials As String = String.Empty
+    ''' <summary>
+    ''' Set when the topic's text was changed and saved again after its poll.
+    ''' </summary>
+    Public Property IsTopicResaved As Boolean
+
+    ''' <summary>
+    ''' The slide's poll ordinal.
+    ''' </summary>
+    <LiteDB.BsonIgnore()>
+    Public ReadOnly Property Ordinal As Integer
+        Get
+            Return PollOrdinal
+        End Get
+    End Property
 
     ''' <summary>
     ''' A slide of a game session (ARModels) with its question and answers.

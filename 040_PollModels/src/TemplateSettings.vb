@@ -50,6 +50,8 @@ Public Class TemplateSettings
         None
         Percentage
         Numeric
+        Percent = Percentage
+        Number = Numeric
     End Enum
     ''' <summary>
     ''' Percentage is the default and is also what an unset or None value reads as.
@@ -73,6 +75,8 @@ Public Class TemplateSettings
     Enum ChartLabelTypeEnum
         Alpha
         Numeric
+        PercentageAndLetter
+        LetterOnly = Alpha
     End Enum
     Private _ChartLabelType As ChartLabelTypeEnum = ChartLabelTypeEnum.Alpha
     Property ChartLabelType As ChartLabelTypeEnum

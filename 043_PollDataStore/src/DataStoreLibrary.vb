@@ -523,6 +523,16 @@ Public MustInherit Class GenericDataStore
             ' initializers and constructor body. The override cannot rely on state those set
             ' up.
             SpecificConstructor()
+
+            ' A cloud store reaches its blobs and media through these managers, set up with the
+            ' container, cache root and media account that SpecificConstructor has just chosen.
+            If _DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
+                _MyBlobManager = New BlobManager(StorageAccountName, StorageAccountKey) With {
+                    .DefaultAzureRootContainer = AzureRootContainer,
+                    .DefaultLocalRootFolder = _LocalCacheRootPath,
+                    .DefaultLocalPathRelativeToRoot = _LocalPathRelativeToRoot}
+                _MyMediaManager = New MediaManager(MediaServicesAccountName, MediaServicesAccountKey)
+            End If
         Catch ex As Exception
             HandleException("Unable to create new data store: location=" & CInt(TargetDataStoreLocation) & ", version=" & TargetDataStoreVersion & ", cache=" & TargetLocalCacheRootPath & ".", ex)
         End Try

@@ -14,9 +14,8 @@ Public Class LiteDBRepository
 
 
     ''' <summary>
-    ''' Every data method works on the database chosen by the last UpdateDBConnection call; the
-    ''' subscription key it receives does not select the file. Before that first call, repo and db
-    ''' are Nothing and each method fails.
+    ''' Every data method first opens, through UpdateDBConnection, the database of the subscription
+    ''' key it receives; the same key keeps the database that is already open.
     ''' </summary>
     Private ReadOnly _Logger As Logging
     Private _ConnectionString As String
@@ -90,6 +89,7 @@ Public Class LiteDBRepository
     End Function
     Public Sub DeleteAllParticipants(targetSubscriptionKey As String, targetAppID As Integer, targetSessionKey As String, state As Session.SessionState) Implements IRepository.DeleteAllParticipants
         Try
+            UpdateDBConnection(targetSubscriptionKey)
             repo.DeleteMany(Of Participant)(Query.EQ(SESSION_KEY, targetSessionKey))
         Catch ex As Exception
             HandleException(ex)
@@ -98,6 +98,7 @@ Public Class LiteDBRepository
 
     Public Sub DeleteParticipant(targetSubscriptionKey As String, targetAppID As Integer, targetSessionKey As String, participantKey As String, state As Session.SessionState) Implements IRepository.DeleteParticipant
         Try
+            UpdateDBConnection(targetSubscriptionKey)
             repo.DeleteMany(Of Participant)(Query.And(Query.EQ(SESSION_KEY, targetSessionKey), Query.EQ(PARTICIPANT_KEY, participantKey)))
         Catch ex As Exception
             HandleException(ex)
@@ -106,6 +107,7 @@ Public Class LiteDBRepository
 
     Public Sub DeleteResponse(targetSubscriptionKey As String, targetAppID As Integer, targetSessionKey As String, targetResponse As Response, state As Session.SessionState) Implements IRepository.DeleteResponse
         Try
+            UpdateDBConnection(targetSubscriptionKey)
             If repo.Delete(Of Response)(targetResponse.Id) = False Then
                 ' Used when the Id matches no stored document: the response is found by its
                 ' content instead. RecordedDateTime is compared as ToBinary because of the global
@@ -132,6 +134,7 @@ Public Class LiteDBRepository
 
     Public Sub DeleteResponses(targetSubscriptionKey As String, targetAppID As Integer, targetSessionKey As String, participantKey As String, state As Session.SessionState) Implements IRepository.DeleteResponses
         Try
+            UpdateDBConnection(targetSubscriptionKey)
             repo.DeleteMany(Of Response)(Query.And(Query.EQ(SESSION_KEY, targetSessionKey), Query.EQ(PARTICIPANT_KEY, participantKey)))
         Catch ex As Exception
             HandleException(ex)
@@ -141,6 +144,7 @@ Public Class LiteDBRepository
 
     Public Sub UpdateSessionState(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, CurrentState As Session.SessionState, TargetState As Session.SessionState) Implements IRepository.UpdateSessionState
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             Dim session = repo.SingleById(Of Session)(TargetSessionKey)
             If session IsNot Nothing Then
                 ' The state changes only when the stored state equals CurrentState. Otherwise
@@ -158,6 +162,7 @@ Public Class LiteDBRepository
 
     Public Sub RenameSession(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, DestinationSessionKey As String, State As Session.SessionState) Implements IRepository.RenameSession
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' The session key is the document id, so renaming deletes the old document and upserts
             ' the session under the new key, then repoints participants and responses. A missing
             ' source session ends in an exception that is logged and rethrown.
@@ -179,6 +184,7 @@ Public Class LiteDBRepository
 
     Public Sub ChangeSessionName(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, SessionName As String) Implements IRepository.ChangeSessionName
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             Dim session As Session = Nothing
             Try
                 session = repo.SingleById(Of Session)(SourceSessionKey)
@@ -195,6 +201,7 @@ Public Class LiteDBRepository
     End Sub
     Public Sub UpdatePolledQuestionResult(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, TargetSlideOrdinal As Integer, ResultText As String) Implements IRepository.UpdatePolledQuestionResult
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             Dim session = repo.SingleById(Of Session)(SourceSessionKey)
             If session Is Nothing Then Exit Sub
             ' TargetSlideOrdinal is 1-based, so ordinal 3 updates Slides(2). An out-of-range
@@ -212,6 +219,7 @@ Public Class LiteDBRepository
 
     Public Sub SaveParticipant(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, TargetParticipant As Participant) Implements IRepository.SaveParticipant
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' This changes the caller's participant object before saving it.
             TargetParticipant.SessionKey = TargetSessionKey
             repo.Upsert(TargetParticipant)
@@ -222,6 +230,7 @@ Public Class LiteDBRepository
 
     Public Sub SaveParticipants(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, CurrentParticipants As IEnumerable(Of Participant), TargetParticipants As IEnumerable(Of Participant)) Implements IRepository.SaveParticipants
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' The lookup returns an empty sequence for an unknown key rather than throwing.
             ' Duplicate keys are grouped together.
             Dim CurrentParticipantsIndex = CurrentParticipants.ToLookup(Function(p) p.ParticipantKey)
@@ -247,6 +256,7 @@ Public Class LiteDBRepository
 
     Public Sub SaveResponse(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, TargetPollID As Integer, TargetResponse As Response, State As Session.SessionState) Implements IRepository.SaveResponse
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             TargetResponse.SessionKey = TargetSessionKey
             ' Keys are padded to seven characters, e.g. "42" becomes "0000042". Longer keys stay
             ' as they are. A Nothing ParticipantKey throws.
@@ -261,6 +271,7 @@ Public Class LiteDBRepository
 
     Public Sub SaveResponses(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, TargetPollID As Integer, TargetResponses As IEnumerable(Of Response), State As Session.SessionState) Implements IRepository.SaveResponses
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' Every response is stamped before any is written, so the whole set goes to the
             ' database in one Upsert call.
             For Each r In TargetResponses
@@ -278,6 +289,7 @@ Public Class LiteDBRepository
 
     Public Sub SaveSession(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSession As Session, TargetLastModifiedDate As Date, State As Session.SessionState) Implements IRepository.SaveSession
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' This overwrites LastModifiedDate and State on the caller's session object before
             ' saving it.
             TargetSession.LastModifiedDate = TargetLastModifiedDate
@@ -290,6 +302,7 @@ Public Class LiteDBRepository
     Public Function GetParticipant(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetParticipantKey As String, State As Session.SessionState) As Participant Implements IRepository.GetParticipant
         Dim participant As Participant = Nothing
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             participant = repo.FirstOrDefault(Of Participant)(Query.And(Query.EQ(SESSION_KEY, TargetSessionKey), Query.EQ(PARTICIPANT_KEY, TargetParticipantKey)))
         Catch ex As Exception
             HandleException(ex)
@@ -299,6 +312,7 @@ Public Class LiteDBRepository
     Public Function GetSession(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, State As Session.SessionState) As Session Implements IRepository.GetSession
         Dim session As Session = Nothing
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             session = repo.SingleById(Of Session)(TargetSessionKey)
         Catch ex As Exception
             ' Unlike the other methods, this wraps the error without logging it.
@@ -307,9 +321,10 @@ Public Class LiteDBRepository
         Return session
     End Function
 
-    Public Function GetParticipants(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, Optional State As Session.SessionState = Nothing) As List(Of Participant) Implements IRepository.GetParticipants
+    Public Function GetParticipants(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, Optional State As Session.SessionState = Session.SessionState.Active) As List(Of Participant) Implements IRepository.GetParticipants
         Dim participants As List(Of Participant) = Nothing
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             participants = repo.Query(Of Participant).Where(Query.EQ(SESSION_KEY, TargetSessionKey)).ToList
 
         Catch ex As Exception
@@ -321,6 +336,7 @@ Public Class LiteDBRepository
     Public Function GetPollResponses(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetPollOrdinal As Integer, State As Session.SessionState) As List(Of Response) Implements IRepository.GetPollResponses
         Dim responses As New List(Of Response)
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' Newest responses come first. The poll ordinal is matched against the stored PollID.
             responses = repo.Query(Of Response).Where(Query.And(Query.EQ(SESSION_KEY, TargetSessionKey), Query.EQ(POLL_ID, TargetPollOrdinal))).OrderByDescending(Function(a) a.RecordedDateTime).ToList
 
@@ -331,12 +347,13 @@ Public Class LiteDBRepository
         Return responses
     End Function
 
-    Public Function GetSessions(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Nothing) As List(Of Session) Implements IRepository.GetSessions
+    Public Function GetSessions(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active) As List(Of Session) Implements IRepository.GetSessions
         Dim sessions As New List(Of Session)
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             SyncLock _LockObj
-                ' State defaults to the zero enum value, so omitting it returns only sessions in
-                ' that state, not sessions in every state.
+                ' State defaults to Active, so omitting it returns only Active sessions, not
+                ' sessions in every state.
                 sessions = repo.Query(Of Session)().Where(Function(x) x.SessionType = TargetSessionType AndAlso x.State = State).ToList
             End SyncLock
 
@@ -350,6 +367,7 @@ Public Class LiteDBRepository
     Public Function GetSessionList(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, State As Session.SessionState) As List(Of String) Implements IRepository.GetSessionList
         Dim sessionList As List(Of String) = Nothing
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             sessionList = repo.Query(Of Session).Where(Function(x) x.SessionType = TargetSessionType AndAlso x.State = State).Select(Function(s) s.SessionKey).ToList
         Catch ex As Exception
             HandleException(ex)
@@ -357,8 +375,9 @@ Public Class LiteDBRepository
         Return sessionList
     End Function
 
-    Public Function IsSessionAvailable(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Nothing) As Boolean Implements IRepository.IsSessionAvailable
+    Public Function IsSessionAvailable(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active) As Boolean Implements IRepository.IsSessionAvailable
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' The session key is stored in _id. Any error, including having no open database,
             ' returns False and is not logged.
             Return (db.GetCollection(Of Session).Exists(Query.EQ(PRIMARY_KEY, TargetSessionKey)))
@@ -374,6 +393,7 @@ Public Class LiteDBRepository
         Dim result As Boolean
 
         Try
+            UpdateDBConnection(TargetSubscriptionKey)
             ' Responses with PollID 0 count as not yet assigned to a poll. For example,
             ' TargetPollID 4 gives the update {PollID: 4}. The result is True only when at least
             ' one response was changed.

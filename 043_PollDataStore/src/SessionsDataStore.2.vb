@@ -30,11 +30,11 @@ Partial Public Class SessionsDataStore
 
             Select Case DataStoreLocation
 
-                Case DataStoreLocationEnumeration.Local_DataStore
+                Case DataStoreLocationEnumeration.Local
                     ' The session is read only to turn the 1-based slide ordinal into the slide's
                     ' poll ordinal and response collection type. Only a live session in the active
                     ' state is looked up.
-                    Dim TempSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.Live, Session.SessionState.Active)
+                    Dim TempSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
                     ' Slide ordinals are 1-based: slide 3 is Slides(2). An ordinal of 0 or past
                     ' the last slide throws, and an empty list is returned.
                     Dim PollOrdinal As Integer = TempSession.Slides(TargetSlideOrdinal - 1).PollOrdinal
@@ -80,8 +80,8 @@ Partial Public Class SessionsDataStore
         Try
 
             Select Case DataStoreLocation
-                Case DataStoreLocationEnumeration.Local_DataStore
-                    Dim TempSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.Live, Session.SessionState.Active)
+                Case DataStoreLocationEnumeration.Local
+                    Dim TempSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
                     ' Slide ordinals are 1-based, as in
                     ' GetAnswerResponseParticipantKeysFromDataStore.
                     Dim PollOrdinal As Integer = TempSession.Slides(TargetSlideOrdinal - 1).PollOrdinal
@@ -129,7 +129,7 @@ Partial Public Class SessionsDataStore
             ' The path is session root, then session folder, then the responses folder, then the
             ' poll folder, joined by DataStorePathDelimiter.
             ParticipantResponsePath = SessionsDataStoreRootFolderName() & DataStorePathDelimiter
-            ParticipantResponsePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.Live, Session.SessionState.Active) & DataStorePathDelimiter
+            ParticipantResponsePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) & DataStorePathDelimiter
             ParticipantResponsePath &= DataStoreSessionResponsesFolderName & DataStorePathDelimiter
             ParticipantResponsePath &= DataStorePollFolderName(TargetPollID)
 
@@ -449,7 +449,7 @@ Partial Public Class SessionsDataStore
             Dim ParticipantFile As String = String.Empty
 
             ParticipantResponsePath = SessionsDataStoreRootFolderName() & DataStorePathDelimiter                                                            '<DataStoreRoot>
-            ParticipantResponsePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.Live, Session.SessionState.Active) & DataStorePathDelimiter   '<old\responset>data\presentations\<subkey>\<app guid>\sessions\<date>-<sessionkey>-live-active\
+            ParticipantResponsePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) & DataStorePathDelimiter   '<old\responset>data\presentations\<subkey>\<app guid>\sessions\<date>-<sessionkey>-live-active\
             ParticipantResponsePath &= DataStoreSessionResponsesFolderName & DataStorePathDelimiter                                                         '<old\responset>data\presentations\<subkey>\<app guid>\sessions\<date>-<sessionkey>-live-active\responses\
             ParticipantResponsePath &= DataStorePollFolderName(TargetPollOrdinal)                                                                           '<old\responset>data\presentations\<subkey>\<app guid>\sessions\<date>-<sessionkey>-live-active\responses\<target poll ordinal>\
 

@@ -27,7 +27,7 @@ Partial Public Class SessionsDataStore
     ByVal TargetPollID As Integer) As String
         Dim ResultPath As String = ""
         Try
-            ResultPath = SessionFolderAbsolutePath(TargetSubscriptionKey, CStr(TargetAppID), TargetSessionKey, PollModels.Session.SessionTypeEnumeration.Instant, Session.SessionState.NotSet) & DataStorePathDelimiter & DataStoreSessionResponsesFolderName & DataStorePathDelimiter & DataStorePollFolderNamePrefix & CStr(TargetPollID)
+            ResultPath = SessionFolderAbsolutePath(TargetSubscriptionKey, CStr(TargetAppID), TargetSessionKey, PollModels.Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) & DataStorePathDelimiter & DataStoreSessionResponsesFolderName & DataStorePathDelimiter & DataStorePollFolderNamePrefix & CStr(TargetPollID)
         Catch ex As Exception
             Call HandleException("GetSessionPollFolderAbsolutePath()", ex)
         End Try
@@ -66,7 +66,7 @@ Partial Public Class SessionsDataStore
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 Call UploadFileToCloudDataStore(
                 TextMessageToDataStoreFileName(TargetTextMessage),
-                DataStoreTextMessageFolderName(TargetSubscriptionKey, CStr(TargetAppID), TargetSessionKey, PollModels.Session.SessionState.NotSet),
+                DataStoreTextMessageFolderName(TargetSubscriptionKey, CStr(TargetAppID), TargetSessionKey, PollModels.Session.SessionState.Active),
                 TextMessageHeaderToMetaData(TargetTextMessage.ToTextMessageHeader))
             End If
         Catch ex As Exception
@@ -79,7 +79,7 @@ Partial Public Class SessionsDataStore
     ByVal TargetAppID As String,
     ByVal TargetSessionKey As String,
     ByVal TargetTextMessageKey As String,
-    Optional ByVal State As PollModels.Session.SessionState = Session.SessionState.NotSet) As PollModels.TextMessage
+    Optional ByVal State As PollModels.Session.SessionState = Session.SessionState.Active) As PollModels.TextMessage
         Dim ResultTextMessage As PollModels.TextMessage
         If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
             Try
@@ -106,7 +106,7 @@ Partial Public Class SessionsDataStore
         Dim DataStorePath As String
         Try
             DataStorePath = SessionsDataStoreRootFolderName() & DataStorePathDelimiter
-            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.Instant, Session.SessionState.NotSet) 'instant/ActivePoll and instant/Closed use same folder
+            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) 'instant/ActivePoll and instant/Closed use same folder
             DataStorePath &= DataStorePathDelimiter & DataStoreSessionTextMessagesFolderName
             If Not My.Computer.FileSystem.DirectoryExists(DataStorePath) Then
                 My.Computer.FileSystem.CreateDirectory(DataStorePath)
@@ -227,7 +227,7 @@ Partial Public Class SessionsDataStore
     ByVal RecordedSinceDateTime As DateTime,
     ByVal MaxCount As Integer,
     ByVal GetOnlyThoseAvailableForDisplay As Boolean,
-    Optional ByVal State As Session.SessionState = Session.SessionState.NotSet) As BindingList(Of PollModels.TextMessage)
+    Optional ByVal State As Session.SessionState = Session.SessionState.Active) As BindingList(Of PollModels.TextMessage)
 
         Dim ResultTextMessageList As New BindingList(Of PollModels.TextMessage)
         Try
@@ -390,7 +390,7 @@ Partial Public Class SessionsDataStore
         Dim DataStorePath As String
         Try
             DataStorePath = SessionsDataStoreRootFolderName() & DataStorePathDelimiter
-            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.Instant, Session.SessionState.NotSet) 'instant/ActivePoll and instant/Closed use same folder
+            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) 'instant/ActivePoll and instant/Closed use same folder
             DataStorePath &= DataStorePathDelimiter & DataStoreSessionReportsFolderName
             If Not My.Computer.FileSystem.DirectoryExists(DataStorePath) Then
                 My.Computer.FileSystem.CreateDirectory(DataStorePath)
@@ -501,7 +501,7 @@ Partial Public Class SessionsDataStore
         Dim DataStorePath As String
         Try
             DataStorePath = SessionsDataStoreRootFolderName() & DataStorePathDelimiter
-            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.Instant, Session.SessionState.NotSet) 'instant/ActivePoll and instant/Closed use same folder
+            DataStorePath &= DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, PollModels.Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active) 'instant/ActivePoll and instant/Closed use same folder
             DataStorePath &= DataStorePathDelimiter & DataStoreSessionReportsFolderName
             If Not My.Computer.FileSystem.DirectoryExists(DataStorePath) Then
                 My.Computer.FileSystem.CreateDirectory(DataStorePath)

@@ -141,8 +141,8 @@ Partial Public Class SessionsDataStore
             DataStorePath = DataStorePath & DataStoreSessionFolderName(TargetSubscriptionKey,
                                                                        TargetAppID,
                                                                        TargetSessionKey,
-                                                                       Session.SessionTypeEnumeration.Archive,
-                                                                       Session.SessionState.Closed)
+                                                                       Session.SessionTypeEnumeration.PollingSession,
+                                                                       Session.SessionState.Active)
 
             'Append the containing reports folder for the report file
             DataStorePath = DataStorePath & DataStorePathDelimiter & Me.DataStoreSessionReportsFolderName
@@ -436,7 +436,7 @@ Partial Public Class SessionsDataStore
         Dim RetVal As List(Of PolledSlideImageViewModel) = New List(Of PolledSlideImageViewModel)
         Dim slideImages As PolledSlideImageViewModel = Nothing
         Dim filePath As String = String.Empty
-        Dim filePathDir As String = GetSessionResourcesFolderAbsolutePath(targetSubscriptionKey, targetAppId, targetSessionKey, Session.SessionTypeEnumeration.Archive, State) & "\Poll" & slideOrdinal
+        Dim filePathDir As String = GetSessionResourcesFolderAbsolutePath(targetSubscriptionKey, targetAppId, targetSessionKey, Session.SessionTypeEnumeration.PollingSession, State) & "\Poll" & slideOrdinal
         If Directory.Exists(filePathDir) Then
             For Each fileName As String In Directory.GetFiles(filePathDir)
                 slideImages = New PolledSlideImageViewModel()
@@ -564,7 +564,7 @@ Partial Public Class SessionsDataStore
             Dim slideType As Slide.SlideTypeEnumeration = sessionData.Slides(polledSlide.SlideOrdinal - 1).SlideType
             RetVal.Add(ToPolledSlideViewModel(polledSlide, TargetSubscriptionKey,
                                          TargetAppID, TargetSessionKey,
-                                         Session.SessionTypeEnumeration.Archive,
+                                         Session.SessionTypeEnumeration.PollingSession,
                                          State, slideType, sessionData))
 
         Next

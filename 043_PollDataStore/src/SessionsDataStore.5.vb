@@ -91,10 +91,12 @@ Partial Public Class SessionsDataStore
 #Region "Constructors"
 
 	Public Sub New()
+		_Repo = New LiteDBRepository(New Logging("Litedb"))
 	End Sub
 
 	Public Sub New(TargetStorageAccountName As String, TargetStorageAccountKey As String, isAutoProxy As Boolean, Optional proxyAddress As String = "", Optional port As String = "", Optional username As String = "", Optional passwd As String = "", Optional useDefaultCreds As Boolean = True)
 		MyBase.New(TargetStorageAccountName, TargetStorageAccountKey)
+		_Repo = New LiteDBRepository(New Logging("Litedb"))
 		_IsAutoProxy = isAutoProxy
 		_proxyAddress = proxyAddress
 		_port = port
@@ -104,8 +106,8 @@ Partial Public Class SessionsDataStore
 	End Sub
 
 	''' <summary>
-	''' Of the overloads here, only this one assigns _Repo, which
-	''' GetPolledDataViewModeFromLocalStore reads.
+	''' Only this overload takes the repository from the caller; the others open their own
+	''' LiteDBRepository.
 	''' </summary>
 	Public Sub New(Repository As IRepository, TargetStorageAccountName As String, TargetStorageAccountKey As String, TargetDataStoreLocation As GenericDataStore.DataStoreLocationEnumeration, TargetDataStoreVersion As String, isAutoProxy As Boolean, Optional proxyAddress As String = "", Optional port As String = "", Optional username As String = "", Optional passwd As String = "", Optional useDefaultCreds As Boolean = True)
 		MyBase.New(TargetStorageAccountName, TargetStorageAccountKey, TargetDataStoreLocation, TargetDataStoreVersion)
@@ -120,6 +122,7 @@ Partial Public Class SessionsDataStore
 
 	Public Sub New(TargetStorageAccountName As String, TargetStorageAccountKey As String, TargetDataStoreLocation As GenericDataStore.DataStoreLocationEnumeration, TargetDataStoreVersion As String, TargetLocalCacheRootPath As String, isAutoProxy As Boolean, Optional proxyAddress As String = "", Optional port As String = "", Optional username As String = "", Optional passwd As String = "", Optional useDefaultCreds As Boolean = True)
 		MyBase.New(TargetStorageAccountName, TargetStorageAccountKey, TargetDataStoreLocation, TargetDataStoreVersion, TargetLocalCacheRootPath)
+		_Repo = New LiteDBRepository(New Logging("Litedb"))
 		_IsAutoProxy = isAutoProxy
 		_proxyAddress = proxyAddress
 		_port = port
@@ -162,9 +165,9 @@ Partial Public Class SessionsDataStore
 		If sessionData IsNot Nothing Then
 			With polledData
 				.EndDate = sessionData.LastModifiedDate
-				' Slides are always resolved as a master polling session, whatever session
-				' type was stored.
-				.PolledSlidesViewModel = ToPolledSlidesViewModel(sessionData, targetSubscriptionKey, targetAppID, targetSessionKey, Session.SessionTypeEnumeration.MasterPollingSession, state)
+				' Slides are always resolved as a polling session, whatever session type was
+				' stored.
+				.PolledSlidesViewModel = ToPolledSlidesViewModel(sessionData, targetSubscriptionKey, targetAppID, targetSessionKey, Session.SessionTypeEnumeration.PollingSession, state)
 				If participantData IsNot Nothing Then
 					.PollingParticipantsViewModel = ToPollingParticipants(participantData)
 				End If
@@ -199,8 +202,8 @@ Partial Public Class SessionsDataStore
 			templateSession.TemplateName = sessionData.SessionName
 			templateSession.CreatedDate = sessionData.CreatedDate
 			templateSession.LastModifiedDate = sessionData.LastModifiedDate
-			' Slide paths are resolved as master polling session paths, with the given state.
-			templateSession.Slides = ToSlidesViewModel(sessionData.Slides, targetSubscriptionKey, targetAppID, targetSessionKey, Session.SessionTypeEnumeration.MasterPollingSession, state)
+			' Slide paths are resolved as polling session paths, with the given state.
+			templateSession.Slides = ToSlidesViewModel(sessionData.Slides, targetSubscriptionKey, targetAppID, targetSessionKey, Session.SessionTypeEnumeration.PollingSession, state)
 		End If
 
 		Return templateSession
@@ -416,9 +419,9 @@ Partial Public Class SessionsDataStore
 		Dim folderName As String = ""
 
 		Try
-			' Response folders always resolve under the active master polling session, because
-			' no state parameter is taken.
-			folderName = DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.MasterPollingSession, Session.SessionState.Active)
+			' Response folders always resolve under the active polling session, because no state
+			' parameter is taken.
+			folderName = DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
 			' "Poll" + poll ID is appended under "Rsp". For poll 3 this gives ".../Rsp/Poll3".
 			folderName = folderName & DataStorePathDelimiter & DataStoreSessionResponsesFolderName & DataStorePathDelimiter & DataStorePollFolderNamePrefix & CStr(TargetPollID)
 		Catch ex As Exception
@@ -445,9 +448,9 @@ Partial Public Class SessionsDataStore
 		Dim folderName As String = ""
 
 		Try
-			' Participants always sit in "Par" under the master polling session folder for the
-			' given state.
-			folderName = DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.MasterPollingSession, State)
+			' Participants always sit in "Par" under the polling session folder for the given
+			' state.
+			folderName = DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, State)
 			folderName = folderName & DataStorePathDelimiter & DataStoreSessionParticipantsFolderName
 		Catch ex As Exception
 			HandleException("DataStoreParticipantFolderName()", ex)

@@ -32,24 +32,26 @@ Partial Public Class SessionsDataStore
     ''' Saves locally first, then uploads only in Cloud mode. Local mode never touches cloud
     ''' storage.
     ''' </summary>
-    Public Sub SerializeSessionToDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSession As Session, Optional State As Session.SessionState = Session.SessionState.Normal)
+    Public Sub SerializeSessionToDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSession As Session, Optional State As Session.SessionState = Session.SessionState.Active)
         Try
             SerializeSessionToLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession, State)
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
-                ' The cloud copy always goes to the Normal-state folder, whatever State was used
-                ' for the local save. The metadata comes from the session's own header.
-                UploadFileToCloudDataStore(SessionKeyToDataStoreFileName(TargetSessionKey), DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession.SessionType, Session.SessionState.Normal), SessionHeaderToMetaData(TargetSession.ToSessionHeader))
+                ' The cloud copy always goes to the Active-state folder, whatever State was used
+                ' for the local save. The metadata comes from the session's own header. The file
+                ' it uploads is the session file that the file-system repository writes there.
+                Call New FileSystemRepository().SaveSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession, TargetSession.LastModifiedDate, Session.SessionState.Active)
+                UploadFileToCloudDataStore(SessionKeyToDataStoreFileName(TargetSessionKey), DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession.SessionType, Session.SessionState.Active), SessionHeaderToMetaData(TargetSession.ToSessionHeader))
             End If
         Catch ex As Exception
             HandleException("SerializeSessionToDataStore()", ex)
         End Try
     End Sub
-    Public Function DeserializeSessionFromDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Normal) As Session
+    Public Function DeserializeSessionFromDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active) As Session
         If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
             Try
                 ' Pulls the cloud copy into the local folder before reading it. A failed download
                 ' is handled, and the local copy is still read afterwards.
-                DownloadFileFromCloudDataStore(SessionKeyToDataStoreFileName(TargetSessionKey), LocalPathRelativeToRoot & "\" & DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Normal))
+                DownloadFileFromCloudDataStore(SessionKeyToDataStoreFileName(TargetSessionKey), LocalPathRelativeToRoot & "\" & DataStoreSessionFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active))
             Catch ex As Exception
                 HandleException("DeserializeSessionFromDataStore()-->DownloadFileFromCloudDataStore(" & SessionKeyToDataStoreFileName(TargetSessionKey) & ")", ex)
             End Try
@@ -74,7 +76,7 @@ Partial Public Class SessionsDataStore
         End Try
         Return RetVal
     End Function
-    Public Sub ChangeSessionNameInDataStore(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, SessionName As String, Optional State As Session.SessionState = Session.SessionState.Normal)
+    Public Sub ChangeSessionNameInDataStore(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, SessionName As String, Optional State As Session.SessionState = Session.SessionState.Active)
         Try
             _Repo.ChangeSessionName(TargetSubscriptionKey, TargetAppID, TargetSessionType, SourceSessionKey, SessionName)
         Catch ex As Exception
@@ -83,7 +85,7 @@ Partial Public Class SessionsDataStore
 
     End Sub
 
-    Public Sub UpdatePolledQuestionResultInDataStore(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, TargetSlideOrdinal As Integer, ResultText As String, Optional State As Session.SessionState = Session.SessionState.Normal)
+    Public Sub UpdatePolledQuestionResultInDataStore(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionType As Session.SessionTypeEnumeration, SourceSessionKey As String, TargetSlideOrdinal As Integer, ResultText As String, Optional State As Session.SessionState = Session.SessionState.Active)
         Try
             _Repo.UpdatePolledQuestionResult(TargetSubscriptionKey, TargetAppID, TargetSessionType, SourceSessionKey, TargetSlideOrdinal, ResultText)
         Catch ex As Exception
@@ -100,31 +102,31 @@ Partial Public Class SessionsDataStore
         End Try
     End Sub
     ''' <summary>
-    ''' Tries the states in a fixed order (Normal, PendingDelete, Deleted, Missing) and returns the
+    ''' Tries the states in a fixed order (Active, Recycled, SoftDeleted, Missing) and returns the
     ''' first match. Returns Nothing when no state holds the key. It reads the local repository only
     ''' and never downloads from the cloud.
     ''' </summary>
     Public Function FindSessionFromLocalDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration) As Session
         Dim RetVal As Session = Nothing
-        If _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Normal) Then
-            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Normal)
-        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete) Then
-            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete)
-        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Deleted) Then
-            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Deleted)
+        If _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active) Then
+            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active)
+        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled) Then
+            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled)
+        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.SoftDeleted) Then
+            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.SoftDeleted)
         ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Missing) Then
             RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Missing)
         End If
         Return RetVal
     End Function
     ''' <summary>
-    ''' Only Normal-state sessions count here. A session that is PendingDelete, Deleted or Missing
+    ''' Only Active-state sessions count here. A session that is Recycled, SoftDeleted or Missing
     ''' returns False.
     ''' </summary>
     Public Function IsSessionAvailable(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration)
-        Return _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Normal)
+        Return _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active)
     End Function
-    Private Function DeserializeSessionFromLocalDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Normal) As Session
+    Private Function DeserializeSessionFromLocalDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active) As Session
         Dim RetVal As Session = Nothing
         Try
             RetVal = _Repo.GetSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, State)
@@ -211,11 +213,11 @@ Partial Public Class SessionsDataStore
                             Case "Unknown"
                                 RetVal.SessionType = Session.SessionTypeEnumeration.Unknown
                             Case "Master"
-                                RetVal.SessionType = Session.SessionTypeEnumeration.Master
+                                RetVal.SessionType = Session.SessionTypeEnumeration.MasterSession
                             Case "Template"
-                                RetVal.SessionType = Session.SessionTypeEnumeration.Template
+                                RetVal.SessionType = Session.SessionTypeEnumeration.TemplateSession
                             Case "Polling"
-                                RetVal.SessionType = Session.SessionTypeEnumeration.Polling
+                                RetVal.SessionType = Session.SessionTypeEnumeration.PollingSession
                         End Select
                     Case "IsTemplateSession"
                         'lock type appropriately 
@@ -285,11 +287,11 @@ Partial Public Class SessionsDataStore
     Public Sub RestoreSoftDeletedSesssion(subscriptionKey As String, webAppID As String, targetSessionKey As String, targetSessionType As Session.SessionTypeEnumeration)
         Try
             If DataStoreLocation = DataStoreLocationEnumeration.Local Then
-                ' Only Local mode changes anything. The state moves from Deleted back to
-                ' PendingDelete first, so MarkSessionAsModified finds the session under
-                ' PendingDelete. Restoring does not return the session to Normal.
-                UpdateSessionState(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.Deleted, Session.SessionState.PendingDelete)
-                MarkSessionAsModified(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.PendingDelete)
+                ' Only Local mode changes anything. The state moves from SoftDeleted back to
+                ' Recycled first, so MarkSessionAsModified finds the session under
+                ' Recycled. Restoring does not return the session to Active.
+                UpdateSessionState(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.SoftDeleted, Session.SessionState.Recycled)
+                MarkSessionAsModified(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.Recycled)
             End If
         Catch ex As Exception
             HandleException("RestoreSoftDeletedSesssion()", ex)
@@ -300,10 +302,10 @@ Partial Public Class SessionsDataStore
         Try
             If DataStoreLocation = DataStoreLocationEnumeration.Local Then
                 ' This is the reverse order of restore. The date is stamped while the session is
-                ' still PendingDelete, and only then does it move to Deleted. In Cloud mode
+                ' still Recycled, and only then does it move to SoftDeleted. In Cloud mode
                 ' nothing happens.
-                MarkSessionAsModified(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete)
-                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete, Session.SessionState.Deleted)
+                MarkSessionAsModified(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled)
+                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled, Session.SessionState.SoftDeleted)
             End If
         Catch ex As Exception
             HandleException("SoftDeleteSession()", ex)
@@ -314,7 +316,7 @@ Partial Public Class SessionsDataStore
     ''' saves it back in that same state. If the load returns Nothing, setting the date throws and
     ''' HandleException receives it.
     ''' </summary>
-    Private Sub MarkSessionAsModified(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Normal)
+    Private Sub MarkSessionAsModified(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active)
         Try
             Dim DeletedSession As Session
             DeletedSession = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, State)
@@ -346,7 +348,7 @@ Partial Public Class SessionsDataStore
     ''' <summary>
     ''' TargetSessionState applies to the local store only, since the cloud listing takes no state.
     ''' </summary>
-    Public Function GetSessionHeadersFromDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional TargetSessionState As Session.SessionState = Session.SessionState.Normal) As BindingList(Of SessionHeader)
+    Public Function GetSessionHeadersFromDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional TargetSessionState As Session.SessionState = Session.SessionState.Active) As BindingList(Of SessionHeader)
         Dim RetVal As New BindingList(Of SessionHeader)
         Try
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
@@ -366,7 +368,7 @@ Partial Public Class SessionsDataStore
     ''' folders and matches them by key, so no session file is opened on its own. A session with a
     ''' repository record but no folder is not listed. A missing root folder gives an empty list.
     ''' </summary>
-    Private Function GetSessionHeadersFromLocalDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Normal) As BindingList(Of SessionHeader)
+    Private Function GetSessionHeadersFromLocalDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionType As Session.SessionTypeEnumeration, Optional State As Session.SessionState = Session.SessionState.Active) As BindingList(Of SessionHeader)
         Dim RetVal As New BindingList(Of SessionHeader)
         Try
             Dim subscriptionSessionObjects As List(Of Session) = _Repo.GetSessions(TargetSubscriptionKey, TargetAppID, TargetSessionType, State)
@@ -398,16 +400,16 @@ Partial Public Class SessionsDataStore
                         'so it would not be found by the FirstOrDefault above and we would fix then too
                     Else
                         'better to insure string value for session type is correct before calling this
-                        If TargetSessionType = Session.SessionTypeEnumeration.Master Then
+                        If TargetSessionType = Session.SessionTypeEnumeration.MasterSession Then
                             'do nothing
                         Else
-                            ' A session of any type other than Master with no slides counts as
-                            ' missing. The file checks below run only for Template sessions, so
-                            ' Polling sessions with at least one slide are listed without touching
+                            ' A session of any type other than MasterSession with no slides counts as
+                            ' missing. The file checks below run only for TemplateSession sessions, so
+                            ' PollingSession sessions with at least one slide are listed without touching
                             ' the disk.
                             If targetSession.Slides.Count < 1 Then
                                 isMissingSessionFiles = True
-                            ElseIf TargetSessionType = Session.SessionTypeEnumeration.Template OrElse TargetSessionType = Session.SessionTypeEnumeration.Master Then
+                            ElseIf TargetSessionType = Session.SessionTypeEnumeration.TemplateSession OrElse TargetSessionType = Session.SessionTypeEnumeration.MasterSession Then
                                 For Each slide As Slide In targetSession.Slides
                                     ' Each slide needs Slide<ordinal>.JPG in the resources folder,
                                     ' so ordinal 3 expects Slide3.JPG. Video slides also need

@@ -12,10 +12,10 @@ Partial Public Class SessionsDataStore
     Inherits GenericDataStore
 
     ''' <summary>
-    ''' Uploads one local Polls session in resumable steps driven by SyncStatus: None uploads the
+    ''' Uploads one local PollingSession session in resumable steps driven by SyncStatus: None uploads the
     ''' data, PreVote uploads metadata, and PostVote marks it synced. Returns the new cloud key only
     ''' when step 1 succeeds in this call; otherwise it returns 0, including after an exception.
-    ''' Template and Posts sessions fall through with no action.
+    ''' TemplateSession and MasterSession sessions fall through with no action.
     ''' </summary>
     Public Function MoveSessionToCloudDataStore(ByVal TargetSubscriptionId As Integer, ByVal TargetSubscriptionKey As String, ByVal TargetAppID As String, ByVal TargetSessionKey As String, ByVal TargetSessionType As Session.SessionTypeEnumeration, state As Session.SessionState, keepLocalReports As Boolean, Optional DoNotKeepLocalReportsData As Boolean = False) As Integer
         Dim pollSession As Session = Nothing
@@ -28,9 +28,9 @@ Partial Public Class SessionsDataStore
 
             If Me.DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 Select Case TargetSessionType
-                    Case Session.SessionTypeEnumeration.Template
+                    Case Session.SessionTypeEnumeration.TemplateSession
 
-                    Case Session.SessionTypeEnumeration.Polls
+                    Case Session.SessionTypeEnumeration.PollingSession
 
                         '-- If the local session key is 0 then this is a brand new session not online yet and uploading it will return a new cloud key and rename the local session key.
                         If Not TargetSessionKey.Equals("0") Then
@@ -106,7 +106,7 @@ Partial Public Class SessionsDataStore
                                 ' With no metadata pairs or no template key, bMetadataUploadFailed
                                 ' stays False and the session still moves to PostVote.
                                 If pollSession.MetadataKeyValuePairs.Count > 0 AndAlso Not String.IsNullOrEmpty(pollSession.TemplateSessionKey) Then
-                                    templateSession = FindSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.Template)
+                                    templateSession = FindSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.TemplateSession)
 
                                     Dim templateMetadataViewModel As List(Of AddPolledTemplateMetaDataViewModel) = GetUpatedMetaDataViewModels(sessionkey, pollSession, templateSession)
                                     If templateMetadataViewModel.Count > 0 Then
@@ -139,10 +139,10 @@ Partial Public Class SessionsDataStore
                         ' intNewSessionKey is 0 unless step 1 succeeded in this call. A session
                         ' that was already synced before this call is passed here with key 0.
                         If pollSession.IsSynced AndAlso Not keepLocalReports Then
-                            UpdateSessionState(TargetSubscriptionKey, TargetAppID, intNewSessionKey, TargetSessionType, state, Session.SessionState.Deleted)
+                            UpdateSessionState(TargetSubscriptionKey, TargetAppID, intNewSessionKey, TargetSessionType, state, Session.SessionState.SoftDeleted)
                         End If
 
-                    Case Session.SessionTypeEnumeration.Posts
+                    Case Session.SessionTypeEnumeration.MasterSession
 
                 End Select
             Else
@@ -174,11 +174,11 @@ Partial Public Class SessionsDataStore
 
 
                 Select Case TargetSessionType
-                    Case Session.SessionTypeEnumeration.Template
+                    Case Session.SessionTypeEnumeration.TemplateSession
                         DownloadTemplateSession(TargetSessionKey, tempfolder, TargetSubscriptionKey, TargetAppID, State)
-                    Case Session.SessionTypeEnumeration.Polls
+                    Case Session.SessionTypeEnumeration.PollingSession
                         DownloadPollsSession(TargetSessionKey, tempfolder, TargetSubscriptionKey, TargetAppID, State)
-                    Case Session.SessionTypeEnumeration.Posts
+                    Case Session.SessionTypeEnumeration.MasterSession
 
                 End Select
             Else
@@ -240,13 +240,13 @@ Partial Public Class SessionsDataStore
                     ' in the cloud. Errors from the local lookups are ignored so the search falls
                     ' through to the next source.
                     Try
-                        templateSession = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.Template, Session.SessionState.Active)
+                        templateSession = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Active)
                     Catch
                     End Try
 
                     If templateSession Is Nothing Then
                         Try
-                            templateSession = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.Template, Session.SessionState.Archived)
+                            templateSession = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, pollSession.TemplateSessionKey, Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Archived)
                         Catch
                         End Try
 
@@ -387,7 +387,7 @@ Partial Public Class SessionsDataStore
                 Try
                     ' A missing local template throws, and that is ignored so a first download
                     ' still proceeds.
-                    localTemplateSession = _Repo.GetSession(TargetSubscriptionKey, TargetAppID, targetSessionKey, Session.SessionTypeEnumeration.Template, State)
+                    localTemplateSession = _Repo.GetSession(TargetSubscriptionKey, TargetAppID, targetSessionKey, Session.SessionTypeEnumeration.TemplateSession, State)
                 Catch
                 End Try
 
@@ -427,13 +427,13 @@ Partial Public Class SessionsDataStore
     End Sub
 
     ''' <summary>
-    ''' The session is moved to the Deleted state through UpdateSessionState. This happens only when
+    ''' The session is moved to the SoftDeleted state through UpdateSessionState. This happens only when
     ''' the store location is Local.
     ''' </summary>
     Public Sub DeleteSession(ByVal TargetSubscriptionKey As String, ByVal TargetAppID As String, ByVal TargetSessionKey As String, ByVal TargetSessionType As Session.SessionTypeEnumeration, State As Session.SessionState)
         Try
             If Me.DataStoreLocation = DataStoreLocationEnumeration.Local Then
-                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, State, Session.SessionState.Deleted)
+                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, State, Session.SessionState.SoftDeleted)
             Else
                 Throw New Exception("Can only delete session from a LOCAL data store.")
             End If
@@ -460,7 +460,8 @@ Partial Public Class SessionsDataStore
 
             If Directory.Exists(fromPath) Then
                 Dim toPath As String = SessionFolderAbsolutePath(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, TargetState)
-                TryMoveDirectory(fromPath, toPath)
+                ' A state with no folder of its own (Missing, UnSynchronized) leaves the folder where it is.
+                If toPath <> fromPath Then TryMoveDirectory(fromPath, toPath)
             End If
         Catch ex As Exception
             HandleException("UpdateSessionState()", ex)
@@ -469,15 +470,15 @@ Partial Public Class SessionsDataStore
     End Sub
 
     ''' <summary>
-    ''' Only Template and Polls sessions are archived. Other types do nothing.
+    ''' Only TemplateSession and PollingSession sessions are archived. Other types do nothing.
     ''' </summary>
     Private Sub ArchiveSessionOnCloud(TargetSessionKey As String, ByVal TargetSessionType As Session.SessionTypeEnumeration)
         Try
 
             Select Case TargetSessionType
-                Case Session.SessionTypeEnumeration.Template
+                Case Session.SessionTypeEnumeration.TemplateSession
                     _CloudVoteAPIClientObj.ArchiveTemplateSession(TargetSessionKey)
-                Case Session.SessionTypeEnumeration.Polls
+                Case Session.SessionTypeEnumeration.PollingSession
                     _CloudVoteAPIClientObj.ArchivePollingSession(TargetSessionKey)
             End Select
 
@@ -487,15 +488,15 @@ Partial Public Class SessionsDataStore
     End Sub
 
     ''' <summary>
-    ''' Only Template and Polls sessions are restored. Other types do nothing.
+    ''' Only TemplateSession and PollingSession sessions are restored. Other types do nothing.
     ''' </summary>
     Private Sub RestoreSessionOnCloud(TargetSessionKey As String, ByVal TargetSessionType As Session.SessionTypeEnumeration)
         Try
 
             Select Case TargetSessionType
-                Case Session.SessionTypeEnumeration.Template
+                Case Session.SessionTypeEnumeration.TemplateSession
                     _CloudVoteAPIClientObj.RestoreTemplateSession(TargetSessionKey)
-                Case Session.SessionTypeEnumeration.Polls
+                Case Session.SessionTypeEnumeration.PollingSession
                     _CloudVoteAPIClientObj.RestorePollingSession(TargetSessionKey)
             End Select
 

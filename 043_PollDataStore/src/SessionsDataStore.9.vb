@@ -24,9 +24,9 @@ Partial Public Class SessionsDataStore
             If Me.DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 MyParticipants = GetParticipantsFromCloudDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey)
             Else
-                ' The local store returns only Live-state participants. On any error the caller
+                ' The local store returns only Active-state participants. On any error the caller
                 ' gets an empty list.
-                Dim list As List(Of Participant) = _Repo.GetParticipants(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Live)
+                Dim list As List(Of Participant) = _Repo.GetParticipants(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Active)
                 Dim bindingResult As New BindingList(Of Participant)(list)
                 MyParticipants = bindingResult
             End If
@@ -48,7 +48,7 @@ Partial Public Class SessionsDataStore
 
             Dim TargetFolder As String = String.Empty
 
-            TargetFolder = LocalPathRelativeToRoot & "\" & DataStoreParticipantFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Live)
+            TargetFolder = LocalPathRelativeToRoot & "\" & DataStoreParticipantFolderName(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Active)
             Dim lstBlobs As BindingList(Of BlobHeader) = MyBlobManager.GetBlobHeaders(MyBlobManager.DefaultAzureRootContainer, TargetFolder)
             ' Participant keys are cut from each blob name at a fixed start index and length.
             ' Every blob name in the folder must be at least Txt_IndexToParticipantKey +
@@ -57,7 +57,7 @@ Partial Public Class SessionsDataStore
             ' blob-name order.
             Dim lstParticipantKeys As IEnumerable(Of String) = (From Response In lstBlobs Order By Response.BlobName Descending Select Response.BlobName.Substring(Txt_IndexToParticipantKey, Txt_LengthOfParticipantKey))
             For Each ParticipantKey As String In lstParticipantKeys
-                Dim MyParticipant As Participant = DeserializeParticipantFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, ParticipantKey, Session.SessionState.Live)
+                Dim MyParticipant As Participant = DeserializeParticipantFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, ParticipantKey, Session.SessionState.Active)
                 MyParticipants.Add(MyParticipant)
             Next
 
@@ -71,7 +71,7 @@ Partial Public Class SessionsDataStore
 
 
     Public Sub SerializeResponseToDataStore(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, TargetPollID As Integer, TargetResponse As Response, TargetResponseDateTime As DateTime,
-                                            Optional State As Session.SessionState = Session.SessionState.Live)
+                                            Optional State As Session.SessionState = Session.SessionState.Active)
 
 
         Try
@@ -97,7 +97,7 @@ Partial Public Class SessionsDataStore
     End Sub
 
     Public Sub SaveResponses(TargetSubscriptionKey As String, TargetAppID As Integer, TargetSessionKey As String, TargetPollID As Integer, TargetResponses As IEnumerable(Of Response),
-                                            Optional State As Session.SessionState = Session.SessionState.Live)
+                                            Optional State As Session.SessionState = Session.SessionState.Active)
 
 
         Try
@@ -232,7 +232,7 @@ Partial Public Class SessionsDataStore
 
     Public Function GetPollResponsesFromDataStore(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String,
                                                   TargetPollOrdinal As Integer, TargetResponseCollectionType As Slide.ResponseCollectionTypeEnumeration,
-                                                  MustBeInParticipantList As Boolean, Optional State As Session.SessionState = Session.SessionState.Live) As BindingList(Of Response)
+                                                  MustBeInParticipantList As Boolean, Optional State As Session.SessionState = Session.SessionState.Active) As BindingList(Of Response)
 
         Dim MyResponses As New BindingList(Of Response)
 
@@ -279,6 +279,35 @@ Partial Public Class SessionsDataStore
             MyClass.HandleException("GetPollResponsesFromDataStore()", ex)
         End Try
         Return responseCount
+    End Function
+
+    ''' <summary>
+    ''' The subscription's polls in the cloud, one short entry each (name, dates, polling data id).
+    ''' </summary>
+    Public Function GetPollsInfoFromCloud() As List(Of PollingDataGetInfoViewModel)
+        Dim pollsInfo As New List(Of PollingDataGetInfoViewModel)
+        Try
+            pollsInfo = _CloudVoteAPIClientObj.GetPollsInfoByUserId()
+        Catch ex As Exception
+            MyClass.HandleException("GetPollsInfoFromCloud()", ex)
+        End Try
+        Return pollsInfo
+    End Function
+
+    ''' <summary>
+    ''' The cloud poll with this polling data id as a session, or Nothing when the cloud holds none.
+    ''' </summary>
+    Public Function GetPollSessionFromCloud(pollingDataId As Integer) As Session
+        Dim pollSession As Session = Nothing
+        Try
+            Dim dicsession As Dictionary(Of String, Object) = _CloudVoteAPIClientObj.GetPollSession(pollingDataId)
+            If dicsession IsNot Nothing AndAlso dicsession.ContainsKey("session") Then
+                pollSession = dicsession("session")
+            End If
+        Catch ex As Exception
+            MyClass.HandleException("GetPollSessionFromCloud()", ex)
+        End Try
+        Return pollSession
     End Function
 
     ''' <summary>
@@ -344,9 +373,9 @@ Partial Public Class SessionsDataStore
             Dim targetParticipantFolder As String = String.Empty
             Dim targetResponseFile As String = String.Empty
 
-            ' This always counts Live-state responses and never filters by the participant list.
+            ' This always counts Active-state responses and never filters by the participant list.
             Dim MyResponseCollection As List(Of Response) = Me.GetPollResponsesFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey,
-                                                                                                  TargetPollID, TargetResponseCollectionType, False, Session.SessionState.Live)
+                                                                                                  TargetPollID, TargetResponseCollectionType, False, Session.SessionState.Active)
 
             For Each MyResponse In MyResponseCollection
                 ' Answer ordinals are 1-based. An ordinal past the pre-filled slots first grows
@@ -374,7 +403,7 @@ Partial Public Class SessionsDataStore
 
         Dim LogEntry As String = System.Environment.NewLine
         Try
-            Dim TargetSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.Live)
+            Dim TargetSession As Session = DeserializeSessionFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
 
             LogEntry &= "TargetSession" & System.Environment.NewLine
 
@@ -456,7 +485,7 @@ Partial Public Class SessionsDataStore
 
             ' The session is saved before the log lines are built. A failure in the slide lookup
             ' used for logging still leaves the closed session stored.
-            SerializeSessionToDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession, Session.SessionState.Live)
+            SerializeSessionToDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSession, Session.SessionState.Active)
             LogEntry &= "SerializeSessionToDataStore : " & System.Environment.NewLine
 
             ' This is the index of the last poll, which is the one just added only when
@@ -496,14 +525,14 @@ Partial Public Class SessionsDataStore
 
             ' Import sessions by SessionType and SessionState
             ' lists of imported sessions per session type and state will be used to import resource files into LiteDB (Attached Files)
-            Dim importedLiveSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.Live, Session.SessionState.Live, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
-            Dim importedLiveArchivedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.Live, Session.SessionState.ClosedArchived, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
-            Dim importedCapturedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.Live, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
-            Dim importedCapturedArchivedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.ClosedArchived, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
-            ' Live sessions are imported in Live and ClosedArchived states only, and captured
-            ' sessions also in ClosedDeleted. These ID lists drive the resource copy below, so
+            Dim importedLiveSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Active, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
+            Dim importedLiveArchivedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Archived, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
+            Dim importedCapturedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
+            Dim importedCapturedArchivedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Archived, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
+            ' Template sessions are imported in Active and Archived states only, and polling
+            ' sessions also in SoftDeleted. These ID lists drive the resource copy below, so
             ' both sets of calls must use the same type and state pairs.
-            Dim importedCapturedDeletedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.ClosedDeleted, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
+            Dim importedCapturedDeletedSessions As List(Of String) = Me.ImportExistingSessionsToLiteDB(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.SoftDeleted, TargetSubscriptionKey, TargetAppID, fileRepo, liteDBRepo)
 
             ' Import resource files (Attached Files) into LiteDB
             ' import files from backup folder
@@ -522,12 +551,12 @@ Partial Public Class SessionsDataStore
 
             ' use session id list to copy resource files to LiteDB file based attachments
 
-            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.Live, Session.SessionState.Live, TargetSubscriptionKey, TargetAppID, importedLiveSessions, backupFolder)
-            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.Live, Session.SessionState.ClosedArchived, TargetSubscriptionKey, TargetAppID, importedLiveArchivedSessions, backupFolder)
+            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Active, TargetSubscriptionKey, TargetAppID, importedLiveSessions, backupFolder)
+            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Archived, TargetSubscriptionKey, TargetAppID, importedLiveArchivedSessions, backupFolder)
 
-            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.Live, TargetSubscriptionKey, TargetAppID, importedCapturedSessions, backupFolder)
-            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.ClosedArchived, TargetSubscriptionKey, TargetAppID, importedCapturedArchivedSessions, backupFolder)
-            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.CapturedResponses, Session.SessionState.ClosedDeleted, TargetSubscriptionKey, TargetAppID, importedCapturedDeletedSessions, backupFolder)
+            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active, TargetSubscriptionKey, TargetAppID, importedCapturedSessions, backupFolder)
+            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Archived, TargetSubscriptionKey, TargetAppID, importedCapturedArchivedSessions, backupFolder)
+            Me.ImportExisitingSessionsResourcesFromBackup(Session.SessionTypeEnumeration.PollingSession, Session.SessionState.SoftDeleted, TargetSubscriptionKey, TargetAppID, importedCapturedDeletedSessions, backupFolder)
 
         Catch ex As Exception
             MyClass.HandleException("ImportExistingDataToLiteDB()", ex)
@@ -608,7 +637,7 @@ Partial Public Class SessionsDataStore
                     liteDBRepo.SaveSession(TargetSubscriptionKey, TargetAppID, importedSession, sessionData, sessionData.LastModifiedDate, state)
 
                     ' only for capture sessions, import participants and responses associated with polls (in addition to the session object)
-                    If sessionType = Session.SessionTypeEnumeration.CapturedResponses Then
+                    If sessionType = Session.SessionTypeEnumeration.PollingSession Then
                         For Each sessionPoll As Poll In sessionData.Polls
                             Dim responses As List(Of Response) = Nothing
                             ' A poll whose responses cannot be read is skipped, and the other

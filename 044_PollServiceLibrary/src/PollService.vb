@@ -596,13 +596,13 @@ Public Class PollService
             ' ** CREATE START OF NEW POLLING SESSION...
             TargetPollingSession = New Session(True, TargetTemplateSession)
             TargetPollingSession.ActivePollSlideOrdinal = 1
-            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Web Then
+            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 ' The background URL is asked for under key "0", the key the active polling
                 ' session uses after ActivatePollingSession, for slide 1.
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                            TargetCredential.WebAppID,
                                                                                                            "0",
-                                             Session.SessionTypeEnumeration.PollingSession, SessionsDataStore.ResourceTypeEnumeration.BackgroundImage, 1)
+                                             Session.SessionTypeEnumeration.PollingSession, SessionsDataStore.ResourceTypeEnumeration.SlideBackgroundImage, 1)
             Else
                 ' Stores other than Web get an empty background URL.
                 TargetPollingSession.ParticipantView.BackgroundImageURL = ""
@@ -936,12 +936,12 @@ Public Class PollService
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
             ' Only a Web store gets a slide background URL; other stores get an empty one.
-            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Web Then
+            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,
                                                                                                                     TargetSessionKey,
                                                 Session.SessionTypeEnumeration.PollingSession,
-                                                SessionsDataStore.ResourceTypeEnumeration.BackgroundImage,
+                                                SessionsDataStore.ResourceTypeEnumeration.SlideBackgroundImage,
                                                 TargetSlideOrdinal)
             Else
                 TargetPollingSession.ParticipantView.BackgroundImageURL = ""
@@ -970,12 +970,12 @@ Public Class PollService
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
             ' Only a Web store gets a slide background URL.
-            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Web Then
+            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,
                                                                                                                     TargetSessionKey,
                                                     Session.SessionTypeEnumeration.PollingSession,
-                                                    SessionsDataStore.ResourceTypeEnumeration.BackgroundImage,
+                                                    SessionsDataStore.ResourceTypeEnumeration.SlideBackgroundImage,
                                                     TargetPollingSlideOrdinal)
             Else
                 TargetPollingSession.ParticipantView.BackgroundImageURL = ""
@@ -1035,7 +1035,7 @@ Public Class PollService
                                                                                                               TargetCredential.WebAppID,
                                                                                                               TargetSessionKey,
                                                                              Session.SessionTypeEnumeration.PollingSession,
-                                                                             SessionsDataStore.ResourceTypeEnumeration.BackgroundImage,
+                                                                             SessionsDataStore.ResourceTypeEnumeration.SlideBackgroundImage,
                                                                              TargetPollingSlideOrdinal)
 
             ' When the slide has no background, the participant app image, ordinal 0, is used
@@ -1045,7 +1045,7 @@ Public Class PollService
                                                           TargetCredential.WebAppID,
                                                           TargetSessionKey,
                                                           Session.SessionTypeEnumeration.PollingSession,
-                                                          SessionsDataStore.ResourceTypeEnumeration.ParticipantAppImage,
+                                                          SessionsDataStore.ResourceTypeEnumeration.SessionBackgroundImage,
                                                           0)
             MySessionsDataStore.SerializeSessionToDataStore(TargetCredential.SubscriptionKey, TargetCredential.WebAppID,
                                                             TargetSessionKey, TargetPollingSession, Session.SessionState.Active)
@@ -1081,13 +1081,13 @@ Public Class PollService
             TargetPollingSession.SlideShowState = Session.SlideShowStateEnumeration.Hidden
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
-            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Web Then
+            If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 ' When idle, a Web store shows the participant app image, ordinal 0, instead of a
                 ' slide background.
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,
                                                                                                                     TargetSessionKey,
-                                                Session.SessionTypeEnumeration.PollingSession, SessionsDataStore.ResourceTypeEnumeration.ParticipantAppImage, 0)
+                                                Session.SessionTypeEnumeration.PollingSession, SessionsDataStore.ResourceTypeEnumeration.SessionBackgroundImage, 0)
             Else
                 TargetPollingSession.ParticipantView.BackgroundImageURL = ""
             End If
@@ -1550,7 +1550,7 @@ Public Class PollService
             FullFilePath = MySessionsDataStore.DownloadResourceFileFromCloudDataStore(TargetCredential.SubscriptionKey,
                                                                                       TargetCredential.WebAppID,
                                                                                       TargetSessionKey,
-                                                                                      SessionsDataStore.ResourceTypeEnumeration.PollingResults)
+                                                                                      SessionsDataStore.ResourceTypeEnumeration.PollingSummaryFile)
         Catch ex As Exception
             HandleException("Unable to save polling results report as local file.", ex)
         End Try
@@ -1603,6 +1603,35 @@ Public Class PollService
 
         Return responseCount
 
+    End Function
+
+    ''' <summary>
+    ''' The cloud polls that the list of sessions is searched and filtered over when a session is
+    ''' resumed.
+    ''' </summary>
+    Public Function GetPollingSearchFilters() As List(Of MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel)
+        Dim pollsInfo As New List(Of MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel)
+        Try
+            pollsInfo = MySessionsDataStore.GetPollsInfoFromCloud()
+        Catch ex As Exception
+            HandleException("GetPollingSearchFilters", ex)
+        End Try
+        Return pollsInfo
+    End Function
+
+    ''' <summary>
+    ''' The cloud poll to resume, by its polling data id, with the caller's count of the
+    ''' participants taking part. Nothing when the cloud holds no such poll.
+    ''' </summary>
+    Public Function GetSingleResumableCloudPoll(ByVal pollingDataId As Integer, ByVal totalParticipants As Integer) As Session
+        Dim pollSession As Session = Nothing
+        Try
+            pollSession = MySessionsDataStore.GetPollSessionFromCloud(pollingDataId)
+            If pollSession IsNot Nothing Then pollSession.WebParticipantCount = totalParticipants
+        Catch ex As Exception
+            HandleException("GetSingleResumableCloudPoll", ex)
+        End Try
+        Return pollSession
     End Function
 
     ' -- get list of report headers based on session (no session key depends on available templates)...

@@ -41,7 +41,8 @@ End Class
 <Serializable()>
 Public Class MasterQuestionComparisonReportDefinition
     Public Property MasterSessionKey As String = String.Empty
-    Public Property PollingSessionsBySubscriptions As New BindingList(Of OutcomesModels.PollingSessionsBySubscription)
+    Public Property IncludeTotalComparisonPoint As Boolean
+    Public Property PollingSessionsBySubscriptions As New BindingList(Of PollingSessionsBySubscription)
     Public Property ReportTitle As String = String.Empty
     Public Property ReportSubtitle As String = String.Empty
     Public Property ReportDescriptor As String = String.Empty
@@ -51,7 +52,7 @@ End Class
 <Serializable()>
 Public Class MasterQuestionMergeReportDefinition
     Public Property MasterSessionKey As String = String.Empty
-    Public Property PollingSessionsBySubscriptions As New BindingList(Of OutcomesModels.PollingSessionsBySubscription)
+    Public Property PollingSessionsBySubscriptions As New BindingList(Of PollingSessionsBySubscription)
     Public Property ReportTitle As String = String.Empty
     Public Property ReportSubtitle As String = String.Empty
     Public Property ReportDescriptor As String = String.Empty
