@@ -357,8 +357,8 @@ End Class
 <System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
 Public Class DorravoCloudServiceClient
-    Inherits System.ServiceModel.ClientBase(Of PollCloudServiceProxy.DorravoProServiceReference.IDorravoCloudService)
-    Implements PollCloudServiceProxy.DorravoProServiceReference.IDorravoCloudService
+    Inherits System.ServiceModel.ClientBase(Of Global.PollCloudServiceProxy.DorravoProServiceReference.IDorravoCloudService)
+    Implements Global.PollCloudServiceProxy.DorravoProServiceReference.IDorravoCloudService
     
     ''' <summary>
     ''' Reads the client endpoint for this contract from the application configuration. This

@@ -61,27 +61,27 @@ Public Class ARServiceForFileSystem
         Try
             Select Case TargetAssemblyName
                 Case "EZPresenter"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZPresenter
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZPresenter_v1
                 Case "EZPoll-It"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZPollIt
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZPollIt_v1
                 Case "EZEval"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZEval
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZEval_v1
                 Case "Get Feedback"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.GetFeedback
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.GetFeedback_v2
                 Case "EZ Vote Essential"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVoteEssential
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVoteEssential_v1
                 Case "EZ Vote Pro"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVotePro
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVotePro_v1
                 Case "EZCategories"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZCategories
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZCategories_v1
                 Case "EZTrivia"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZTrivia
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZTrivia_v1
                 Case "EZScholar"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZScholar
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZScholar_v1
                 Case "TownVote"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.TownVote
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.TownVote_v1
                 Case "TestApp"
-                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVotePro
+                    MyAppID = AppCenterServiceProxy.AppIdentifier.AppIDEnumeration.EZVotePro_v1
             End Select
         Catch ex As Exception
             HandleException("HardwareResponseCollectionManager.GetLicensingAppID()", ex)
@@ -207,6 +207,9 @@ Public Class ARServiceForFileSystem
         Categories
         Trivia
         Scholars
+        Category = Categories
+        GameTypeTrivia = Trivia
+        Game = Scholars
     End Enum
 
     Public Sub PutTemplateSession(TargetSession As ARModels.Session)

@@ -32,13 +32,13 @@ Namespace AppCenterServiceReference
         ''' default.
         ''' </summary>
         <System.Runtime.Serialization.OptionalFieldAttribute()>  _
-        Private AppIDField As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration
+        Private AppIDField As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration
         
         ''' <summary>
         ''' When never set, this is 0 and is sent as AppInstall.
         ''' </summary>
         <System.Runtime.Serialization.OptionalFieldAttribute()>  _
-        Private EventActionField As AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventActionEnumeration
+        Private EventActionField As Global.AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventActionEnumeration
         
         <System.Runtime.Serialization.OptionalFieldAttribute()>  _
         Private EventPayloadField As String
@@ -47,7 +47,7 @@ Namespace AppCenterServiceReference
         ''' When never set, this is 0 and is sent as App.
         ''' </summary>
         <System.Runtime.Serialization.OptionalFieldAttribute()>  _
-        Private EventTypeField As AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventTypeEnumeration
+        Private EventTypeField As Global.AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventTypeEnumeration
         
         <System.Runtime.Serialization.OptionalFieldAttribute()>  _
         Private LicenseKeyField As String
@@ -78,7 +78,7 @@ Namespace AppCenterServiceReference
         End Property
         
         <System.Runtime.Serialization.DataMemberAttribute()>  _
-        Public Property AppID() As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration
+        Public Property AppID() As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration
             Get
                 Return Me.AppIDField
             End Get
@@ -94,7 +94,7 @@ Namespace AppCenterServiceReference
         End Property
         
         <System.Runtime.Serialization.DataMemberAttribute()>  _
-        Public Property EventAction() As AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventActionEnumeration
+        Public Property EventAction() As Global.AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventActionEnumeration
             Get
                 Return Me.EventActionField
             End Get
@@ -123,7 +123,7 @@ Namespace AppCenterServiceReference
         End Property
         
         <System.Runtime.Serialization.DataMemberAttribute()>  _
-        Public Property EventType() As AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventTypeEnumeration
+        Public Property EventType() As Global.AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry.EventTypeEnumeration
             Get
                 Return Me.EventTypeField
             End Get
@@ -280,16 +280,16 @@ Public Interface IAppCenterService
     Function RemoveBase(ByVal TargetLicenseKey As String, ByVal BaseSerialNumber As String) As Boolean
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/AddApp", ReplyAction:="http://tempuri.org/IAppCenterService/AddAppResponse")>  _
-    Function AddApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean
+    Function AddApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/RemoveApp", ReplyAction:="http://tempuri.org/IAppCenterService/RemoveAppResponse")>  _
-    Function RemoveApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean
+    Function RemoveApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/ArchiveLicenses", ReplyAction:="http://tempuri.org/IAppCenterService/ArchiveLicensesResponse")>  _
     Function ArchiveLicenses() As String
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/AuthenticateLogin", ReplyAction:="http://tempuri.org/IAppCenterService/AuthenticateLoginResponse")>  _
-    Function AuthenticateLogin(ByVal TargetEmailAddress As String) As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration
+    Function AuthenticateLogin(ByVal TargetEmailAddress As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/CreateLogin", ReplyAction:="http://tempuri.org/IAppCenterService/CreateLoginResponse")>  _
     Function CreateLogin(ByVal TargetLogin As Login) As Login
@@ -298,10 +298,10 @@ Public Interface IAppCenterService
     Function SendConfirmationEmail(ByVal TargetLoginKey As String) As Boolean
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/ConfirmLogin", ReplyAction:="http://tempuri.org/IAppCenterService/ConfirmLoginResponse")>  _
-    Function ConfirmLogin(ByVal TargetConfirmationToken As String) As AppCenterServiceProxy.AppCenterServiceReference.Login
+    Function ConfirmLogin(ByVal TargetConfirmationToken As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/SetState", ReplyAction:="http://tempuri.org/IAppCenterService/SetStateResponse")>  _
-    Function SetState(ByVal TargetLoginKey As String, ByVal TargetState As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration) As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration
+    Function SetState(ByVal TargetLoginKey As String, ByVal TargetState As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration
     
     <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAppCenterService/GetLoginKeys", ReplyAction:="http://tempuri.org/IAppCenterService/GetLoginKeysResponse")>  _
     Function GetLoginKeys() As System.ComponentModel.BindingList(Of String)
@@ -376,11 +376,11 @@ Public Class AppCenterServiceClient
         Return MyBase.Channel.GetLicenseKeysActiveAsOfDate(TargetDate)
     End Function
     
-    Public Function GetLicense(ByVal TargetLicenseKey As String) As AppCenterServiceProxy.AppCenterServiceReference.License Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLicense
+    Public Function GetLicense(ByVal TargetLicenseKey As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.License Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLicense
         Return MyBase.Channel.GetLicense(TargetLicenseKey)
     End Function
     
-    Public Function CreateLicense(ByVal TargetBaseSerialNumber As String) As AppCenterServiceProxy.AppCenterServiceReference.License Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateLicense
+    Public Function CreateLicense(ByVal TargetBaseSerialNumber As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.License Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateLicense
         Return MyBase.Channel.CreateLicense(TargetBaseSerialNumber)
     End Function
     
@@ -412,11 +412,11 @@ Public Class AppCenterServiceClient
         Return MyBase.Channel.RemoveBase(TargetLicenseKey, BaseSerialNumber)
     End Function
     
-    Public Function AddApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.AddApp
+    Public Function AddApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.AddApp
         Return MyBase.Channel.AddApp(TargetLicenseKey, TargetAppID)
     End Function
     
-    Public Function RemoveApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.RemoveApp
+    Public Function RemoveApp(ByVal TargetLicenseKey As String, ByVal TargetAppID As Global.AppCenterServiceProxy.AppCenterServiceReference.AppIdentifier.AppIDEnumeration) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.RemoveApp
         Return MyBase.Channel.RemoveApp(TargetLicenseKey, TargetAppID)
     End Function
     
@@ -424,11 +424,11 @@ Public Class AppCenterServiceClient
         Return MyBase.Channel.ArchiveLicenses
     End Function
     
-    Public Function AuthenticateLogin(ByVal TargetEmailAddress As String) As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.AuthenticateLogin
+    Public Function AuthenticateLogin(ByVal TargetEmailAddress As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.AuthenticateLogin
         Return MyBase.Channel.AuthenticateLogin(TargetEmailAddress)
     End Function
     
-    Public Function CreateLogin(ByVal TargetLogin As AppCenterServiceProxy.AppCenterServiceReference.Login) As AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateLogin
+    Public Function CreateLogin(ByVal TargetLogin As Global.AppCenterServiceProxy.AppCenterServiceReference.Login) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateLogin
         Return MyBase.Channel.CreateLogin(TargetLogin)
     End Function
     
@@ -436,11 +436,11 @@ Public Class AppCenterServiceClient
         Return MyBase.Channel.SendConfirmationEmail(TargetLoginKey)
     End Function
     
-    Public Function ConfirmLogin(ByVal TargetConfirmationToken As String) As AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.ConfirmLogin
+    Public Function ConfirmLogin(ByVal TargetConfirmationToken As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.ConfirmLogin
         Return MyBase.Channel.ConfirmLogin(TargetConfirmationToken)
     End Function
     
-    Public Function SetState(ByVal TargetLoginKey As String, ByVal TargetState As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration) As AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.SetState
+    Public Function SetState(ByVal TargetLoginKey As String, ByVal TargetState As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login.LoginStateEnumeration Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.SetState
         Return MyBase.Channel.SetState(TargetLoginKey, TargetState)
     End Function
     
@@ -448,15 +448,15 @@ Public Class AppCenterServiceClient
         Return MyBase.Channel.GetLoginKeys
     End Function
     
-    Public Function GetLoginForGivenEmailAddress(ByVal TargetEmailAddress As String) As AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLoginForGivenEmailAddress
+    Public Function GetLoginForGivenEmailAddress(ByVal TargetEmailAddress As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLoginForGivenEmailAddress
         Return MyBase.Channel.GetLoginForGivenEmailAddress(TargetEmailAddress)
     End Function
     
-    Public Function GetLoginForGivenKey(ByVal TargetLoginKey As String) As AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLoginForGivenKey
+    Public Function GetLoginForGivenKey(ByVal TargetLoginKey As String) As Global.AppCenterServiceProxy.AppCenterServiceReference.Login Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.GetLoginForGivenKey
         Return MyBase.Channel.GetLoginForGivenKey(TargetLoginKey)
     End Function
     
-    Public Function CreateEventLogEntry(ByVal TargetEventLogEntry As AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateEventLogEntry
+    Public Function CreateEventLogEntry(ByVal TargetEventLogEntry As Global.AppCenterServiceProxy.AppCenterServiceReference.EventLogEntry) As Boolean Implements Global.AppCenterServiceProxy.AppCenterServiceReference.IAppCenterService.CreateEventLogEntry
         Return MyBase.Channel.CreateEventLogEntry(TargetEventLogEntry)
     End Function
 End Class

@@ -714,12 +714,12 @@ Public Class PollCloudServiceProxy
                 ' This comparison copy, including series definitions and points, is repeated in
                 ' ToWCFQuestionComparisonReport. Both reports use the same contract Comparison
                 ' type.
-                For Each TargetClientComparison As Comparison In .Comparisons
+                For Each TargetClientComparison As OutcomesModels.Comparison In .Comparisons
                     Dim TargetWCFComparison As New DorravoProServiceReference.Comparison
                     TargetWCFComparison.Label = TargetClientComparison.Label
                     TargetWCFComparison.Tag = TargetClientComparison.Tag
 
-                    For Each TargetClientSeriesDefinition As SeriesDefinition In TargetClientComparison.SeriesDefinitions
+                    For Each TargetClientSeriesDefinition As OutcomesModels.SeriesDefinition In TargetClientComparison.SeriesDefinitions
                         Dim TargetWCFSeriesDefinition As New DorravoProServiceReference.SeriesDefinition
                         TargetWCFSeriesDefinition.SeriesOrdinal = TargetClientSeriesDefinition.SeriesOrdinal
                         TargetWCFSeriesDefinition.SeriesLabel = TargetClientSeriesDefinition.SeriesLabel
@@ -730,10 +730,10 @@ Public Class PollCloudServiceProxy
                     Next
 
                     ' Each comparison point carries its own series points, copied in source order.
-                    For Each TargetClientComparisonPoint As ComparisonPoint In TargetClientComparison.ComparisonPoints
+                    For Each TargetClientComparisonPoint As OutcomesModels.ComparisonPoint In TargetClientComparison.ComparisonPoints
                         Dim TargetWCFComparisonPoint As New DorravoProServiceReference.ComparisonPoint
                         TargetWCFComparisonPoint.ComparisonPointLabel = TargetClientComparisonPoint.ComparisonPointLabel
-                        For Each TargetClientSeriesPoint As SeriesPoint In TargetClientComparisonPoint.SeriesPoints
+                        For Each TargetClientSeriesPoint As OutcomesModels.SeriesPoint In TargetClientComparisonPoint.SeriesPoints
                             Dim TargetWCFSeriesPoint As New DorravoProServiceReference.SeriesPoint
                             TargetWCFSeriesPoint.SeriesPointValueAbsolute = TargetClientSeriesPoint.SeriesPointValueAbsolute
                             TargetWCFSeriesPoint.SeriesPointValuePercent = TargetClientSeriesPoint.SeriesPointValuePercent
@@ -797,12 +797,12 @@ Public Class PollCloudServiceProxy
                 ResultWCFSessionComparisonReport.ReportSubtitle = .ReportSubtitle
                 ResultWCFSessionComparisonReport.ReportDescriptor = .ReportDescriptor
                 ResultWCFSessionComparisonReport.ReportNote = .ReportNote
-                For Each TargetClientComparison As Comparison In .Comparisons
+                For Each TargetClientComparison As OutcomesModels.Comparison In .Comparisons
                     Dim TargetWCFComparison As New DorravoProServiceReference.Comparison
                     TargetWCFComparison.Label = TargetClientComparison.Label
                     TargetWCFComparison.Tag = TargetClientComparison.Tag
 
-                    For Each TargetClientSeriesDefinition As SeriesDefinition In TargetClientComparison.SeriesDefinitions
+                    For Each TargetClientSeriesDefinition As OutcomesModels.SeriesDefinition In TargetClientComparison.SeriesDefinitions
                         Dim TargetWCFSeriesDefinition As New DorravoProServiceReference.SeriesDefinition
                         TargetWCFSeriesDefinition.SeriesOrdinal = TargetClientSeriesDefinition.SeriesOrdinal
                         TargetWCFSeriesDefinition.SeriesLabel = TargetClientSeriesDefinition.SeriesLabel
@@ -812,10 +812,10 @@ Public Class PollCloudServiceProxy
                         TargetWCFComparison.SeriesDefinitions.Add(TargetWCFSeriesDefinition)
                     Next
 
-                    For Each TargetClientComparisonPoint As ComparisonPoint In TargetClientComparison.ComparisonPoints
+                    For Each TargetClientComparisonPoint As OutcomesModels.ComparisonPoint In TargetClientComparison.ComparisonPoints
                         Dim TargetWCFComparisonPoint As New DorravoProServiceReference.ComparisonPoint
                         TargetWCFComparisonPoint.ComparisonPointLabel = TargetClientComparisonPoint.ComparisonPointLabel
-                        For Each TargetClientSeriesPoint As SeriesPoint In TargetClientComparisonPoint.SeriesPoints
+                        For Each TargetClientSeriesPoint As OutcomesModels.SeriesPoint In TargetClientComparisonPoint.SeriesPoints
                             Dim TargetWCFSeriesPoint As New DorravoProServiceReference.SeriesPoint
                             TargetWCFSeriesPoint.SeriesPointValueAbsolute = TargetClientSeriesPoint.SeriesPointValueAbsolute
                             TargetWCFSeriesPoint.SeriesPointValuePercent = TargetClientSeriesPoint.SeriesPointValuePercent
