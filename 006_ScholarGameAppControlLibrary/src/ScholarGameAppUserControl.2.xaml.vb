@@ -229,7 +229,7 @@ Partial Public Class ScholarGameAppUserControl
 
         ' Responses are read on every tick, whatever the state, so the response counter keeps
         ' updating until polling is closed.
-        Dim ParticipantResponses As BindingList(Of Response) = MyHardwarePollingManager.GetAllResponsesForOpenPoll(50)
+        Dim ParticipantResponses As BindingList(Of Global.HardwarePollingManager.Response) = MyHardwarePollingManager.GetAllResponsesForOpenPoll(50)
         MyResponseCountViewModel.ParticipantResponseCountValue = ParticipantResponses.Count
         MyResponseCountViewModel.ResponseCountValue = MyResponseCountViewModel.ParticipantResponseCountValue
 

@@ -158,7 +158,7 @@ Public Class ExcelHelper
             '
             newChartPart.ChartSpace = New ChartSpace(New EditingLanguage With {.Val = "en-US"})
 
-            Dim newChart As Chart = newChartPart.ChartSpace.AppendChild(Of Chart)(New Chart)
+            Dim newChart As Charts.Chart = newChartPart.ChartSpace.AppendChild(Of Charts.Chart)(New Charts.Chart)
             Dim newPlotArea As PlotArea = newChart.AppendChild(Of PlotArea)(New PlotArea)
             newPlotArea.AppendChild(Of Layout)(New Layout())
             '
@@ -186,7 +186,7 @@ Public Class ExcelHelper
                         ' apart.
                         categoryLiteral.AppendChild(Of StringPoint)(New StringPoint() With {.Index = 0UI}).Append(New OpenXmlElement() {New NumericValue(TargetChartSettings.Title)})
 
-                        Dim valuesLiteral As NumberLiteral = generatedSeries.AppendChild(Of Values)(New Values()).AppendChild(Of NumberLiteral)(New NumberLiteral())
+                        Dim valuesLiteral As NumberLiteral = generatedSeries.AppendChild(Of Charts.Values)(New Charts.Values()).AppendChild(Of NumberLiteral)(New NumberLiteral())
                         valuesLiteral.Append(New OpenXmlElement() {New FormatCode("General")})
                         valuesLiteral.Append(New OpenXmlElement() {New PointCount() With {.Val = 1UI}})
                         ' The answer count is written as text for the single point at index 0.
@@ -343,7 +343,7 @@ Public Class ExcelHelper
                 ' The size of the image is
                 ' Image Width * 914400 / horizontal resolution
                 ' where 914400 is the number of EMUs per inch.
-                imageExtents.Cx = bmp.Width * CType(Math.Round(914400 / bmp.HorizontalResolution), Long)
+                imageExtents.Cx = bmp.Width * CType(System.Math.Round(914400 / bmp.HorizontalResolution), Long)
 
             Else
                 ' Cx is user specified
@@ -355,7 +355,7 @@ Public Class ExcelHelper
                 '
                 ' Image Height * 914400 / vertical resolution
                 ' where 914400 is the number of EMUs per inch.
-                imageExtents.Cy = bmp.Height * CType(Math.Round(914400 / bmp.VerticalResolution), Long)
+                imageExtents.Cy = bmp.Height * CType(System.Math.Round(914400 / bmp.VerticalResolution), Long)
 
             Else
                 ' Cy is user specified

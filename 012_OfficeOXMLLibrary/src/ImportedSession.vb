@@ -26,6 +26,9 @@ Public Class ImportedSession
         QA_Evaluation
         Monitor_Timeline
         Monitor_Grid
+        AttendeeResponseSession
+        QuestionsAndAnswers
+        Category
     End Enum
     Public Enum BackgroundTypeEnumeration
         DefaultBackground
@@ -486,7 +489,7 @@ Public Class ImportedSession
             SessionSlideImageCount = CreateImageFilesFromSlides(PowerPointFileFullPathName, OutputSlideJPGsFolderName, True)
             Select Case ImportedSessionType
 
-                Case ImportedSessionTypeEnumeration.QA_Trivia '"QA/Trivia"
+                Case ImportedSessionTypeEnumeration.QA_Trivia, ImportedSessionTypeEnumeration.AttendeeResponseSession, ImportedSessionTypeEnumeration.QuestionsAndAnswers, ImportedSessionTypeEnumeration.Category '"QA/Trivia"
                     Await LoadImportedQuestionGenericGroup(PowerPointFileFullPathName, OutputSlideJPGsFolderName)
 
             End Select

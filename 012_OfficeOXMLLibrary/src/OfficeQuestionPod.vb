@@ -248,7 +248,7 @@ Public Class OfficeQuestionPod
 
                         'Get the text from the slide
                         If slidePart.Slide IsNot Nothing Then
-                            For Each Text In slidePart.Slide.Descendants(Of D.Text)()
+                            For Each Text As D.Text In slidePart.Slide.Descendants(Of D.Text)()
                                 ' This checks each text run, not each paragraph. A run that starts
                                 ' with "*" in the middle of a paragraph also loses its star, which
                                 ' the import would keep. A star in a paragraph's second run is

@@ -57,7 +57,7 @@ Public Class PowerPointDocument
             PowerPointSectionList.PowerPointSections.Clear()
 
 
-            Dim AppFullPath As String = System.IO.Path.GetDirectoryName(System.Diagnostics.Process.GetCurrentProcess.MainModule.FileName)
+            Dim AppFullPath As String = AppDomain.CurrentDomain.BaseDirectory
             My.Computer.FileSystem.CopyFile(System.IO.Path.Combine(AppFullPath, "Resources/DefaultSlideBackground.jpg"), _ImportFolderName & "\DefaultSlideBackground.jpg", True)
 
             ' All parsing and prefix stripping happen on this copy, so the caller's file is never

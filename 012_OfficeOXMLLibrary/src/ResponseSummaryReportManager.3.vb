@@ -1,6 +1,5 @@
 Imports DocumentFormat.OpenXml
 Imports DocumentFormat.OpenXml.Packaging
-Imports DocumentFormat.OpenXml.Wordprocessing
 Imports DocumentFormat.OpenXml.Drawing
 Imports System.Drawing
 Partial Public Class ResponseSummaryReportManager

@@ -35,6 +35,15 @@ Partial Public Class ResponseSummaryReportManager
 #End Region
 
 #Region "Constructor"
+    ''' <summary>
+    ''' Starts with empty summaries and body, and the blank workbook that each chart embeds.
+    ''' </summary>
+    Public Sub New()
+        _ReportQuestionResponseSummaries = New BindingList(Of QuestionResponseSummary)
+        _ReportTextMessageSummary = New TextMessageSummary
+        _MainDocumentPartBody = New Wordprocessing.Body
+        EmbeddedPackagePartChartData = CreateChartWorkbookData()
+    End Sub
 #End Region
 
 #Region "Properties"

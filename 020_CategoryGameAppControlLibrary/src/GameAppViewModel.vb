@@ -118,7 +118,7 @@ Public Class GameAppViewModel
     ''' The initializer bypasses the setter, so the grid defaults of 4 columns and 5 rows below must
     ''' match _4x4.
     ''' </summary>
-    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = GameBoardStyle.GameBoardStyleEnumeration._4x4
+    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
     Public Property GameBoardStyle() As GameBoardStyle.GameBoardStyleEnumeration
         Get
             Return _GameBoardStyle
@@ -131,13 +131,13 @@ Public Class GameAppViewModel
             ' 4/5, 5/6), matching the slide counts in OrderSlidesToGameView. A value outside these
             ' cases leaves both counts as they were.
             Select Case _GameBoardStyle
-                Case GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     GridColumnCount = 3
                     GridRowCount = 4
-                Case GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     GridColumnCount = 4
                     GridRowCount = 5
-                Case GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     GridColumnCount = 5
                     GridRowCount = 6
             End Select
@@ -487,7 +487,7 @@ Public Class GameAppViewModel
         Try
 
             Select Case GameBoardStyle
-                Case GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     TotalColumnCount = 3
                     ' TargetSlideID is an Object, so these range tests and subtractions are
                     ' late-bound on its runtime value.
@@ -503,7 +503,7 @@ Public Class GameAppViewModel
                             ColumnLocationIndex = TargetSlideID - 8
 
                     End Select
-                Case GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     TotalColumnCount = 4
                     Select Case TargetSlideID
                         Case 0 To 4
@@ -519,7 +519,7 @@ Public Class GameAppViewModel
                             RowLocationIndex = 3
                             ColumnLocationIndex = TargetSlideID - 15
                     End Select
-                Case GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     TotalColumnCount = 5
                     Select Case TargetSlideID
                         Case 0 To 5
@@ -568,8 +568,8 @@ Public Class GameAppViewModel
         ' The list is cleared first so a repeated call does not duplicate entries. Entries are
         ' added in the order 3x3, 4x4, 5x5.
         GameBoardStyleList.Clear()
-        GameBoardStyleList.Add(New GameBoardStyle(GameBoardStyle.GameBoardStyleEnumeration._3x3))
-        GameBoardStyleList.Add(New GameBoardStyle(GameBoardStyle.GameBoardStyleEnumeration._4x4))
-        GameBoardStyleList.Add(New GameBoardStyle(GameBoardStyle.GameBoardStyleEnumeration._5x5))
+        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3))
+        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4))
+        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5))
     End Sub
 End Class

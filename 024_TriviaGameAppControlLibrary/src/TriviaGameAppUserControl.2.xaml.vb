@@ -135,7 +135,7 @@ Partial Public Class TriviaGameAppUserControl
     End Sub
     Private Sub UpdateCurrentState()
 
-        Dim AllActiveResponses As BindingList(Of Response)
+        Dim AllActiveResponses As BindingList(Of Global.HardwarePollingManager.Response)
 
         'First the current state gets updated. 
 

@@ -4,8 +4,6 @@ Imports System.Windows.Controls
 Partial Public Class TriviaGameAppUserControl
     Inherits UserControl
 
-    Private _contentLoaded As Boolean
-
     ''' <summary>
     ''' Async Sub lets the caller go on at the first Await, and the caller cannot await it. Errors
     ''' thrown after the Await still reach this method's Catch, because the code runs inside the

@@ -1691,7 +1691,7 @@ Partial Public Class CategoryGameAppUserControl
             Dim SlideIndex As Integer
 
             ClickedButton = sender
-            ' Tag is bound to the tile's SlideOrdinal, which is 1-based. Subtracting 1 gives the
+            ' Tag is bound to the SlideOrdinal of the tile's slide, which is 1-based. Subtracting 1 gives the
             ' Slides index that OpenPolling expects.
             SlideIndex = ClickedButton.Tag - 1
 

@@ -24,12 +24,13 @@ Public Class GameBoardStyle
     End Property
 
     ''' <summary>
-    ''' Implicit values 0, 1 and 2, which _ID stores as Integer.
+    ''' Implicit values 0, 1, 2 and 3, which _ID stores as Integer.
     ''' </summary>
     Enum GameBoardStyleEnumeration
         _3x3
         _4x4
         _5x5
+        Linear
     End Enum
 
     Private _Name As String

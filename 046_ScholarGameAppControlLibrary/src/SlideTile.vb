@@ -39,6 +39,20 @@ Public Class SlideTile
     End Property
     Private _PollingSlide As Slide
 
+    ''' <summary>
+    ''' The one slide of a tile on a board whose tiles each poll a single slide (Category, Trivia).
+    ''' </summary>
+    Public Property Slide() As Slide
+        Get
+            Return _Slide
+        End Get
+        Set(value As Slide)
+            _Slide = value
+            OnPropertyChanged("Slide")
+        End Set
+    End Property
+    Private _Slide As Slide
+
 
     ''' <summary>
     ''' Set IsPolled after IsPollable. Setting this to True does not look at IsPolled, so a later
