@@ -109,6 +109,10 @@ Public Class GridParticipant
     Public Property LN As String
     Public Property BatteryLevel As Decimal
     Public Property SignalStrength As Integer
+    ''' <summary>
+    ''' Screen state only: not saved with the participant list.
+    ''' </summary>
+    <System.Runtime.Serialization.IgnoreDataMember()>
     Public Property ResponseStateColor As System.Windows.Media.SolidColorBrush
 
     Private _FirstName As String

@@ -14,6 +14,11 @@ Public Class Question
     Public Property ResultStatus As String = String.Empty
     Public Property Notes As String = String.Empty
     Public Property GridType As String = String.Empty
+    Public Property IsAnswerGrid As Boolean
+    ''' <summary>
+    ''' Whether votes for the third answer ("present") count toward the total.
+    ''' </summary>
+    Public Property Count3rdAnswerVote As Boolean
 
     ''' <summary>
     ''' The ordinals of the answers marked correct, for example {2, 4}.

@@ -15,6 +15,10 @@ Public Class Response
     Public Property SelectedAnswerOrdinal As Integer
     Public Property RecordedDateTime As Date = Now
     Public Property VideoTime As Double
+    ''' <summary>
+    ''' The answers the keypad gave before on a multi-vote slide.
+    ''' </summary>
+    Public Property ResponseHistory As New List(Of Integer)
 
     ''' <summary>
     ''' The responses of a game session (ARModels) as poll responses.

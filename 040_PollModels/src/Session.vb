@@ -140,7 +140,7 @@ Public Class Session
     Public Property SessionType As SessionTypeEnumeration = SessionTypeEnumeration.Unknown
     Public Property State As SessionState = SessionState.Active
     Public Property IsTemplateSession As Boolean
-    Public Property LastModifiedDate As String = String.Empty
+    Public Property LastModifiedDate As Date = Now
     Public Property CreatedDate As Date = Now
     Public Property DatePollStarted As Date
     Public Property TemplateSessionKey As String = String.Empty
@@ -189,7 +189,6 @@ Public Class Session
     Public Sub New(ByVal GenerateKey As Boolean)
         Try
             If GenerateKey Then Me.SessionKey = Common.GenerateNewKey()
-            Me.LastModifiedDate = Now.ToString()
         Catch ex As Exception
             Common.HandleException("New(" & GenerateKey & ")", ex)
         End Try
@@ -240,6 +239,10 @@ Public Class Session
                 .SessionType = Me.SessionType
                 .SessionName = Me.SessionName
                 .LastModifiedDate = Me.LastModifiedDate
+                .DatePollStarted = Me.DatePollStarted
+                .IsSynced = Me.IsSynced
+                .IsProcessed = Me.IsProcessed
+                .Tags = New List(Of Tag)(Me.Tags)
                 .IsTemplateSession = Me.IsTemplateSession
                 .IsRemoteControlEnabled = Me.IsRemoteControlEnabled
                 .ResponseInputType = Me.ResponseInputType

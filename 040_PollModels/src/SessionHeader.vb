@@ -19,7 +19,12 @@ Public Class SessionHeader
     Public Property SessionKey As String = String.Empty
     Public Property SessionType As Session.SessionTypeEnumeration = Session.SessionTypeEnumeration.Unknown
     Public Property SessionName As String = String.Empty
-    Public Property LastModifiedDate As String = String.Empty
+    Public Property LastModifiedDate As Date
+    Public Property DatePollStarted As Date
+    Public Property IsSynced As Boolean
+    Public Property IsPartiallySynced As Boolean
+    Public Property IsProcessed As Boolean
+    Public Property Tags As New List(Of Tag)
     Public Property IsTemplateSession As Boolean
     Public Property IsRemoteControlEnabled As Boolean
     Public Property ResponseInputType As Session.ResponseInputTypeEnumeration
@@ -41,6 +46,13 @@ Public Class SessionHeader
     Public Property AudienceView As New AudienceView
     Public Property PresenterView As New PresenterView
     Public Property ParticipantView As New ParticipantView
+
+    ''' <summary>
+    ''' The session name without leading or trailing blanks, for lists.
+    ''' </summary>
+    Public Function GetTrimmedSessionName() As String
+        Return If(SessionName, String.Empty).Trim()
+    End Function
 
     Private _ActivePollSlideOrdinal As Integer
     Public Property ActivePollSlideOrdinal As Integer

@@ -115,6 +115,14 @@ Public Class Slide
     Public Property IsAnonymous As Boolean
     Public Property IsVisible As Boolean = True
     Public Property EditorName As String = String.Empty
+    Public Property Notes As String = String.Empty
+    Public Property MotionPersonName As String = String.Empty
+    Public Property SecondPersonName As String = String.Empty
+    ''' <summary>
+    ''' A slide whose result was decided before the session (not voted on here), and that result.
+    ''' </summary>
+    Public Property PreVotedSlide As Boolean
+    Public Property PreVotedResult As String = String.Empty
     Public Property Initials As String = String.Empty
     ''' <summary>
     ''' Set when the topic's text was changed and saved again after its poll.
