@@ -204,9 +204,9 @@ Partial Public Class SessionsDataStore
                         RetVal.LastModifiedDate = StrVal
                     Case "MetadataKeyValuePairs"
                         RetVal.MetadataKeyValuePairs = StrVal
-                    ' There is no Case Else for the type. An unrecognised value keeps the
-                    ' SessionHeader's starting type, whereas PollingState and SlideShowState fall
-                    ' back to Unknown.
+                    ' An enum's ToString may give any of the names that share its value, so other
+                    ' names are parsed. An unrecognised value keeps the SessionHeader's starting
+                    ' type, whereas PollingState and SlideShowState fall back to Unknown.
                     Case "SessionType"
                         'lock type appropriately 
                         Select Case StrVal
@@ -218,6 +218,8 @@ Partial Public Class SessionsDataStore
                                 RetVal.SessionType = Session.SessionTypeEnumeration.TemplateSession
                             Case "Polling"
                                 RetVal.SessionType = Session.SessionTypeEnumeration.PollingSession
+                            Case Else
+                                If [Enum].IsDefined(GetType(Session.SessionTypeEnumeration), StrVal) Then RetVal.SessionType = [Enum].Parse(GetType(Session.SessionTypeEnumeration), StrVal)
                         End Select
                     Case "IsTemplateSession"
                         'lock type appropriately 
@@ -243,7 +245,7 @@ Partial Public Class SessionsDataStore
                             Case "Closed"
                                 RetVal.PollingState = Session.PollingStateEnumeration.Closed
                             Case Else
-                                RetVal.PollingState = Session.PollingStateEnumeration.Unknown
+                                RetVal.PollingState = If([Enum].IsDefined(GetType(Session.PollingStateEnumeration), StrVal), [Enum].Parse(GetType(Session.PollingStateEnumeration), StrVal), Session.PollingStateEnumeration.Unknown)
                         End Select
                     Case "SlideShowState"
                         Select Case StrVal
@@ -254,7 +256,7 @@ Partial Public Class SessionsDataStore
                             Case "ResultsClosed"
                                 RetVal.SlideShowState = Session.SlideShowStateEnumeration.ResultsClosed
                             Case Else
-                                RetVal.SlideShowState = Session.SlideShowStateEnumeration.Unknown
+                                RetVal.SlideShowState = If([Enum].IsDefined(GetType(Session.SlideShowStateEnumeration), StrVal), [Enum].Parse(GetType(Session.SlideShowStateEnumeration), StrVal), Session.SlideShowStateEnumeration.Unknown)
                         End Select
                     Case "ActivePollSlideAnswerCount"
                         RetVal.ActivePollSlideAnswerCount = StrVal
