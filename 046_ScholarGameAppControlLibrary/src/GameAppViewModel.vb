@@ -60,6 +60,7 @@ Public Class GameAppViewModel
             SlideSettingsViewVisibility = Visibility.Collapsed
             SessionSetupViewVisibility = Visibility.Collapsed
             SessionSetupConfirmationViewVisibility = Visibility.Collapsed
+            QuestionListViewVisibility = Visibility.Collapsed
             PollingViewVisibility = Visibility.Collapsed
             ScoresViewVisibility = Visibility.Collapsed
             TeamSlidePollingViewVisibility = Visibility.Collapsed
