@@ -48,6 +48,17 @@ Public Class SharedLibrariesTests
     End Sub
 
     <Fact>
+    Public Sub ObjectSerializerReadsBackWhatItSavedAndNothingForAMissingFile()
+        Dim folder = NewTempFolder()
+        Dim file = Path.Combine(folder, "settings.xml")
+        Dim serializer As New ObjectSerializer()
+        Assert.True(serializer.SerializeToFile(New List(Of String) From {"PollingHubConnectionURL", "http://127.0.0.1:5080/"}, file))
+
+        Assert.Equal({"PollingHubConnectionURL", "http://127.0.0.1:5080/"}, serializer.DeserializeFromFile(Of List(Of String))(file))
+        Assert.Null(serializer.DeserializeFromFile(Of List(Of String))(Path.Combine(folder, "missing.xml")))
+    End Sub
+
+    <Fact>
     Public Sub PathsLocatorMapsCallerNamesToTheirFolders()
         Dim logs = PathsLocator.GetFolderPath(PathsLocator.LocationNames.Logs)
         Assert.Equal(PathsLocator.GetFolderPath(PathsLocator.LocationNames.CloudVoteLogging), logs)
