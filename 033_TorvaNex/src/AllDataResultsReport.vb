@@ -248,7 +248,7 @@ Public Class AllDataResultsReport
             End If
 
             ' Covers the header row plus one row per keypad. For example, 5 keypads give "8:13".
-            ExcelSheet.Range(iHeaderRow & ":" & iTotldescriptor + iHeaderRow).HorizontalAlignment = Constants.xlCenter
+            ExcelSheet.Range(iHeaderRow & ":" & iTotldescriptor + iHeaderRow).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
             ExcelSheet.Range(iHeaderRow & ":" & iTotldescriptor + iHeaderRow).EntireColumn.AutoFit()
 
             ShowReport()

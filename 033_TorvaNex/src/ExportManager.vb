@@ -1,4 +1,6 @@
-Imports TorvaNex.IExportManager
+Imports ExportTypeEnumeration = TorvaNex.IExportManager.ExportTypeEnumeration
+Imports ExportFileTypeEnumeration = TorvaNex.IExportManager.ExportFileTypeEnumeration
+Imports ExportFileOrientationEnumeration = TorvaNex.IExportManager.ExportFileOrientationEnumeration
 Imports System.IO
 
 Public Class ExportManager
@@ -7,7 +9,7 @@ Public Class ExportManager
     Dim _ExportType As ExportTypeEnumeration = ExportTypeEnumeration.ResultsByQuestion
     Dim _ExportFileOrientation As ExportFileOrientationEnumeration = ExportFileOrientationEnumeration.Vertical
     Dim _ExportFileFormat As ExportFileTypeEnumeration = ExportFileTypeEnumeration.Docx
-    Dim _reportObject As Report.ReportClass
+    Dim _reportObject As ReportClass
 
     Public Sub New()
         ' Builds the default report object, so the Set methods that write to the report can be

@@ -28,6 +28,9 @@ Public Interface IExportManager
         Xlsx
         Csv
         Html
+        PPTX
+        PDF
+        Excel = Xlsx
 
     End Enum
 
@@ -35,6 +38,8 @@ Public Interface IExportManager
 
         Horizontal
         Vertical
+        Portrait = Vertical
+        Landscape = Horizontal
 
     End Enum
 

@@ -50,7 +50,10 @@ Public Class PowerPointApplication
                 Using canvas As Graphics = Graphics.FromImage(image)
                     canvas.Clear(Color.White)
                 End Using
-                image.Save(Path.Combine(folder, "Slide" & slideNumber & extension), format)
+                ' Through a managed stream, so that the folder's path is read as the rest of the program reads it.
+                Using imageFile As FileStream = File.Create(Path.Combine(folder, "Slide" & slideNumber & extension))
+                    image.Save(imageFile, format)
+                End Using
             End Using
         Next
         Return slideCount

@@ -1,0 +1,40 @@
+Imports TorvaNex
+
+Public Class TorvaNexTests
+    <Fact>
+    Public Sub ResultsByQuestionExportsAsCsvInTheReportsFolder()
+        TestFiles.NewTempFolder()
+        Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
+        If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+
+        ' The calls 028 makes for a results-by-question export.
+        Dim exporter As New ExportManager
+        exporter.Initialize(IExportManager.ExportTypeEnumeration.ResultsByQuestion)
+        exporter.SetExportFileType(IExportManager.ExportFileTypeEnumeration.CSV)
+        exporter.SetExportFileOrientation(IExportManager.ExportFileOrientationEnumeration.Portrait)
+        exporter.SetPresentationName("Town Meeting")
+        exporter.SetPollStartedDateTime(New Date(2026, 3, 1, 19, 0, 0))
+        exporter.SetMetaData("")
+        exporter.SetQuestion(1, "Approve the budget?", 0, False, False, "", "", "", "none", False)
+        exporter.SetAnswerText(1, 1, "Yes")
+        exporter.SetAnswerText(1, 2, "No")
+        For answer As Integer = 1 To 2
+            exporter.SetAnswerIsCorrect(1, answer, False)
+            exporter.SetAnswerPoints(1, answer, 0)
+        Next
+        exporter.SetAnswerKeypadSerialNumbers(1, 1, New List(Of String) From {"K1", "K2", "K3"}, Nothing)
+        exporter.SetAnswerKeypadSerialNumbers(1, 2, New List(Of String) From {"K4"}, Nothing)
+        For participant As Integer = 1 To 4
+            exporter.SetParticipant(participant, "K" & participant, 1D)
+        Next
+        exporter.Export()
+
+        Dim csvLines = File.ReadAllLines(Directory.GetFiles(reportsFolder, "*.csv").Single())
+        Assert.Equal("Result By Question", csvLines(0).TrimEnd(","c))
+        Assert.Contains(csvLines, Function(line) line.StartsWith("Presentation Name: Town Meeting"))
+        Assert.Contains(csvLines, Function(line) line.StartsWith("1) Approve the budget?"))
+        Assert.Contains(csvLines, Function(line) line = ",75%,3,1) Yes")
+        Assert.Contains(csvLines, Function(line) line = ",25%,1,2) No")
+        Assert.Contains(csvLines, Function(line) line.StartsWith("Totals,100%,4,"))
+    End Sub
+End Class
