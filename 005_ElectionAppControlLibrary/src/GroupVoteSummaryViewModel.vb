@@ -24,6 +24,11 @@ Public Class GroupVoteSummaryViewModel : Implements INotifyPropertyChanged
         End Set
     End Property
 
+    ''' <summary>
+    ''' True once ShowSummary has filled the summaries; cleared by the control when it hides them.
+    ''' </summary>
+    Public Property HasSummaryData As Boolean
+
     Private _GroupVoteSummaries As ObservableCollection(Of GroupVoteSummary) = New ObservableCollection(Of GroupVoteSummary)
     Public Property GroupVoteSummaries() As ObservableCollection(Of GroupVoteSummary)
         Get
@@ -132,6 +137,7 @@ Public Class GroupVoteSummaryViewModel : Implements INotifyPropertyChanged
         Try
             StatusText = overallStatusText
             PopulateGroupVoteSummaries(participantGroups)
+            HasSummaryData = True
             IsVisible = True
         Catch ex As Exception
         End Try

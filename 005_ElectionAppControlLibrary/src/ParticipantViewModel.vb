@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-Public Enum SessionType
+Public Enum SessionTypeEnum
     Online
     Offline
     Hybrid

@@ -128,8 +128,8 @@ Public Class AddOnlineParticipantPopup
 
     End Sub
     Private Sub ResetControls()
-        For Each data In ParticipantData
-            data.Value = String.Empty
+        For Each dataItem In ParticipantData
+            dataItem.Value = String.Empty
         Next
         Me.WeightedResponseTextBox.Text = "1"
     End Sub

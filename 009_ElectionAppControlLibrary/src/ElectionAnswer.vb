@@ -10,6 +10,15 @@ Imports System.Runtime.CompilerServices
 Public Class ElectionAnswer
     Implements INotifyPropertyChanged, ICloneable
 
+    ''' <summary>
+    ''' Whether the answer has received votes (its raw count is above zero).
+    ''' </summary>
+    Public ReadOnly Property AnswerState As AnswerStateEnumeration
+        Get
+            Return If(_AbsoluteVotes > 0, AnswerStateEnumeration.HadVotes, AnswerStateEnumeration.NoVotes)
+        End Get
+    End Property
+
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
     Private Sub NotifyPropertyChanged(<CallerMemberName()> Optional ByVal PropertyName As String = "")
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(PropertyName))
@@ -162,3 +171,11 @@ Public Class ElectionAnswer
     End Function
 
 End Class
+
+''' <summary>
+''' Whether an answer has received votes (ElectionAnswer.AnswerState).
+''' </summary>
+Public Enum AnswerStateEnumeration
+    NoVotes
+    HadVotes
+End Enum

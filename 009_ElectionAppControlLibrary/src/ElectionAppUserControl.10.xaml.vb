@@ -320,11 +320,11 @@ Partial Public Class ElectionAppUserControl
         Next
 
         Select Case DefaultResultType
-            Case ResultsTypeEnumeration.Number, ResultsTypeEnumeration.Percent
+            Case ResultsTypeEnumeration.Numeric, ResultsTypeEnumeration.Percent
                 Dim responsePerAnswer As List(Of Decimal) = VotingResultsManager.GetResponsePerAnswer(responseList, MyAnswersList.Count)
                 ProcessNumericOrPercentResults(responseList, responsePerAnswer)
 
-            Case ResultsTypeEnumeration.WeightedNumber, ResultsTypeEnumeration.WeightedPercent
+            Case ResultsTypeEnumeration.WeightedAbsolute, ResultsTypeEnumeration.WeightedPercent
                 ' The first weight seen for a serial number is kept, and later duplicates are
                 ' ignored. Participants with a blank serial number are left out of the weight map.
                 Dim weightsByKeypadSerial As New Dictionary(Of String, Decimal)(StringComparer.OrdinalIgnoreCase)

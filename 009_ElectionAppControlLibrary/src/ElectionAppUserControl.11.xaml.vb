@@ -8,7 +8,6 @@ Imports System.Windows.Threading
 Imports CSVLibrary
 Imports ElectionAppControlLibrary.ElectionAppEnums
 
-Imports HardwarePollingManager
 Imports LoggingLibrary
 Imports Microsoft.Win32
 Imports Newtonsoft.Json

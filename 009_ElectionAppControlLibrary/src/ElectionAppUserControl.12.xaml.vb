@@ -4,7 +4,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Threading
 Imports CloudVotePathsLocator
-Imports HardwarePollingManager
 Imports LoggingLibrary
 Imports PollHubProxyForWPF
 Imports PollModels

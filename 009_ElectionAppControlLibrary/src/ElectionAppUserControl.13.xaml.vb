@@ -101,9 +101,9 @@ Partial Public Class ElectionAppUserControl
 
         ' The slide carries its own VotingRule built from the current settings, separate from the
         ' copy on the question.
-        Dim newVotingRule As New VotingRule With {
+        Dim newVotingRule As New PollModels.VotingRule With {
             .IgnoreNonVoters = GetIgnoreNonVoters(),
-            .PassPercentag = GetUserDefinedPassPercentage(),
+            .DefinedPassPercentage = GetUserDefinedPassPercentage(),
             .Rule = GetSelectedVotingRuleType()
         }
 
@@ -519,7 +519,7 @@ Partial Public Class ElectionAppUserControl
                 responseDict.Add(answer.AnswerOrdinal, GetResultCountAsDouble(answer.DisplayVotes))
             Next
         Else
-            If canonicalSummary IsNot Nothing AndAlso (DefaultResultType = ResultsTypeEnumeration.Numeric OrElse DefaultResultType = ResultsTypeEnumeration.Percentage) Then
+            If canonicalSummary IsNot Nothing AndAlso (DefaultResultType = ResultsTypeEnumeration.Numeric OrElse DefaultResultType = ResultsTypeEnumeration.Percent) Then
                 responseDict.Add(1, GetCanonicalResultValueForResponseDict(canonicalSummary.Yes, canonicalSummary))
                 responseDict.Add(2, GetCanonicalResultValueForResponseDict(canonicalSummary.No, canonicalSummary))
                 If Enable3rdAnswerOption Then responseDict.Add(3, GetCanonicalResultValueForResponseDict(canonicalSummary.Abstain, canonicalSummary))
@@ -539,7 +539,7 @@ Partial Public Class ElectionAppUserControl
     ''' it gives 35. A zero base returns 0 rather than dividing.
     ''' </summary>
     Private Function GetCanonicalResultValueForResponseDict(rawVotes As Decimal, summary As CanonicalVoteSummary) As Double
-        If DefaultResultType = ResultsTypeEnumeration.Percentage Then
+        If DefaultResultType = ResultsTypeEnumeration.Percent Then
             Dim basePollingTotal As Decimal = If(GetIgnoreNonVoters(), summary.Total, CDec(TotalNumberOfParticipants))
             If basePollingTotal <= 0D Then Return 0.0
             ' Math.Round on a Decimal rounds midpoints to even, so 12.345 with 2 places becomes

@@ -462,7 +462,7 @@ Partial Public Class ElectionAppUserControl
 
             If Me.DefaultResultType = ResultsTypeEnumeration.Numeric OrElse Me.DefaultResultType = ResultsTypeEnumeration.Percent Then
                 totalParticipantResponseWeightOrNumeric = CType(If(Me.GetIgnoreNonVoters(), GetTotalVotersCount(pollSlideOrdinal), Me.TotalNumberOfParticipants), Decimal)
-            ElseIf Me.DefaultResultType = ResultsTypeEnumeration.Weighted OrElse Me.DefaultResultType = ResultsTypeEnumeration.PercentWeighted Then
+            ElseIf Me.DefaultResultType = ResultsTypeEnumeration.WeightedAbsolute OrElse Me.DefaultResultType = ResultsTypeEnumeration.WeightedPercent Then
                 totalParticipantResponseWeightOrNumeric = If(Me.GetIgnoreNonVoters(), GetTotalVotersWeight(pollSlideOrdinal, participantWeightMapping), Me._TotalParticipantResponseWeight)
 
 

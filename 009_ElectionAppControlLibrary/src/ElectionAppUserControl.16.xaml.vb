@@ -151,12 +151,12 @@ Partial Public Class ElectionAppUserControl
     Private Sub ProcessPollByVotingRule()
         Try
             Select Case DefaultResultType
-                ' Every result type ordered below Advanced is scored on plain counts. Advanced and
-                ' AdvancedDecimal are scored on weights. Any value above those falls through and
+                ' Every result type ordered below WeightedPercent is scored on plain counts. WeightedPercent and
+                ' WeightedAbsolute are scored on weights. Any value above those falls through and
                 ' leaves IsPollPassed untouched.
-                Case Is < ResultsTypeEnumeration.Advanced
+                Case Is < ResultsTypeEnumeration.WeightedPercent
                     ProcessSimplePollByVotingRule()
-                Case ResultsTypeEnumeration.Advanced, ResultsTypeEnumeration.AdvancedDecimal
+                Case ResultsTypeEnumeration.WeightedPercent, ResultsTypeEnumeration.WeightedAbsolute
                     ProcessWeightedPollByVotingRule()
             End Select
         Catch ex As Exception

@@ -45,21 +45,21 @@ Partial Public Class ElectionAppUserControl
     Private Sub SaveActivePollVotingRule()
         Dim VotingRule As PollModels.VotingRule = New PollModels.VotingRule()
         VotingRule.IgnoreNonVoters = GetIgnoreNonVoters()
-        VotingRule.PassPercentag = GetUserDefinedPassPercentage()
+        VotingRule.DefinedPassPercentage = GetUserDefinedPassPercentage()
         VotingRule.IsCustomSubRulePercent = Me.CurrentTopicVotingRule.IsCustomSubRulePercent
         VotingRule.Rule = GetSelectedVotingRuleType()
         ' Same as SavePollVotingRule except the rule is stored against ordinal 0 instead of the
         ' active slide ordinal.
-        _MyLocalPollService.SetActivePollVotingRule(MyLocalCredential, _MyPollingSession.SessionKey, VotingRule, _PollSlideOrdinal:=0)
+        _MyLocalPollService.SetActivePollVotingRule(MyLocalCredential, _MyPollingSession.SessionKey, VotingRule, ordinal:=0)
     End Sub
 
     Private Sub SavePollVotingRule()
         Dim VotingRule As PollModels.VotingRule = New PollModels.VotingRule()
         VotingRule.IgnoreNonVoters = GetIgnoreNonVoters()
-        VotingRule.PassPercentag = GetUserDefinedPassPercentage()
+        VotingRule.DefinedPassPercentage = GetUserDefinedPassPercentage()
         VotingRule.IsCustomSubRulePercent = Me.CurrentTopicVotingRule.IsCustomSubRulePercent
         VotingRule.Rule = GetSelectedVotingRuleType()
-        _MyLocalPollService.SetActivePollVotingRule(MyLocalCredential, _MyPollingSession.SessionKey, VotingRule, _PollSlideOrdinal:=_ActivePollSlideOrdinal)
+        _MyLocalPollService.SetActivePollVotingRule(MyLocalCredential, _MyPollingSession.SessionKey, VotingRule, ordinal:=_ActivePollSlideOrdinal)
     End Sub
 
     Public Function CreateAdhocPollQuestion()
@@ -84,7 +84,7 @@ Partial Public Class ElectionAppUserControl
                     MyMultiVoteDataManager.CommitResponses(_ActivePollSlideOrdinal)
                     pollResponses = MyMultiVoteDataManager.GetResponses(SlideOrdinal:=_ActivePollSlideOrdinal).ToList()
                 End SyncLock
-                _MyLocalPollService.RecordResponsesForMultiSlidePoll(MyLocalCredential, _MyPollingSession.SessionKey, _SubSessionKey:=0, pollResponses, Session.SessionState.Opened)
+                _MyLocalPollService.RecordResponsesForMultiSlidePoll(MyLocalCredential, _MyPollingSession.SessionKey, _ActivePollSlideOrdinal, pollResponses, Session.SessionState.Opened)
                 ' True marks a multi-slide commit; the single-vote branch passes False.
                 _MyLocalPollService.CommitResponses(MyLocalCredential, _MyPollingSession.SessionKey, True)
             Else
@@ -95,7 +95,7 @@ Partial Public Class ElectionAppUserControl
                 End SyncLock
                 ' The single-vote path sends the responses wrapped in a BindingList.
                 responses = New BindingList(Of PollModels.Response)(pollResponses)
-                _MyLocalPollService.RecordResponsesForPollOrdinal(MyLocalCredential, _MyPollingSession.SessionKey, _SubSessionKey:=0, responses, Session.SessionState.Opened)
+                _MyLocalPollService.RecordResponsesForPollOrdinal(MyLocalCredential, _MyPollingSession.SessionKey, _ActivePollSlideOrdinal, responses, Session.SessionState.Opened)
                 _MyLocalPollService.CommitResponses(MyLocalCredential, _MyPollingSession.SessionKey, False)
             End If
             Return True
@@ -394,15 +394,15 @@ Partial Public Class ElectionAppUserControl
     Private Sub SaveParticipantsInfo(targerSessionKey As String, Optional participantsSnapshot As List(Of GridParticipant) = Nothing)
         Try
             If _MyLocalPollService Is Nothing Then Return
-            Dim currentParticipants As BindingList(Of Participant) = _MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, targerSessionKey)
-            Dim newParticipants As New List(Of Participant)()
+            Dim currentParticipants As BindingList(Of PollModels.Participant) = _MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, targerSessionKey)
+            Dim newParticipants As New List(Of PollModels.Participant)()
             ' A snapshot taken by the caller is used if given. Otherwise the current grid
             ' participants are copied.
             Dim sourceParticipants As List(Of GridParticipant) = If(participantsSnapshot, MyParticipants.ToList())
 
             For Each participant In sourceParticipants
                 If Not currentParticipants.Equals(participant) OrElse OnlineSession Then
-                    Dim newParticipant As Participant = New Participant()
+                    Dim newParticipant As PollModels.Participant = New PollModels.Participant()
                     ' Keypad serials are left-padded with zeros to 7 characters, e.g. "1234"
                     ' becomes "0001234". Longer serials are left unchanged.
                     newParticipant.ParticipantKey = participant.KeypadSerialNumber.PadLeft(7, "0"c)

@@ -141,7 +141,7 @@ Partial Public Class ElectionAppUserControl
                     Sub()
                         ' Logging runs off the UI thread, and any failure while logging is
                         ' swallowed.
-                        Call LogException(TargetException, TypeName(Me) & ": " & ContextMessage)
+                        _Loger.LogException(TypeName(Me) & ": " & ContextMessage, TargetException)
                     End Sub)
             Catch
             End Try
@@ -151,7 +151,7 @@ Partial Public Class ElectionAppUserControl
     Private Async Sub LogInformation(methodName As String, message As String)
         Await Task.Run(
             Sub()
-                l.Info(message, methodName)
+                _Loger.LogInformation(methodName, message)
             End Sub)
     End Sub
 

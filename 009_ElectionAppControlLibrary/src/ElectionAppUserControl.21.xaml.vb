@@ -133,7 +133,7 @@ Partial Public Class ElectionAppUserControl
             ' Falls back to a freshly computed summary when finalisation returned nothing or had
             ' no canonical summary.
             Dim votesFinal As CanonicalVoteSummary = If(votesReconApply IsNot Nothing AndAlso votesReconApply.CanonicalSummary IsNot Nothing, votesReconApply.CanonicalSummary, GetCanonicalVoteSummary(Nothing))
-            Dim participantProjectionSummary As VoteSummary = GetParticipantProjectionSummary()
+            Dim participantProjectionSummary As CanonicalVoteSummary = GetParticipantProjectionSummary()
             Dim FinalTotalVoteCount As Decimal = votesFinal.Total
             Dim FinalYesVoteCount As Decimal = votesFinal.Yes
             Dim FinalNoVoteCount As Decimal = votesFinal.No

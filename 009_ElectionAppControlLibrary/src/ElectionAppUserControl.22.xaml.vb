@@ -38,7 +38,7 @@ Partial Public Class ElectionAppUserControl
                 ' collection the UI may still change.
                 Dim CapturedParticipants = MyParticipants.ToList
 
-                Await Task.Run(AddressOf CapturedParticipants.SaveParticipantsForReports)
+                Await Task.Run(Sub() SaveParticipantsInfo(_MyPollingSession?.SessionKey, CapturedParticipants))
             Finally
                 ' Releases only when this call took the semaphore; a skipped call must not raise
                 ' its count.

@@ -58,13 +58,9 @@ Partial Public Class ElectionAppUserControl
             Dim demoVotesCount = Me.DemoVotesCount
 
             ' Hardware polling runs on a thread-pool thread so the caller is not blocked.
-            ' DemoMode, the grid type and the demo count are read beforehand, but
-            ' MultipleVotesReset is read inside the lambda on the pool thread.
+            ' The demo count is read beforehand; the polling manager applies its own DemoMode.
             Dim responses As List(Of HardwarePollingManager.Response) = Await Task.Run(Function()
-                                                                                           Return pollingManager.RecordNewResponses(
-                                                                                               isDemoMode,
-                                                                                               Me.MultipleVotesReset,
-                                                                                               isAnswerPoll, demoVotesCount)
+                                                                                           Return pollingManager.GetAllResponsesForOpenPoll(demoVotesCount).ToList()
                                                                                        End Function)
             SyncLock Me._PollingResponses
                 Me._PollingResponses = New BindingList(Of HardwarePollingManager.Response)(responses)
@@ -251,48 +247,8 @@ Partial Public Class ElectionAppUserControl
 #Region "Event Handlers"
 
 
-    Private Sub ScheduleVoteSummaryRefresh(Optional ByVal manualClose As Boolean = False)
-        ' BeginInvoke queues the call on the UI thread without blocking the caller. The re-entry
-        ' then passes CheckAccess and computes the summary.
-        If Not Me.Dispatcher.CheckAccess() Then
-            Me.Dispatcher.BeginInvoke(New Action(Sub() Me.ScheduleVoteSummaryRefresh(manualClose)))
-            Return
-        End If
-
-        Me.CalculateResponseSummary(manualClose)
-    End Sub
 
 #End Region
-
-    Private Sub SortParticipants(ByVal propertyKey As String)
-        Select Case propertyKey
-            Case ElectionAppUserControl.PropertyNames.Email,
-                 ElectionAppUserControl.PropertyNames.FirstName,
-                 ElectionAppUserControl.PropertyNames.LastName,
-                 ElectionAppUserControl.PropertyNames.DisplayName,
-                 ElectionAppUserControl.PropertyNames.FullName,
-                 ElectionAppUserControl.PropertyNames.KeypadSerialNumber
-                ' Known participant fields go through GetParticipantDescriptorSortValue with a
-                ' Char.MaxValue fallback. Any other key is treated as a descriptor name. OrderBy
-                ' is stable, so ties keep their MyParticipants order.
-                Me.SortedParticipants = Me.MyParticipants.OrderBy(Function(p As GridParticipant)
-                                                                      Return Me.GetParticipantDescriptorSortValue(p, propertyKey, Char.MaxValue.ToString())
-                                                                  End Function).ToList
-            Case Else
-                Me.SortedParticipants = Me.MyParticipants.OrderBy(Function(p As GridParticipant)
-                                                                      If p.Descriptors Is Nothing OrElse
-                                                       Not p.Descriptors.ContainsKey(propertyKey) OrElse
-                                                       String.IsNullOrEmpty(p.Descriptors.Item(propertyKey)) Then
-                                                                          ' A participant with no descriptors, no entry for
-                                                                          ' the key, or an empty value gets this shared
-                                                                          ' fallback key instead of failing on the missing
-                                                                          ' entry.
-                                                                          Return Char.MaxValue.ToString()
-                                                                      End If
-                                                                      Return p.Descriptors.Item(propertyKey)
-                                                                  End Function).ToList
-        End Select
-    End Sub
 
     ''' <summary>
     ''' Returns the display participant with the given participant key
@@ -305,44 +261,5 @@ Partial Public Class ElectionAppUserControl
         Return returnVal
     End Function
 
-    ''' <summary>
-    ''' Synchronize the MyParticipants and DisplayParticipants lists
-    ''' </summary>
-    ''' <remarks></remarks>
-    Public Sub SynchronizeParticipantsToDisplay(ByVal participantsToDisplay As List(Of GridParticipant), Optional ByVal beGentle As Boolean = True)
-        'the idea here is that we are passed a list of CURRENTLY logged in participants which we load completely.  If the shortcut "CAP" is enabled or a poll is in progress
-        'simply clear everything and load the list.  Otherwise, we need to synch the logged in participants with the collection of participants we have loaded
-
-
-        'this is to avoid clearing everyone off the list and re-adding them all just to select the same primary keys
-        If Me.MyHardwarePollingManager.SinglePersonVotingMode Then Exit Sub 'only one person can vote at a time so do nothing
-        ' In the gentle path, when a shortcut was taken or a poll is active or prepared, only the
-        ' display collection is rebuilt and participantsToDisplay is not used. Passing beGentle as
-        ' False always forces the full reload.
-        If beGentle AndAlso
-           (Me.ShortCutActionTaken Or
-            Me.CurrentActivePoll IsNot Nothing OrElse
-            Me.CurrentPreparedPoll IsNot Nothing) Then
-
-            Me.InitializeDisplayParticipantCollection(True, True) 'remember that this will only reinitialize the display collection and not the master collection
-
-        Else
-            'else clear the collections and load the logged in participants again
-            Me.DisplayParticipants.RaiseListChangedEvents = False
-            Me.MyParticipants.Clear()
-            Me.DisplayParticipants.Clear()
-            For Each oParticipant As GridParticipant In participantsToDisplay
-                Me.MyParticipants.Add(oParticipant)
-            Next
-            Me.DisplayParticipants.RaiseListChangedEvents = True
-            Me.DisplayParticipants.ResetBindings()
-
-        End If
-
-        ' The flag is cleared on both paths, after the check that reads it. The early exit in
-        ' single-person voting mode leaves it set.
-        Me.ShortCutActionTaken = False 'do this after making decisions above to avoid reseting members participants if we don't have to
-
-    End Sub
 
 End Class

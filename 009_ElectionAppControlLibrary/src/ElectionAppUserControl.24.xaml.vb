@@ -24,7 +24,7 @@ Partial Public Class ElectionAppUserControl
     Public Delegate Sub OnGridSettingUpdatedEventHandler(gridType As ElectionAppEnums.VotingGridTypeEnum, settings As QuestionGridSettings)
     Public Delegate Sub ShowToastMessageEventHandler(message As String, header As String, toastVisibilityTime As Double)
     Public Delegate Sub AddAdhocPollQuestionEventHandler(question As ElectionQuestion)
-    Private Delegate Sub GridSettingUpdatedEventHandler()
+    Public Delegate Sub GridSettingUpdatedEventHandler()
     Public Delegate Sub RecordResponsesLocallyEventHandler(responses As List(Of Response))
     Public Delegate Sub ApplyParticipantGridForProjectorEventHandler()
     Public Delegate Sub ApplyNoGridForProjectorEventHandler()
@@ -119,6 +119,7 @@ Partial Public Class ElectionAppUserControl
         TwoByThreeMajority = 1
         Custom = 2
         SessionRule = 3
+        None = -1
     End Enum
 
 #End Region
@@ -263,6 +264,7 @@ Public Class ElectionAppEnums
         ParticipantGroupsGrid
         NoGrid
         ParticipantAnswersGrid
+        PreVote
     End Enum
 
     Public Enum VotingStatus

@@ -41,23 +41,6 @@ Partial Public Class ElectionAppUserControl
     Public OldIndex As Integer
     Public CurrentIndex As Integer
 
-    Public Property IsAnonymous As Boolean
-        Get
-            Return _IsAnonymous
-        End Get
-        Set(value As Boolean)
-            _IsAnonymous = value
-        End Set
-    End Property
-
-    Public Property ScreenShotSavingEnabled As Boolean
-        Get
-            Return _ScreenShotSavingEnabled
-        End Get
-        Set(value As Boolean)
-            _ScreenShotSavingEnabled = value
-        End Set
-    End Property
 
     Private _ReviewPollSlideOrdinal As Integer = 1
 
@@ -77,11 +60,6 @@ Partial Public Class ElectionAppUserControl
 
     Private _ShowHelpMessage As Boolean = False
 
-    Public Enum UIModeEnumeration
-        ProjectorScreenMode = 0
-        AdminMode = 1
-        OperatorMode = 2
-    End Enum
 
     ''' <summary>
     ''' Represents the state of poll and possible values could be as
@@ -106,10 +84,6 @@ Partial Public Class ElectionAppUserControl
     Private Shared _NoGridFontSize As Integer = 18
     Private Shared _CategoryFontSize As Double = 40
 
-    Public Enum PollingType
-        Adhoc
-        Keypad
-    End Enum
     Private Shared _VotingRule As String = "None"
     Private Shared _IsProjectorScreen As Boolean = False
     Private Shared _IsCompactLayout As Boolean = True
@@ -126,7 +100,6 @@ Partial Public Class ElectionAppUserControl
     Private WithEvents _SessionVotingRule As VotingRule
     Friend WithEvents _CurrentQuestionGridSettings As QuestionGridSettings
 
-    Public Shared ListDirections() As String = {"Across", "Top to Bottom"}
     ''' <summary>
     ''' Index 1 selects "Top to Bottom" from ListDirections.
     ''' </summary>
@@ -139,7 +112,6 @@ Partial Public Class ElectionAppUserControl
     Private Shared _TopicTextSelectedIndex As Integer = 1
     Private Shared _ChartLabelType As String = "Numeric"
 
-    Public Shared ResultsDisplayOptions() As String = {"Raw Percentage", "Raw Absolute", "Weighted Percentage", "Weighted Absolute"}
     ''' <summary>
     ''' Index 1 selects "Raw Absolute" from ResultsDisplayOptions.
     ''' </summary>
@@ -185,11 +157,7 @@ Partial Public Class ElectionAppUserControl
     Private Shared _ResultType As ResultsTypeEnumeration = ResultsTypeEnumeration.Numeric
     Private Shared _UIMode As UIModeEnumeration = UIModeEnumeration.AdminMode
     Private Shared _TotalNumberOfParticipants As Integer = MaxOfflineKeypadVoteUiUpdatesPerTick
-    Private Shared _VotesAsCount As Dictionary(Of String, Decimal) = New Dictionary(Of String, Decimal)
-    Private Shared _VotesAsPercent As Dictionary(Of String, String) = New Dictionary(Of String, String)
-    Private Shared _VotesAsWeighted As Dictionary(Of String, Decimal) = New Dictionary(Of String, Decimal)
-    Private Shared _VotesAsWeightedPercent As Dictionary(Of String, String) = New Dictionary(Of String, String)
-    Private Shared _NumberOfParticipantsToDisplay As Integer = CInt(RowCount * ColumnCount)
+    Private Shared _NumberOfParticipantsToDisplay As Integer = CInt(_RowCount * _ColumnCount)
     Private Shared _PollingStatusText As String = CLOSED_TXT
     Private Shared _PollingStatusBarColor As SolidColorBrush = New SolidColorBrush(Color.FromRgb(&H48, &H9F, &HA5))
     Private Shared _PollingStatusTextColor As SolidColorBrush = New SolidColorBrush(Color.FromRgb(&HE2, &H41, &H59))
@@ -257,11 +225,8 @@ Partial Public Class ElectionAppUserControl
     Private Shared _PreviousPollingResponses As List(Of Response) = Nothing
     Private Shared _PollingViewUpdateInProgress As Integer = 0
     Private Shared _IsLastPollAdhoc As Boolean = False
-    Public Shared IsInternetConnceted As Boolean = True
     Public Shared LastOfflineResponses As List(Of OfflineResponseData) = New List(Of OfflineResponseData)
     Shared StatusOFWindow As String = "normal"
-    Shared AllowedGroups As List(Of String) = New List(Of String)
-    Public Shared isParticipantsSynced As Boolean = True
     Private _IsRestoringAnswerGridReviewSnapshot As Boolean = False
     Public IsInitializingHardware As Boolean = False
 #End Region
@@ -275,8 +240,6 @@ Partial Public Class ElectionAppUserControl
     Private Shared _OnlineKeypadsCount As Integer = 0
     Public Shared isHybridResumed As Boolean = False
     Public Shared WinText As String = ""
-    Public Shared AllowLeastVoteGetterRemoval As Boolean = False
-    Public Shared IsScrollForward = TriState.UseDefault
 
     Private _HideToastTimer As New DispatcherTimer
     Private _ActiveParticipants As New HashSet(Of Integer)

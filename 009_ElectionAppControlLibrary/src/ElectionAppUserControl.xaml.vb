@@ -17,7 +17,6 @@ Imports CloudVoteAPIClientLibrary
 Imports CloudVotePathsLocator
 Imports System.Runtime.Serialization.Formatters
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class ElectionAppUserControl
     Inherits System.Windows.Controls.UserControl
     Implements INotifyPropertyChanged
@@ -145,10 +144,10 @@ Partial Public Class ElectionAppUserControl
     Private _ShowSidebar As Boolean
     Private _ShowChart As Boolean
     Private _GroupAnswers As Boolean
-    Private _ListDirections() As String
+    Private _ListDirections() As String = {"Across", "Top to Bottom"}
     Private _ShowColorBlind As Boolean
 
-    Private _ResultsDisplayOptions() As String
+    Private _ResultsDisplayOptions() As String = {"Raw Percentage", "Raw Absolute", "Weighted Percentage", "Weighted Absolute"}
 
     Private _DontShowSidebarOnStart As Boolean
 
@@ -247,7 +246,7 @@ Partial Public Class ElectionAppUserControl
 
 #End Region
 
-    Private _IsInternetConnceted As Boolean
+    Private _IsInternetConnceted As Boolean = True
 
     ''' <summary>
     ''' Both blocked lists are Shared across all instances. List(Of String) allows neither
@@ -255,8 +254,8 @@ Partial Public Class ElectionAppUserControl
     ''' </summary>
     Private Shared _BlockedParticipants As List(Of String)
     Private Shared _BlockedGroupParticipants As List(Of String)
-    Private _AllowedGroups As List(Of String)
-    Private _isParticipantsSynced As Boolean
+    Private _AllowedGroups As List(Of String) = New List(Of String)
+    Private _isParticipantsSynced As Boolean = True
 
     ''' <summary>
     ''' The Scheduled flag and its pending list must change together under the same lock. Otherwise
@@ -287,89 +286,7 @@ Partial Public Class ElectionAppUserControl
     Private Const VoteSummaryRefreshDebounceMs As Integer = 100
     Private _VoteStates As String()
     Private _AllowLeastVoteGetterRemoval As Boolean
-    Private IsScrollForward As TriState
+    Private IsScrollForward As TriState = TriState.UseDefault
 
-    Friend WithEvents ThisElectionAppUserControl As ElectionAppUserControl
-    Friend WithEvents MainVotingGridArea As System.Windows.Controls.Grid
-    Friend WithEvents helpMessageBlock As System.Windows.Controls.TextBlock
-    Friend WithEvents LeftMenuContent As System.Windows.Controls.Grid
-    Friend WithEvents PreviewGridIcon As System.Windows.Controls.Border
-    Friend WithEvents SettingsPopup As System.Windows.Controls.Image
-    Friend WithEvents ParticipantsGridSetting As System.Windows.Controls.Grid
-    Friend WithEvents ParticipantsGridSettingCol1_1 As System.Windows.Controls.Grid
-    Friend WithEvents TxbPGridRows As System.Windows.Controls.TextBox
-    Friend WithEvents TxbPGridCols As System.Windows.Controls.TextBox
-    Friend WithEvents PGridSizeButton As System.Windows.Controls.Button
-    Friend WithEvents ParticipantsGridSettingCol2_1 As System.Windows.Controls.Grid
-    Friend WithEvents StatusBarGridSettingCol1_1 As System.Windows.Controls.Grid
-    Friend WithEvents StatusBarGridSettingCol2_1 As System.Windows.Controls.Grid
-    Friend WithEvents BaseListView As System.Windows.Controls.ListView
-    Friend WithEvents TxbGGridRows As System.Windows.Controls.TextBox
-    Friend WithEvents TxbGGridCols As System.Windows.Controls.TextBox
-    Friend WithEvents GGridSizeButton As System.Windows.Controls.Button
-    Friend WithEvents ShowColorBlindCheckBox3 As System.Windows.Controls.CheckBox
-    Friend WithEvents AnswerGridSetting As System.Windows.Controls.Grid
-    Friend WithEvents AnswerGridSettingCol1 As System.Windows.Controls.Grid
-    Friend WithEvents ShowColorBlindCheckBox4 As System.Windows.Controls.CheckBox
-    Friend WithEvents TxbAGridRows As System.Windows.Controls.TextBox
-    Friend WithEvents TxbAGridCols As System.Windows.Controls.TextBox
-    Friend WithEvents AGridSizeButton As System.Windows.Controls.Button
-    Friend WithEvents AnswerGridSettingCol2 As System.Windows.Controls.Grid
-    Friend WithEvents myUpDownControl4 As Xceed.Wpf.Toolkit.IntegerUpDown
-    Friend WithEvents StatusBarGridSettingCol1_4 As System.Windows.Controls.Grid
-    Friend WithEvents StatusBarGridSettingCol2_4 As System.Windows.Controls.Grid
-    Friend WithEvents MobilePollingSettingsMenuFooter As System.Windows.Controls.StackPanel
-    Friend WithEvents GoBackBtn As System.Windows.Controls.Button
-    Friend WithEvents ElementDefiningScreenShotArea As System.Windows.Controls.Grid
-    Friend WithEvents VoteSummaryView As System.Windows.Controls.Grid
-    Friend WithEvents VoteSummaryViewBorder As System.Windows.Controls.Border
-    Friend WithEvents VoteTitlePanel As System.Windows.Controls.Border
-    Friend WithEvents VotesCountPanel As System.Windows.Controls.Grid
-    Friend WithEvents TopTitleBarViewBox As System.Windows.Controls.Viewbox
-    Friend WithEvents TopTitleBar As System.Windows.Controls.Grid
-    Friend WithEvents TotalResultsPanel As System.Windows.Controls.Grid
-    Friend WithEvents HCTotal As System.Windows.Controls.TextBlock
-    Friend WithEvents YesResultsPanel As System.Windows.Controls.Grid
-    Friend WithEvents NoResultsPanel As System.Windows.Controls.Grid
-    Friend WithEvents AbsResultsPanel As System.Windows.Controls.Grid
-    Friend WithEvents TitlePanel As System.Windows.Controls.Grid
-    Friend WithEvents VotingTitleShort As System.Windows.Controls.TextBlock
-    Friend WithEvents TitleBarOnlyViewBox As System.Windows.Controls.Viewbox
-    Friend WithEvents GrdInstructionMessage As System.Windows.Controls.Grid
-    Friend WithEvents TxtInstructionMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents DisplableParticipantsListBox As System.Windows.Controls.ItemsControl
-    Friend WithEvents NoGridViewBox As System.Windows.Controls.Viewbox
-    Friend WithEvents NoGrid As System.Windows.Controls.Grid
-    Friend WithEvents NoGridTopic As System.Windows.Controls.TextBlock
-    Friend WithEvents questionSplitter As System.Windows.Controls.GridSplitter
-    Friend WithEvents WaitingPanel As System.Windows.Controls.Border
-    Friend WithEvents CountdownPanel As System.Windows.Controls.Border
-    Friend WithEvents YesSub As System.Windows.Controls.TextBlock
-    Friend WithEvents NoSub As System.Windows.Controls.TextBlock
-    Friend WithEvents AbsSub As System.Windows.Controls.TextBlock
-    Friend WithEvents TotSub As System.Windows.Controls.TextBlock
-    Friend WithEvents ImportKeypadDisplayTextView As System.Windows.Controls.Border
-    Friend WithEvents SplashScreenGrid As System.Windows.Controls.Grid
-    Friend WithEvents AppVersionTextBlock As System.Windows.Controls.TextBlock
-    Friend WithEvents StartupStatusTextBlock As System.Windows.Controls.TextBlock
-    Friend WithEvents DemoModeIndicatorElement As System.Windows.Controls.Grid
-    Friend WithEvents PopupsPanel As System.Windows.Controls.Grid
-    Friend WithEvents ClosePollingFirst_Popup As System.Windows.Controls.StackPanel
-    Friend WithEvents SyncGroupParticipant_Popup As System.Windows.Controls.StackPanel
-    Friend WithEvents ProgressBarPopup As System.Windows.Controls.StackPanel
-    Friend WithEvents pbStatus As System.Windows.Controls.ProgressBar
-    Friend WithEvents ClearResponsesPopup As System.Windows.Controls.StackPanel
-    Friend WithEvents ToastMessageGrid As System.Windows.Controls.Grid
-    Friend WithEvents imgToastLogo As System.Windows.Controls.Image
-    Friend WithEvents ToastHeader As System.Windows.Controls.TextBlock
-    Friend WithEvents ToastMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents GroupVoteSummaryPopup As GroupVoteSummaryPopup
-    Friend WithEvents OpenPollingView As System.Windows.Controls.Grid
-    Friend WithEvents OpenPollingQuestionLbl As System.Windows.Controls.TextBlock
-    Friend WithEvents OpenPollingTitleTextbox As System.Windows.Controls.TextBox
-    Friend WithEvents ClosePollingView As System.Windows.Controls.Grid
-    Friend WithEvents BtnPauseResume As System.Windows.Controls.Button
-    Friend WithEvents ToggletoParticipantGridBorder As System.Windows.Controls.Border
-    Friend WithEvents ToggletoParticipantGrid As System.Windows.Controls.CheckBox
 
 End Class

@@ -326,7 +326,7 @@ Partial Public Class MainLayout
             Return
         End If
         If connectionId = 57 Then
-            Me.ModeratorsPopup = CType(target, ModeratorsPopup)
+            Me.ModeratorsPopup = CType(target, ModeratorsControl)
             Return
         End If
         If connectionId = 58 Then

@@ -42,16 +42,9 @@ Partial Public Class MainLayout
     ''' </summary>
     Private _contnueWithMethodParams As New List(Of Object)
     Public Property SaveSessionReason As SaveSessionReasonEnum
-    Public Property CurrentQuestion As QuestionModel = Nothing
-    Public Property LastUsedIgnoreNonVoter As Boolean = True
 
-    Public Property TownVoteSessionName As String = "Voting & Elections"
 
     'Locks Parent Context Switching
-    Public Property IsDemoMode As Boolean = False
-    Public Property IsPopupShown As Boolean = False
-    Public Property IsAgendaScreen As Boolean = True
-    Public Property IsParticipantsScreen As Boolean = False
 
     'Main Layout ViewModel
     Private _MainLayoutViewModel As New MainLayoutViewModel
@@ -91,15 +84,12 @@ Partial Public Class MainLayout
     'Fix for Base not detected
     Public Property BaseDetected As Boolean = True
     Private SelectedBaseId As Byte
-    Public Property ElectionParticipantListViewModel As New ElectionParticipantListViewModel
 
     '<-- MainLayout Control Constructor -->
     'This module contains constructors, event handlers, sort-filter methods, subroutine, and functions
 
     Private _IsPolling As Boolean = False
 
-    Property SessionVotingRule As New VotingRule
-    Property TopicActions As New TopicActionsViewModel
 
     Private _IsExitViewOpen As Boolean = True
 

@@ -483,7 +483,7 @@ Partial Public Class MainLayout
 
     Private Sub ReviewQuestionEvent_Handler(question As ElectionQuestion)
         Try
-            RaiseEvent ReviewQuestionEvent(question)
+            RaiseEvent ReviewQuestion(question)
         Catch ex As Exception
             HandleException(ex, "MainLayout.ReviewQuestionEvent_Handler", True)
         End Try
@@ -493,7 +493,7 @@ Partial Public Class MainLayout
 #Region "Hide Review Handler"
     Private Sub HidePreviewEvent_Handler()
         Try
-            RaiseEvent HidePreviewEvent()
+            RaiseEvent HidePreview()
         Catch ex As Exception
             HandleException(ex, "MainLayout.HidePreviewEvent_Handler", True)
         End Try

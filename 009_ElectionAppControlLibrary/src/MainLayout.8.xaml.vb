@@ -39,7 +39,7 @@ Partial Public Class MainLayout
             ' A speaker-queue slide is always single choice with one fixed response, and is
             ' left out of the report whatever the topic's multi-vote settings are.
             onlineQuestionVM = New SlideViewModel With {
-                .SlideOrdinal = slidesCount, .IsMustVote = True, .AspectRatio = AspectRatio.Widescreen,
+                .SlideOrdinal = slidesCount, .IsMustVote = True, .AspectRatio = AspectRatio.Ratio_16x9,
                 .IsMultiVote = False, .SlideType = If(.IsMultiVote, 2, 1), .AllowRepeatSelection = False,
                 .MaxParticipantResponse = 1, .MaxParticipantResponseType = "Fixed", .ExcludeFromReport = True, .Questions = New List(Of MelreTor.ViewModels.Template.QuestionViewModel) From {
                     New MelreTor.ViewModels.Template.QuestionViewModel With {.Text = question.Title, .Rule = question.VotingRule.VotingRuleString,
@@ -56,7 +56,7 @@ Partial Public Class MainLayout
         End If
 
         onlineQuestionVM = New SlideViewModel With {
-            .SlideOrdinal = slidesCount, .IsMustVote = True, .ExcludeFromReport = False, .AspectRatio = AspectRatio.Widescreen,
+            .SlideOrdinal = slidesCount, .IsMustVote = True, .ExcludeFromReport = False, .AspectRatio = AspectRatio.Ratio_16x9,
             .IsMultiVote = question.MultiVoteSettings.IsEnabled, .SlideType = If(.IsMultiVote, 2, 1),
             .AllowRepeatSelection = question.MultiVoteSettings.AllowRepeatSelection,
             .MaxParticipantResponse = question.MultiVoteSettings.MaxVotes,
@@ -74,10 +74,10 @@ Partial Public Class MainLayout
         ' answer texts: two of them, or three when Enable3rdAnswer is set.
         If question.VotingGridType <> VotingGridTypeEnum.AnswersGrid Then
             onlineQuestionVM.Questions.First().Answers = New List(Of AnswerViewModel) From {
-                New AnswerViewModel With {.AnswerOrdinal = 1, .AnswerText = QuestionViewModel.AnswerOptions(ANSWER_TEXT_1_KEY)},
-                New AnswerViewModel With {.AnswerOrdinal = 2, .AnswerText = QuestionViewModel.AnswerOptions(ANSWER_TEXT_2_KEY)}}
-            If QuestionViewModel.Enable3rdAnswer Then
-                onlineQuestionVM.Questions.First().Answers.Add(New AnswerViewModel With {.AnswerOrdinal = 3, .AnswerText = QuestionViewModel.AnswerOptions(ANSWER_TEXT_3_KEY)})
+                New AnswerViewModel With {.AnswerOrdinal = 1, .AnswerText = GetAnswerOptionSettings().AnswerOptions(ANSWER_TEXT_1_KEY)},
+                New AnswerViewModel With {.AnswerOrdinal = 2, .AnswerText = GetAnswerOptionSettings().AnswerOptions(ANSWER_TEXT_2_KEY)}}
+            If GetAnswerOptionSettings().Enable3rdAnswer Then
+                onlineQuestionVM.Questions.First().Answers.Add(New AnswerViewModel With {.AnswerOrdinal = 3, .AnswerText = GetAnswerOptionSettings().AnswerOptions(ANSWER_TEXT_3_KEY)})
             End If
         Else
             Dim answerOpts As New List(Of AnswerViewModel)
@@ -104,7 +104,7 @@ Partial Public Class MainLayout
             ' This pre-vote slide carries only the title, with no voting rule or grid, and it
             ' is excluded from the report.
             Dim onlineQuestionVM As New SlideViewModel With {
-                .SlideOrdinal = slidesCount, .IsMustVote = True, .AspectRatio = AspectRatio.Widescreen,
+                .SlideOrdinal = slidesCount, .IsMustVote = True, .AspectRatio = AspectRatio.Ratio_16x9,
                 .IsMultiVote = False, .SlideType = If(.IsMultiVote, 2, 1), .AllowRepeatSelection = False,
                 .MaxParticipantResponse = 1, .MaxParticipantResponseType = "Fixed", .ExcludeFromReport = True, .Questions = New List(Of MelreTor.ViewModels.Template.QuestionViewModel) From {
                     New MelreTor.ViewModels.Template.QuestionViewModel With {.Text = question.Title}}}

@@ -59,8 +59,8 @@ Partial Public Class MainLayout
     ''' </summary>
     Public CurrentQuestion As ElectionQuestion
 
-    Public LastUsedIgnoreNonVoter As Boolean
-    Public TownVoteSessionName As String
+    Public LastUsedIgnoreNonVoter As Boolean = True
+    Public TownVoteSessionName As String = "Voting & Elections"
     Public motionNamesList As List(Of String)
     Public secondNamesList As List(Of String)
     ''' <summary>
@@ -70,7 +70,7 @@ Partial Public Class MainLayout
     Private Shared _SideBarSettings As MainSidebarSettings
     Private _IsDemoMode As Boolean
     Private _IsPopupShown As Boolean
-    Private _IsAgendaScreen As Boolean
+    Private _IsAgendaScreen As Boolean = True
     Private _IsParticipantsScreen As Boolean
     Private _QuestionViewModel As QuestionViewModel
     ''' <summary>
@@ -97,9 +97,9 @@ Partial Public Class MainLayout
     Private _currentQuestionIndex As Integer
 
     Private _currentPollingMode As PollingType
-    Private _ElectionParticipantListViewModel As ElectionParticipantListViewModel
-    Private _SessionVotingRule As VotingRule
-    Private _TopicActions As TopicActionsViewModel
+    Private _ElectionParticipantListViewModel As New ElectionParticipantListViewModel
+    Private _SessionVotingRule As New VotingRule
+    Private _TopicActions As New TopicActionsViewModel
     ''' <summary>
     ''' This is a per-instance public field, separate from the Shared _SideBarSettings. Updating one
     ''' does not update the other.
@@ -238,7 +238,7 @@ Partial Public Class MainLayout
     ''' <summary>
     ''' This is a custom popup control, unlike the StackPanel popups that follow.
     ''' </summary>
-    Friend WithEvents ModeratorsPopup As ModeratorsPopup
+    Friend WithEvents ModeratorsPopup As ModeratorsControl
     Friend WithEvents OpenPollingPreloadPopUp As System.Windows.Controls.StackPanel
     Friend WithEvents ImportTopicConfirmation As System.Windows.Controls.StackPanel
     Friend WithEvents Importjsonbtn As System.Windows.Controls.Button

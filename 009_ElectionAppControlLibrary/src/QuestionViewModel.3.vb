@@ -498,6 +498,7 @@ Partial Public Class QuestionViewModel
         End Set
     End Property
 
+    Private Shared _SessionVotingRule As VotingRule = New VotingRule
     ''' <summary>
     ''' Shared, so every instance reads and writes the same rule. The setter raises no change
     ''' notification.
@@ -518,9 +519,6 @@ Partial Public Class QuestionViewModel
         End Get
         Set(value As Boolean)
             _VoteOverwrite = value
-            ' The value is also pushed to Slide.VoteOverwrite, so Slide must be set before this
-            ' property is assigned.
-            Slide.VoteOverwrite = value
             NotifyPropertyChanged("VoteOverwrite")
         End Set
     End Property

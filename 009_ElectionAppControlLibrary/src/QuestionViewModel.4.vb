@@ -296,7 +296,6 @@ Optional ByVal PropertyName As String = "")
         End Get
     End Property
 
-    Private _CancelSaveQuestionRuleCommand As ICommand = New RelayCommand(Sub() CancelSaveQuestionRuleCommand_Handler())
 
 
     Private _arrowUpQuestionCommand As ICommand = New RelayCommand(Sub(i As ElectionQuestion) ArrowUpQuestionCommand_Handler(i))
@@ -491,7 +490,6 @@ Optional ByVal PropertyName As String = "")
         End Get
     End Property
 
-    Private _CopyAccessKeyToClipBoardCommand As ICommand = New RelayCommand(Sub() CopyAccessKeyToClipBoardCommand_Handler())
 #End Region
 
 

@@ -132,9 +132,9 @@ Partial Public Class QuestionViewModel
         End Try
     End Sub
 
-    ReadOnly Property CopyAccessKeyToClipBoardCommand As ICommand
+    ReadOnly Property CopyAccessKeyToClipBoardCommand As ICommand = New RelayCommand(Sub() CopyAccessKeyToClipBoardCommand_Handler())
 
-    ReadOnly Property CancelSaveQuestionRuleCommand As ICommand
+    ReadOnly Property CancelSaveQuestionRuleCommand As ICommand = New RelayCommand(Sub() CancelSaveQuestionRuleCommand_Handler())
 
     ''' <summary>
     ''' Only a question that already has a title is renamed. It throws into HandleException when no

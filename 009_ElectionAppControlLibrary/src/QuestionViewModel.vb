@@ -55,12 +55,10 @@ Partial Public Class QuestionViewModel
     Public Event ShowModeratorsEvent As ShowModeratorsEventEventHandler
     Public Event CustomizeEditTopicPopUp As CustomizeEditTopicPopUpEventHandler
     'The following items are implemented to request the current focus on a text control.
-    Public Event FocusreguestedQuestionText As EventHandler(Of FocusRequestEventArgs) Implements IRequestFocus.FocusRequested
     Public Event OnlineSessionEvent As OnlineSessionEventEventHandler
     Public Event ShowOperatorPanel As ShowOperatorPanelEventHandler
     Public Event ShowBlockParticipantsPopup As ShowBlockParticipantsPopupEventHandler
     Public Event UpdateTopicsLocally As UpdateTopicsLocallyEventHandler
-    Public Event ShowToastMessageEvent As ShowToastMessageEventHandler
     Public Event SetSessionRuleSetting As SetSessionRuleSettingEventHandler
     Public Event PollStopEventConfirmation As PollStopEventConfirmationEventHandler
     Public Event PollStopInProjectorEvent As PollStopInProjectorEventEventHandler

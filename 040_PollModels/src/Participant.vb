@@ -22,6 +22,10 @@ Public Class Participant
     Public Property ParticipantTag As String = String.Empty
     Public Property Weight As Decimal?
     Public Property IsLatecomer As Boolean
+    ''' <summary>
+    ''' The participant list's other columns (column name, value), as the voting grid keeps them.
+    ''' </summary>
+    Public Property Descriptors As New Dictionary(Of String, String)
 
     Public Sub New()
     End Sub

@@ -19,6 +19,10 @@ Public Class Response
     ''' The answers the keypad gave before on a multi-vote slide.
     ''' </summary>
     Public Property ResponseHistory As New List(Of Integer)
+    ''' <summary>
+    ''' The participant group the response was given in (election group voting).
+    ''' </summary>
+    Public Property GroupName As String = String.Empty
 
     ''' <summary>
     ''' The responses of a game session (ARModels) as poll responses.
