@@ -26,6 +26,8 @@ Public Class Credential
 
     Public Property CredentialType As CredentialTypeEnumeration = CredentialTypeEnumeration.SessionAdminCredential
     Public Property SubscriptionKey As String = String.Empty
+    Public Property Token As String = String.Empty
+    Public Property BrandLogoImagePath As String = String.Empty
     Public Property SubscriptionId As Integer
     Public Property SubscriptionType As SubscriptionTypeEnumeration = SubscriptionTypeEnumeration.Standard
     Public Property SubscriptionPlan As SubscriptionPlanEnum = SubscriptionPlanEnum.None

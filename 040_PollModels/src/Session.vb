@@ -54,6 +54,8 @@ Public Class Session
         Missing = 5
         UnSynchronized = 6
         Initial = 7
+        Dormant = 8
+        Completed = 9
         Normal = Active
         Live = Active
         Opened = Active
@@ -140,6 +142,7 @@ Public Class Session
     Public Property SessionType As SessionTypeEnumeration = SessionTypeEnumeration.Unknown
     Public Property State As SessionState = SessionState.Active
     Public Property IsTemplateSession As Boolean
+    Public Property IsTemplateSyncRequired As Boolean
     Public Property LastModifiedDate As Date = Now
     Public Property CreatedDate As Date = Now
     Public Property DatePollStarted As Date
