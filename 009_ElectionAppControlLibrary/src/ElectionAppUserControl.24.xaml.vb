@@ -204,6 +204,8 @@ Public Class ElectionAppEnums
         ScreenshotProgressBar
         ClearResponses
         SyncParticipantFirst
+        MediaSelectionScreen
+        PPTLibrary
     End Enum
 
 
@@ -255,6 +257,8 @@ Public Class ElectionAppEnums
         ShowGlobalListColumnManager
         DiscardSessionConfirmationPopUp
         ConfirmSessionPopup
+        MediaPopUp
+        SelectExistingPPT
 
     End Enum
 

@@ -55,8 +55,8 @@ Partial Public Class ElectionAppUserControl
     Private Shared _Enable3rdAnswerOption As Boolean = True
     Private Shared _Count3rdAnswerVote As Boolean = False
 
-    Private tipCount As Integer = 0
-    Shared ShowTips As Boolean = False
+    Public tipCount As Integer = 0
+    Public Shared ShowTips As Boolean = False
 
     Private _ShowHelpMessage As Boolean = False
 
@@ -97,8 +97,8 @@ Partial Public Class ElectionAppUserControl
 
     Private Shared _ShowSplitGuideColor As Boolean = False
 
-    Private WithEvents _SessionVotingRule As VotingRule
-    Friend WithEvents _CurrentQuestionGridSettings As QuestionGridSettings
+    Public WithEvents _SessionVotingRule As VotingRule
+    Public WithEvents _CurrentQuestionGridSettings As QuestionGridSettings
 
     ''' <summary>
     ''' Index 1 selects "Top to Bottom" from ListDirections.
@@ -123,7 +123,7 @@ Partial Public Class ElectionAppUserControl
 
     'for showing individual response  or previous session
     Private Shared _RestrictIndividualEvent As Boolean = True
-    Private Shared UpdateSettingsLocally As Boolean = False
+    Public Shared UpdateSettingsLocally As Boolean = False
 
 #End Region
 
@@ -226,7 +226,7 @@ Partial Public Class ElectionAppUserControl
     Private Shared _PollingViewUpdateInProgress As Integer = 0
     Private Shared _IsLastPollAdhoc As Boolean = False
     Public Shared LastOfflineResponses As List(Of OfflineResponseData) = New List(Of OfflineResponseData)
-    Shared StatusOFWindow As String = "normal"
+    Public Shared StatusOFWindow As String = "normal"
     Private _IsRestoringAnswerGridReviewSnapshot As Boolean = False
     Public IsInitializingHardware As Boolean = False
 #End Region

@@ -45,4 +45,22 @@ Partial Public Class ElectionAppUserControl
         CurrentGridType = gridType
         If [raiseEvent] Then RaiseEvent VotingGridSettingsUpdated()
     End Sub
+
+    ''' <summary>
+    ''' The online participants are merged into the grid's participants (SetParticipants).
+    ''' </summary>
+    Public Sub UpdateOnlineParticipantList(participants As List(Of GridParticipant))
+        SetParticipants(participants, False)
+    End Sub
+
+    ''' <summary>
+    ''' Changed participants and new online joins are merged into the grid's participants.
+    ''' </summary>
+    Public Sub TopUpParticipants(participants As List(Of GridParticipant))
+        SetParticipants(participants, False)
+    End Sub
+
+    Public Sub SetCountdownSettingsView(countdown As CountdownViewModel)
+        CountdownVM = countdown
+    End Sub
 End Class

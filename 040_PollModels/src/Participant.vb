@@ -102,6 +102,7 @@ Public Class GridParticipant
     Public Shared Property Category_Color As New Dictionary(Of String, System.Windows.Media.SolidColorBrush)
 
     Public Property SortingIndex As Integer
+    Public Property ParticipantUniqueId As String
     Public Property KeypadSerialNumber As String
     Public Property KeypadSerialNumberStr As String
     Public Property KeypadID As Integer

@@ -99,6 +99,15 @@ Public Class TimelineFilter
             NotifyPropertyChanged()
         End Set
     End Property
+    Public Property ID As Integer
+    ''' <summary>
+    ''' The ordinal of the timeline slide this filter belongs to.
+    ''' </summary>
+    Public ReadOnly Property TimelineSlideOrdinal As Integer
+        Get
+            Return If(_TimelineSlide Is Nothing, 0, _TimelineSlide.SlideOrdinal)
+        End Get
+    End Property
     Private _DemographicSlides As New ObservableCollection(Of PartialSlideInfo)
     Public Property DemographicSlides As ObservableCollection(Of PartialSlideInfo)
         Get

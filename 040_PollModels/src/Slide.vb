@@ -37,6 +37,11 @@ Public Class Slide
         LiveMobileVote = 25
         LiveSurvey = 26
         MOTION_SLIDE = 27
+        FilteredByQuestion = 28
+        ComparedResponses = 29
+        IndividualScores = 30
+        TeamScores = 31
+        FastestResponder = 32
         QuestionAnswer = SingleVote
         QUESTION_SLIDE = SingleVote
         VotingSlide = SingleVote
@@ -87,6 +92,8 @@ Public Class Slide
 
     Public Property SlideOrdinal As Integer
     Public Property PollOrdinal As Integer
+    Public Property TimelineFilterID As Integer
+    Public Property SlideTypeID As Integer
     Public Property SlideType As SlideTypeEnumeration = SlideTypeEnumeration.SingleVote
     Public Property MasterSlideKey As String = String.Empty
     Public Property MasterSlideExternalID As String = String.Empty

@@ -1,6 +1,7 @@
 <Serializable()> _
 Public Class TemplateSettings
     Property TemplateSettingId As Integer
+    Property ParticipantListId As Integer
     Property TemplateId As Integer?
     Property TemplateName As String
 

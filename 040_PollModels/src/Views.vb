@@ -124,6 +124,7 @@ Public Class PresenterView
     Public Enum AnswerCountTypeEnumeration
         Variable = 0
         Fixed = 1
+        [Global] = 2
     End Enum
 
     Public Property PresenterMessage As String = String.Empty

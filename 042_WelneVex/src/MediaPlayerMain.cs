@@ -15,6 +15,7 @@ namespace WelneVex
 
         /// <summary>Raised when the media plays to its end.</summary>
         public event Action MediaEnded;
+        public event Action MediaOpened;
 
         public MediaPlayerMain()
         {
@@ -95,16 +96,23 @@ namespace WelneVex
             if (_player != null)
             {
                 _player.MediaEnded -= OnMediaEnded;
+                _player.MediaOpened -= OnMediaOpened;
             }
             _player = WelneVexControlManager.CreateMediaPlayer(useWindowsMediaPlayer);
             _usesWindowsMediaPlayer = useWindowsMediaPlayer;
             _player.MediaEnded += OnMediaEnded;
+            _player.MediaOpened += OnMediaOpened;
             Content = _player;
         }
 
         private void OnMediaEnded()
         {
             MediaEnded?.Invoke();
+        }
+
+        private void OnMediaOpened()
+        {
+            MediaOpened?.Invoke();
         }
     }
 }
