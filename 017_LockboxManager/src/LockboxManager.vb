@@ -124,8 +124,7 @@ Public Class LockboxManager
     End Function
 
     ''' <summary>
-    ''' This writes the prefix key only, so a value here takes precedence over any suffix-key value
-    ''' in GetTemplatesLastSyncDate.
+    ''' This writes the key that GetTemplatesLastSyncDate reads: "TemplatesLastSyncDate" & subscriptionId.
     ''' </summary>
     Public Sub PutTemplatesLastSyncDate(subscriptionId As Integer, ByVal TargetValue As Date)
         Try

@@ -10,85 +10,56 @@ Imports LoggingLibrary
 Imports PollModels
 Imports PollServiceLibrary
 
-Partial Public Class ActiveSlideShowPolling
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Private member"
     ''' <summary>
     ''' The local poll service.
     ''' </summary>
-    Private _MyLocalPollService As PollService
 
     ''' <summary>
     ''' The full path to the resource directory for the poll service results.
     ''' </summary>
-    Private _MyPollingSessionResourcesPath As String
 
     ''' <summary>
     ''' Refers to the current polling session key.
     ''' </summary>
-    Private _ActivePollingSessionKey As String
 
     ''' <summary>
     ''' This variable is used to hold the critical polling info in the session.
     ''' </summary>
-    Private _ActivePollingSessionHeader As PollModels.SessionHeader
 
     ''' <summary>
     ''' Refers to the current polling session object.
     ''' </summary>
-    Private _ActivePollingSession As PollModels.Session
 
     ''' <summary>
     ''' Refers to the current template slide object used for polling.
     ''' </summary>
-    Private _ActiveTemplateSession As PollModels.Session
-    Private _PresenterViewModelObj As PresenterViewModel
-    Private _ParticipantValidationManager As ParticipantValidationManager
 
     ''' <summary>
     ''' Indicates whether the polling is triggered automatically when a PowerPoint slide is displayed
     ''' or triggered manually by clicking the "Open/Close Polling View" button.
     ''' </summary>
-    Private _IsAutoOpenPolling As Boolean
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
     ''' <summary>
     ''' Set on every close and whenever fixed-count trimming clears a keypad's responses.
     ''' </summary>
-    Private _UpdateChartData As Boolean
-    Private _LateComersViewModels As ObservableCollection(Of ParticipantViewModel)
     ''' <summary>
     ''' Running set of latecomer keypad SNs across refreshes. It stays Nothing until the first
     ''' successful lookup.
     ''' </summary>
-    Private _ExistingLateComersKeypadSn As IEnumerable(Of String)
-    Private _NoOfLateComersValidationErrors As Integer
-    Private _NoOfParticipantsValidationErrors As Integer
-    Private _IsWebSlideIndexChanged As Boolean
-    Private _DeletedLateComersId As List(Of String)
-    Private _OfflineKeypadResponseManager As IOfflineKeypadResponseManager
-    Private _Loger As Logging
     ''' <summary>
     ''' Set to 0 when polling opens. OnClosePolling checks it and resets it.
     ''' </summary>
-    Private _ActivePollResponseCount As Integer
     ''' <summary>
     ''' Number of placeholder answers created for a no-deck Anywhere slide.
     ''' </summary>
-    Private _NumberOfAnswers As Integer
-    Private _SlideShowType As SlideShowTypeEnumeration
-    Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
 #End Region
 
 
 #Region "Controls"
-    Friend WithEvents SlideShowViewerControlObj As Global.SlideShowViewerControl.SlideShowViewerControl
-    Friend WithEvents hicLateComers As ItemsControl
-    Friend WithEvents hicParticipants As ItemsControl
-    Friend WithEvents tbNoLateComers As TextBlock
-    Friend WithEvents tbNoParticipantExists As TextBlock
-    Friend WithEvents btnReviewPL As Button
-    Friend WithEvents btnCheckLateComers As Button
 #End Region ' Controls
 
 
@@ -576,7 +547,7 @@ Partial Public Class ActiveSlideShowPolling
                         _ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.ClosePolling
                         SetKeyboardState(PollModels.Session.SlideShowStateEnumeration.ClosePolling)
                         If _SlideDeckSourceType = SlideDeckSourceTypeEnumeration.Template Or _SlideDeckSourceType = SlideDeckSourceTypeEnumeration.Import Then
-                            OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.ClosePolling, CommonComponents.MyCloudCredential.JoinAccessKey, Nothing, "")
+                            OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.ClosePolling, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
                         End If
                     End If
                 Case SlideShowTypeEnumeration.Offline
@@ -660,3 +631,4 @@ Partial Public Class ActiveSlideShowPolling
 
 
 End Class
+End Namespace

@@ -7,8 +7,8 @@ Imports ListViewerControl.Enums
 ''' </summary>
 Public Class AppSettingsModel
     Public RegisterParticipantFlag As Boolean = False
-    Public ListViewerLayoutType As LayoutTypeEnumeration = LayoutTypeEnumeration.TwoColumn
-    Public ListViewerSortOrder As SortOrderEnumeration = SortOrderEnumeration.LastNameFirstName
+    Public ListViewerLayoutType As LayoutTypeEnumeration = LayoutTypeEnumeration.VerticalDetails
+    Public ListViewerSortOrder As SortOrderEnumeration = SortOrderEnumeration.Caption
     Public OnlineModeFlag As Boolean = False
     Public AudienceDeviceType As AudienceDeviceTypeEnumeration = AudienceDeviceTypeEnumeration.KeypadsOnly
     Public ExportSettings As New ExportSettingsViewModel

@@ -145,14 +145,14 @@ Public Class BackwardCompatibiltyManager
     ''' </summary>
     Private Sub DeleteTemplatesSessions(ByVal myCredentials As Credential, ByVal localPollServiceObj As PollService)
         ' Get all dormant sessions of type Templates
-        Dim DormantSessions As List(Of String) = localPollServiceObj.GetSessionList(myCredentials, SessionTypeEnumeration.Templates, SessionState.Dormant)
-        For Each sessionName In DormantSessions
-            localPollServiceObj.DeleteLocalSession(myCredentials, sessionName, SessionTypeEnumeration.Templates, SessionState.Dormant)
+        Dim DormantSessions As List(Of String) = localPollServiceObj.GetSessionList(myCredentials, SessionTypeEnumeration.TemplateSession, SessionState.Dormant)
+        For Each sessionName As String In DormantSessions
+            localPollServiceObj.DeleteLocalSession(myCredentials, sessionName, SessionTypeEnumeration.TemplateSession, SessionState.Dormant)
         Next
 
-        Dim CompletedSessions As List(Of String) = localPollServiceObj.GetSessionList(myCredentials, SessionTypeEnumeration.Templates, SessionState.Completed)
-        For Each sessionName In CompletedSessions
-            localPollServiceObj.DeleteLocalSession(myCredentials, sessionName, SessionTypeEnumeration.Templates, SessionState.Completed)
+        Dim CompletedSessions As List(Of String) = localPollServiceObj.GetSessionList(myCredentials, SessionTypeEnumeration.TemplateSession, SessionState.Completed)
+        For Each sessionName As String In CompletedSessions
+            localPollServiceObj.DeleteLocalSession(myCredentials, sessionName, SessionTypeEnumeration.TemplateSession, SessionState.Completed)
         Next
     End Sub
 

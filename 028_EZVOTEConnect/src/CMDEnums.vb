@@ -5,6 +5,7 @@ Public Enum CloudServerUpdateStatusEnum
     None
     Updated
     Outdated
+    UpdateRequired = Outdated
 End Enum
 Public Enum BuildVersion
     None

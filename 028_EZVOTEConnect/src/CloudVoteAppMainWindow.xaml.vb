@@ -2,7 +2,7 @@ Imports CloudVoteAPIClientLibrary
 Imports CloudVoteAPIViewModels
 Imports ListViewerControl
 Imports ElectionAppControlLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports SubscriptionModels
 
 Imports System.Threading
@@ -31,32 +31,21 @@ Imports CategoryGameAppControlLibrary
 Imports MelreTor.ViewModels.Setting
 Imports TwoButtonPrompt
 
-Partial Public Class CloudVoteAppMainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
 #Region "Private Objects"
 
     '' Used by Polling Hub V2 (Operator side)
 
-    Private _IsWebSlideIndexChanged As Boolean
-    Private _isJoinedActivePoll As Boolean
 
-    Private _Loger As Logging
 
-    Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
 
-    Private WithEvents OperatorPollHubProxy As PollHubProxy
-    Private _ActivePollingTemplateSessionKey As String
-    Private _ActivePollingSessionHeader As SessionHeader
-    Private _MyLocalPollService As PollServiceLibrary.PollService
-    Private _ActiveTemplateSession As Session
-    Private _TownvoteTemplateSettings As TemplateSettingGetViewModel
 
 #End Region
 
-    Public Property OfflineSupport As Boolean
 
-    Private MyActiveElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
 
     Public Sub TownVoteAddInactiveParticipant(inactiveParticipants As Dictionary(Of Integer, List(Of GetPLJoinSessionDataVM))) Handles OperatorPollHubProxy.AddInactiveParticipant
         Try
@@ -115,7 +104,7 @@ Partial Public Class CloudVoteAppMainWindow
                     .ShowChart = templateSetting.ShowChart,
                     .ChartValueDecimalPlaces = templateSetting.ChartValueDecimalPlaces
                 }
-                OperatorPollHubProxy.SetTemplateSettings(setting, CloudVoteAPIClientLibrary.CommonComponents.MyCloudCredential.JoinAccessKey)
+                OperatorPollHubProxy.SetTemplateSettings(setting, CommonComponents.MyCloudCredential.JoinAccessKey)
             End If
 
         Catch ex As Exception
@@ -187,7 +176,7 @@ Partial Public Class CloudVoteAppMainWindow
             Me.MyActiveElectionAppUserControl.HubReconnected()
             ReInitializePollHubProxy(OperatorPollHubProxy)
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
-                OperatorPollHubProxy.RefreshSlideshowForTownVote(CloudVoteAPIClientLibrary.CommonComponents.MyCloudCredential,
+                OperatorPollHubProxy.RefreshSlideshowForTownVote(CommonComponents.MyCloudCredential,
                                                        _ActivePollingTemplateSessionKey, CInt(_ActivePollingSessionHeader.ActivePollingDataId), MyElectionAppUserControl.ShowChart)
                 ' Current responses are only fetched while polling is open.
                 If IsPollingInProgress() Then
@@ -227,7 +216,6 @@ Partial Public Class CloudVoteAppMainWindow
         End Try
     End Sub
 
-    Dim IsReconnectingWithHub As Boolean
 
     ''' <summary>
     ''' Every election control receives the same proxy instance.
@@ -327,7 +315,7 @@ Partial Public Class CloudVoteAppMainWindow
         End Try
     End Sub
 
-    Public Sub OnHubRegisterParticipantToActivePollingSessionComplete(targetParticipant As Participant) Handles OperatorPollHubProxy.OnRegisterParticipantToActivePollingSessionComplete
+    Public Sub OnHubRegisterParticipantToActivePollingSessionComplete(targetParticipant As PollModels.Participant) Handles OperatorPollHubProxy.OnRegisterParticipantToActivePollingSessionComplete
         Try
             Me.Dispatcher.BeginInvoke(New ParameterizedThreadStart(AddressOf HandleHubRegisterParticipantToActivePollingSessionComplete), DispatcherPriority.Normal, targetParticipant)
         Catch ex As Exception
@@ -429,7 +417,7 @@ Partial Public Class CloudVoteAppMainWindow
                 }
 
                 If OperatorPollHubProxy IsNot Nothing Then
-                    OperatorPollHubProxy.TransferTemplateSettings(setting, CloudVoteAPIClientLibrary.CommonComponents.MyCloudCredential.JoinAccessKey)
+                    OperatorPollHubProxy.TransferTemplateSettings(setting, CommonComponents.MyCloudCredential.JoinAccessKey)
                 End If
             End If
         Catch ex As Exception
@@ -437,7 +425,7 @@ Partial Public Class CloudVoteAppMainWindow
         End Try
     End Sub
 
-    Private Sub TransferTownVoteSettingsInReview(ByVal _votingRule As VotingRule)
+    Private Sub TransferTownVoteSettingsInReview(ByVal _votingRule As ElectionAppControlLibrary.VotingRule)
         'Fill some information from Election App
         Dim _TownVoteSetting As New TownVoteSettingsViewModel
         ' The participant count is sent as a Double.
@@ -452,12 +440,12 @@ Partial Public Class CloudVoteAppMainWindow
             _TownVoteSetting.IgnoreNonVoters = MyElectionMainAppUserControl.LastUsedIgnoreNonVoter
         End If
 
-        If OperatorPollHubProxy IsNot Nothing Then OperatorPollHubProxy.TransferTownVoteSettings(_TownVoteSetting, CloudVoteAPIClientLibrary.CommonComponents.MyCloudCredential.JoinAccessKey)
+        If OperatorPollHubProxy IsNot Nothing Then OperatorPollHubProxy.TransferTownVoteSettings(_TownVoteSetting, CommonComponents.MyCloudCredential.JoinAccessKey)
         ' The poll state is refreshed even when there is no proxy to send the settings through.
         ElectionAppControlLibrary.TownVoteAppSettings.RefreshPollState()
     End Sub
 
-    Private Sub UpdateVotingRule(ByVal votingRule As VotingRule)
+    Private Sub UpdateVotingRule(ByVal votingRule As ElectionAppControlLibrary.VotingRule)
         Try
             Dim myElectionAppList = Me.GetAllElectionAppUserControls()
 
@@ -485,7 +473,7 @@ Partial Public Class CloudVoteAppMainWindow
         End If
 
         If OperatorPollHubProxy IsNot Nothing Then
-            OperatorPollHubProxy.TransferTownVoteSettings(_TownVoteSetting, CloudVoteAPIClientLibrary.CommonComponents.MyCloudCredential.JoinAccessKey)
+            OperatorPollHubProxy.TransferTownVoteSettings(_TownVoteSetting, CommonComponents.MyCloudCredential.JoinAccessKey)
         End If
     End Sub
 
@@ -499,3 +487,4 @@ Partial Public Class CloudVoteAppMainWindow
     End Sub
 
 End Class
+End Namespace

@@ -13,6 +13,7 @@ Public Class DorravoCloudVoteEnums
     Public Enum DataSavingState
         Unsaved
         Saved
+        NotSaved = Unsaved
     End Enum
 
     Public Enum SyncStatus
@@ -24,6 +25,7 @@ Public Class DorravoCloudVoteEnums
     Public Enum PollingSessionState
         Idle
         Running
+        NotRunning = Idle
     End Enum
 
     Public Enum UploadTemplateActionsState
@@ -47,6 +49,10 @@ Public Class DorravoCloudVoteEnums
         GameCategories
         GameScholar
         Timeline
+        AuditoriumEcho
+        ElectionsKarma
+        EventsQuickFire
+        QuestEZOpenVote
     End Enum
 
     Public Enum ConfirmAction
@@ -212,6 +218,7 @@ Public Class DorravoCloudVoteEnums
         None
         Resuming
         Cancel
+        Starting
     End Enum
 
     ''' <summary>
@@ -258,6 +265,7 @@ Public Class DorravoCloudVoteEnums
         ConfigureTwoFactorAuthentication
         LoginWithTwoFactorAuthentication
         LoginWithTwoRecoveryCode
+        AccountAuthenticationFailed = AuthenticationFailed
     End Enum
 
     Public Enum TwoFactorAuthOpertion
@@ -281,6 +289,9 @@ Public Class DorravoCloudVoteEnums
         KeypadsOnly = 1
         WebpadsOnly = 2
         BothKeypadsAndWebpads = 3
+        NotSpecified = Undefined
+        Smartphones_Tablets = WebpadsOnly
+        Laptops_Computers = WebpadsOnly
     End Enum
 
 End Class

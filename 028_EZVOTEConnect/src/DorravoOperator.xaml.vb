@@ -1,28 +1,13 @@
 Imports System.Windows
 Imports ElectionAppControlLibrary
 
-Partial Public Class DorravoOperator
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
-    Private _PresenterViewModelObj As PresenterViewModel
-    Private OperatorPanel As OperatorPanel
-    Private OperatorPanelViewModel As OperatorPanelViewModel
-    Private _ElectionAppStateManager As ElectionAppStateManager
     Private _SessionState As ElectionAppControlLibrary.PollingSessionState
-    Private ElectionParticipantListViewModel As ElectionAppControlLibrary.ElectionParticipantListViewModel
-    Private ResumeSessionActionState As DorravoCloudVoteEnums.ResumeSessionActionState
-    Private VotingGrid As VotingGrid
 
-    Private MyActiveElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Private IsLastPollingSessionOnProjectorScreen As Boolean
-    Private AutoPreview As Boolean
-    Private baseInitializingForPreVote As Boolean
 
-    Friend WithEvents MyElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
-    Friend WithEvents ElectionOperatorSetupView As System.Windows.Controls.Grid
-    Friend WithEvents TriviaOperatorView As System.Windows.Controls.Grid
-    Friend WithEvents MyTriviaGameAppUserControl As TriviaGameAppControlLibrary.TriviaGameAppUserControl
 
 
 #Region "Election Adhoc Polling"
@@ -55,7 +40,7 @@ Partial Public Class DorravoOperator
             Dim SecondarVotinRule As VotingRule = New VotingRule With {
                 .DefinedPassPercentag = 51,
                 .IgnoreNonVoters = False,
-                .Rule = ElectionAppUserControl.VotingRuleEnum.AtLeast
+                .Rule = ElectionAppUserControl.VotingRuleEnum.Custom
             }
 
             ' Each handler is removed before it is added so that repeated ad hoc starts leave
@@ -71,9 +56,9 @@ Partial Public Class DorravoOperator
             RemoveHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.ResponseBoxDataMonitoring
             AddHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.ResponseBoxDataMonitoring
 
-            MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.participantGrid
+            MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid
             RefreshParticipants(CurrentParticipantGridItems, True)
-            MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.AdhocPolling)
+            MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Adhoc)
             ' BlockedParticipants is reached through the type name, so it is shared by every
             ' ElectionAppUserControl. Clearing it affects all of them. Ad hoc votes start with no
             ' blocked participants and no group restriction.
@@ -133,14 +118,14 @@ Partial Public Class DorravoOperator
     End Sub
 
     Private Sub PausePolling()
-        OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.PollingPaused)
+        OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.Stopped)
         ' With no projector grid window, only the operator panel status changes.
         VotingGrid?.VotingGridElectionAppUserControl.OnPausePolling()
 
     End Sub
 
     Private Sub ResumePolling()
-        OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.Polling)
+        OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.InProgress)
         VotingGrid?.VotingGridElectionAppUserControl.OnResumePolling()
 
     End Sub
@@ -182,9 +167,9 @@ Partial Public Class DorravoOperator
             ' Hybrid overrides the online or in-person choice whenever the question model reports
             ' a hybrid session.
             If IsOnlineSession Then
-                _SessionState.Type = SessionTypeEnum.OnlineSession
+                _SessionState.Type = SessionTypeEnum.Online
             Else
-                _SessionState.Type = SessionTypeEnum.InPersonSession
+                _SessionState.Type = SessionTypeEnum.Offline
             End If
             If MyElectionMainAppUserControl.QuestionViewModel IsNot Nothing AndAlso MyElectionMainAppUserControl.QuestionViewModel.HybridSession Then
                 _SessionState.Type = SessionTypeEnum.Hybrid
@@ -209,7 +194,7 @@ Partial Public Class DorravoOperator
             ReSetOPanelSource(MyActiveElectionAppUserControl.DisplayParticipants)
             ' Without a projector, an answer grid's operator panel list is rebuilt from the
             ' panel's own display participants.
-            If Not IsProjectorViewEnabled AndAlso MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.answerGrid Then
+            If Not IsProjectorViewEnabled AndAlso MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
 
                 OperatorPanelViewModel.MyActiveElectionAppUserControl.ResetParticipantAnswerOPSource(OperatorPanel.ElectionAppUserControl.DisplayParticipants)
 
@@ -237,12 +222,12 @@ Partial Public Class DorravoOperator
 
         If MyElectionMainAppUserControl.ShowOperatorPanelOnPoll Then
             MyElectionMainAppUserControl.ApplyTopicTypeGridSettings(_ElectionAppStateManager.GetTopicTypeGridSettings())
-            Dim questionGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppEnums.VotingGridTypeEnum.participantGrid)
+            Dim questionGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid)
 
             ' Answer grids take their page size from the participant-grid settings. For example, 4
             ' rows by 5 columns shows 20 participants per page. With a projector, the panel
             ' mirrors the projector grid. Otherwise it mirrors the main voting control.
-            If MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.answerGrid Then
+            If MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
 
                 OperatorPanel.ElectionAppUserControl.RowCount = questionGridSettings.Rows
                 OperatorPanel.ElectionAppUserControl.ColumnCount = questionGridSettings.Cols
@@ -277,9 +262,9 @@ Partial Public Class DorravoOperator
         OperatorPanelViewModel.PollingSummaryViewModel.TotalVotesReceived = MyActiveElectionAppUserControl.TotalVoteCount
         OperatorPanel.ElectionAppUserControl.TotalVoteCount = MyActiveElectionAppUserControl.TotalVoteCount
         MyElectionMainAppUserControl.ApplyTopicTypeGridSettings(_ElectionAppStateManager.GetTopicTypeGridSettings())
-        Dim questionGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppEnums.VotingGridTypeEnum.participantGrid)
+        Dim questionGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid)
 
-        If MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.answerGrid Then
+        If MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
 
             OperatorPanel.ElectionAppUserControl.RowCount = questionGridSettings.Rows
             OperatorPanel.ElectionAppUserControl.ColumnCount = questionGridSettings.Cols
@@ -308,7 +293,7 @@ Partial Public Class DorravoOperator
         OperatorPanelViewModel.SetAnswerOptionsSettings(answerOptionSettings)
         OperatorPanelViewModel.SetVotingGridType(MyActiveElectionAppUserControl.CurrentGridType)
 
-        If MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.answerGrid OrElse MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.topicSurvey Then
+        If MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid OrElse MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
             OperatorPanelViewModel.SetAnswerGridOptions(MyActiveElectionAppUserControl.MyAnswersList)
         End If
         MyActiveElectionAppUserControl.CalculateResponseSummary()
@@ -316,10 +301,10 @@ Partial Public Class DorravoOperator
         ' A resumed session or an explicit in-progress call shows Polling. Every other call shows
         ' InActive.
         If (ResumeSessionActionState = DorravoCloudVoteEnums.ResumeSessionActionState.Resuming OrElse isInProgress = True) Then
-            OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.Polling)
+            OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.InProgress)
             UpdatePollingStatusText("In Progress")
         Else
-            OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.InActive)
+            OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.NotYetPolled)
 
         End If
 
@@ -341,7 +326,7 @@ Partial Public Class DorravoOperator
             OperatorPanel.ElectionAppUserControl.Count3rdAnswerVote = MyActiveElectionAppUserControl.Count3rdAnswerVote
             OperatorPanel.ElectionAppUserControl.AllowedGroups = MyActiveElectionAppUserControl.AllowedGroups
             OperatorPanel.ElectionAppUserControl.BlockingEnabled = MyActiveElectionAppUserControl.BlockingEnabled
-            OperatorPanel.ElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.OperatorPanelPolling)
+            OperatorPanel.ElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Adhoc)
             OperatorPanel.ElectionAppUserControl.SetParticipantsReference(MyElectionAppUserControl.MyParticipants)
 
             Dim voteGridSideBarSettings = MyElectionAppUserControl.GetVotingGridSidebarSettings()
@@ -368,13 +353,13 @@ Partial Public Class DorravoOperator
                 MyActiveElectionAppUserControl.SetCols = MyElectionAppUserControl.SetCols
                 MyActiveElectionAppUserControl.ResetParticipantGridPageSettings()
             End If
-            If MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.answerGrid Then
+            If MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
 
                 OperatorPanel.ElectionAppUserControl.SetAnswersReference(MyActiveElectionAppUserControl.MyAnswersList)
                 OperatorPanel.ElectionAppUserControl.SetParticipantListBoxSourceForParticipantGrid()
 
 
-            ElseIf MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.groupGrid Then
+            ElseIf MyActiveElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantGroupsGrid Then
                 MyActiveElectionAppUserControl.SetGroups(MyActiveElectionAppUserControl.ParticipantGroupsDic)
                 OperatorPanel.ElectionAppUserControl.SetGroups(MyActiveElectionAppUserControl.ParticipantGroupsDic)
             End If
@@ -421,17 +406,17 @@ Partial Public Class DorravoOperator
             If MyActiveElectionAppUserControl.TotalVoteCount > 0 OrElse MyElectionMainAppUserControl.QuestionViewModel.IsReVoting Then
                 MyElectionMainAppUserControl.QuestionViewModel.SetPollingResult(MyActiveElectionAppUserControl.IsPollPassed, winner, True, MyActiveElectionAppUserControl.Enable3rdAnswerOption, MyActiveElectionAppUserControl.Count3rdAnswerVote)
                 If MyActiveElectionAppUserControl.IsPollPassed Then
-                    OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.PollingPassed)
+                    OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.Passed)
                     OperatorPanel.ElectionAppUserControl.UpdateVotingStatusText(True)
                     MyActiveElectionAppUserControl.UpdateVotingStatusText(True)
                 Else
-                    OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.PollingFailed)
+                    OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.Failed)
                     OperatorPanel.ElectionAppUserControl.UpdateVotingStatusText(False)
                     MyActiveElectionAppUserControl.UpdateVotingStatusText(False)
                 End If
             Else
                 MyElectionMainAppUserControl.QuestionViewModel.SetPollingResult(MyActiveElectionAppUserControl.IsPollPassed, winner, False, MyActiveElectionAppUserControl.Enable3rdAnswerOption, MyActiveElectionAppUserControl.Count3rdAnswerVote)
-                OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.InActive)
+                OperatorPanelViewModel.SetPollingStatus(ElectionAppEnums.VotingStatus.NotYetPolled)
             End If
             OperatorPanel.ElectionAppUserControl.updatePollingStatusIndicator(False, False)
             ' The question list is saved after SetPollingResult, so the persisted list already
@@ -458,7 +443,7 @@ Partial Public Class DorravoOperator
             UpdateCurrentSessionState(_SessionState)
             ' Memory cleanup and the review ordinal use this poll's slide ordinal, after the
             ' session state has been saved.
-            RunVotingMemoryCleanup(VotingMemoryCleanupTrigger.TopicClosed, questionState.PollSlideOrdinal, False)
+            RunVotingMemoryCleanup(VotingMemoryCleanupTrigger.AutoQuestionClosed, questionState.PollSlideOrdinal, False)
             SetReviewOrdinal(questionState.PollSlideOrdinal)
             OperatorPanel.ElectionAppUserControl.IsPreloadResultShown = True
         Catch ex As Exception
@@ -531,3 +516,4 @@ Partial Public Class DorravoOperator
 #End Region ' Region "Trivia Polling"
 
 End Class
+End Namespace

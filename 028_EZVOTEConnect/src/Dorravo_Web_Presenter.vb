@@ -12,7 +12,8 @@ Imports PollModels
 Imports LockboxManager
 Imports ScreenLibrary
 
-Partial Public Class Dorravo_Web_Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region " REGIONS "
@@ -32,9 +33,9 @@ Partial Public Class Dorravo_Web_Presenter
         ' Result types other than the four listed return 0.
         Dim totalParticipantCount As Decimal = 0
         Select Case MyElectionAppUserControl.DefaultResultType
-            Case ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.RawVote, ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.RawPercentage
+            Case ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.Numeric, ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.Percent
                 totalParticipantCount = MyElectionAppUserControl.TotalNumberOfParticipants
-            Case ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.WeightedVote, ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.WeightedPercentage
+            Case ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.WeightedAbsolute, ElectionAppControlLibrary.ElectionAppUserControl.ResultsTypeEnumeration.WeightedPercent
                 ' Weighted results use the total response weight instead of the head count.
                 totalParticipantCount = MyElectionAppUserControl._TotalParticipantResponseWeight
         End Select
@@ -192,7 +193,7 @@ Partial Public Class Dorravo_Web_Presenter
         ' This always switches the screen manager to the primary screen, and that choice stays
         ' after the capture.
         _MyScreenManager.CurrentScreen = _MyScreenManager.PrimaryScreen
-        Dim capturedBitmap = New Bitmap(_MyScreenManager.CurrentScreen.Width, _MyScreenManager.CurrentScreen.Height)
+        Dim capturedBitmap = New Bitmap(CInt(_MyScreenManager.CurrentScreen.Width), CInt(_MyScreenManager.CurrentScreen.Height))
 
         Try
             g = Graphics.FromImage(capturedBitmap)
@@ -389,7 +390,7 @@ Partial Public Class Dorravo_Web_Presenter
                     Else
                         Me.SetToOffline()
                     End If
-                Case DorravoCloudVoteEnums.PollingAppType.ElectionsTownvote, DorravoCloudVoteEnums.PollingAppType.Anywhere, DorravoCloudVoteEnums.PollingAppType.AuditoriumEcho, DorravoCloudVoteEnums.PollingAppType.ElectionsKarma, DorravoCloudVoteEnums.PollingAppType.EventsQuickFire, DorravoCloudVoteEnums.PollingAppType.QuestEZOpenVote
+                Case DorravoCloudVoteEnums.PollingAppType.ElectionsTownvote, DorravoCloudVoteEnums.PollingAppType.Anywhere
                     ' Every app type other than MobilePolling runs offline.
                     Me.SetToOffline()
                 Case Else
@@ -440,3 +441,4 @@ Partial Public Class Dorravo_Web_Presenter
 
 
 End Class
+End Namespace

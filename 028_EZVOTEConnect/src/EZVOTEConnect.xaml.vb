@@ -3,14 +3,15 @@ Imports System.Windows.Markup
 Imports EZVOTEConnect.CommonComponents
 Imports ListViewerControl
 Imports MahApps.Metro.Controls.Dialogs
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports PollDataStore.InMenoryDataManagement
 Imports PollModels
 Imports SubscriptionModels
 
-Partial Public Class EZVOTEConnect
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
-    Implements IDisposable, IComponentConnector, IStyleConnector
+    Implements IDisposable, IComponentConnector
 
     Private Async Sub GetParticipantGroups()
         Try
@@ -31,11 +32,11 @@ Partial Public Class EZVOTEConnect
 
         ' Both settings reads are started before either is awaited, so they run at the same time.
         Dim votingGridTask = Task.Run(Function()
-                                          Return VotingGrid.VotingGridSideBarSettings
+                                          Return MyElectionAppUserControl.GetVotingGridSidebarSettings()
                                       End Function)
 
         Dim topicTask = Task.Run(Function()
-                                     Return TopicsList.TopicTypeGridSettings
+                                     Return _ElectionAppStateManager.GetTopicTypeGridSettings()
                                  End Function)
 
         Dim votingGridSettings = Await votingGridTask
@@ -116,3 +117,4 @@ Partial Public Class EZVOTEConnect
 
 
 End Class
+End Namespace

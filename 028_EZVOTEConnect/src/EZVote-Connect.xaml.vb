@@ -2,7 +2,6 @@ Imports System.Windows
 Imports System.Windows.Media.Effects
 Imports System.Windows.Media.Animation
 Imports System.Windows.Threading
-Imports System.Action
 Imports System.Windows.Controls
 Imports System.Windows.Controls.DataVisualization
 Imports System.Windows.Controls.DataVisualization.Charting
@@ -42,10 +41,11 @@ Imports CloudVoteAPIViewModels.ViewModels.ElectionEvents
 Imports System.Windows.Media.Media3D
 Imports System.Net.Sockets
 
+Namespace MelvoZa
 ''' <summary>
 ''' Interaction logic for Connect.xaml. 
 ''' </summary>
-Partial Public Class Window1
+Partial Public Class AppScreen
     Inherits Window
 
     ''' <summary>
@@ -62,29 +62,6 @@ Partial Public Class Window1
     ''' Handlers receive no arguments.
     ''' </summary>
     Public Delegate Sub OnlineSessionStartedEventHandler()
-
-    ''' <summary>
-    ''' Because this is a Structure, assigning it copies the fields, but the copy still shares the
-    ''' same JoinData list.
-    ''' </summary>
-    Private Structure ParticipantBatchOp
-        Public Type As String
-        Public JoinData As List(Of GetPLJoinSessionDataViewModel)
-        Public IsBlocked As Boolean
-        Public IsGroupBlocked As Boolean
-        Public LeaveId As String
-        Public PollingId As Integer
-    End Structure
-
-    ''' <summary>
-    ''' Assigning this Structure copies all four fields, including TimeStamp.
-    ''' </summary>
-    Private Structure ResponseBatchOp
-        Public Type As String
-        Public ParticipantKey As String
-        Public AnswerOrdinal As Integer
-        Public TimeStamp As Date
-    End Structure
 
     ''' <summary>
     ''' Structures a SlideDeck's slides list variable to specify the source of it's slide data
@@ -109,11 +86,6 @@ Partial Public Class Window1
         Offline
     End Enum
 
-    Private Enum VotingMemoryCleanupTrigger
-        TopicClosed
-        ManualRequest
-    End Enum
-
     Public Enum PollingType
 
         ''' <summary>
@@ -127,3 +99,4 @@ Partial Public Class Window1
     End Enum
 
 End Class
+End Namespace

@@ -14,25 +14,17 @@ Imports ElectionAppControlLibrary.PowerPoint
 Imports MelreTor
 Imports MelreTor.ViewModels.Template
 
-Partial Public Class ElectionApp
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Global.System.Windows.Window
 
-    Private OperatorPanel As OperatorPanel
 
-    Private OperatorPanelViewModel As OperatorPanelViewModel
 
-    Private _SessionState As PollingSessionState
 
-    Private ElectionParticipantListViewModel As ElectionParticipantListViewModel
-    Private Timer1 As DispatcherTimer
 
-    Private VotingGrid As VotingGrid
 
-    Private MyActiveElectionAppUserControl As ElectionAppUserControl
 
-    Friend WithEvents MyElectionAppUserControl As Global.ElectionAppControlLibrary.ElectionAppUserControl
 
-    Friend WithEvents MyElectionMainAppUserControl As Global.ElectionAppControlLibrary.MainLayout
 
 
 #Region "FromPollService"
@@ -53,7 +45,7 @@ Partial Public Class ElectionApp
 
             SetMultiVoteSettings(question.MultiVoteSettings)
 
-            If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then SetReviewOrdinal(question.QuestionState.PollSlideOrdinal)
+            If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then SetReviewOrdinal(question.QuestionState.PollSlideOrdinal)
 
             Dim IsVisible = False
             SetPollingSummaryVisibilty(IsVisible)
@@ -98,8 +90,8 @@ Partial Public Class ElectionApp
             MyElectionAppUserControl.SetVotingRules(question.QuestionState.SessionVotingRule, question.QuestionState.TopicVotingRule)
             MyActiveElectionAppUserControl.SetVotingRules(question.QuestionState.SessionVotingRule, question.QuestionState.TopicVotingRule)
 
-            If question.VotingGridType = VotingGridTypeEnum.ParticipantDot Then
-                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantDot
+            If question.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
+                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
                 MyActiveElectionAppUserControl.SetParticipantListBoxSourceForParticipantGrid()
             End If
 
@@ -107,7 +99,7 @@ Partial Public Class ElectionApp
             ' not the question's. The count shown is rows times columns, so 4 rows and 5 columns
             ' show 20 participants.
             If question.IsAnswerGrid = True Then
-                Dim GridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.AnswerGrid)
+                Dim GridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.AnswersGrid)
                 OperatorPanel.ElectionAppUserControl.RowCount = GridSettings.Rows
                 OperatorPanel.ElectionAppUserControl.ColumnCount = GridSettings.Cols
                 OperatorPanel.ElectionAppUserControl.NumberOfParticipantsToDisplay = GridSettings.Rows * GridSettings.Cols
@@ -120,7 +112,7 @@ Partial Public Class ElectionApp
                 ' operator panel uses the last answer grid size.
                 OperatorPollHubProxy.UpdateGridSize(question.GridSettings.Rows, question.GridSettings.Cols)
                 ' Only each answer's ordinal and text are sent to the web projector.
-                Dim qViewModel = New QuestionViewModel With {
+                Dim qViewModel = New MelreTor.ViewModels.Template.QuestionViewModel With {
                     .Text = question.Title,
                     .Rule = question.VotingRule.VotingRuleString,
                     .DefinedPassPercentage = question.VotingRule.DefinedPassPercentageString,
@@ -141,7 +133,7 @@ Partial Public Class ElectionApp
             MyActiveElectionAppUserControl.SetCustomAnswerText(Coll)
 
 
-            If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                 ' The review participants come from the operator panel, so this must run after its
                 ' grid settings are applied above.
                 SetReviewOrdinal(question.QuestionState.PollSlideOrdinal)
@@ -193,7 +185,7 @@ Partial Public Class ElectionApp
             ' Anonymous polls switch every grid except the answer grid to NoGrid, and names are
             ' hidden.
             If question.IsAnonymousPoll = True Then
-                If question.VotingGridType <> VotingGridTypeEnum.AnswerGrid Then
+                If question.VotingGridType <> VotingGridTypeEnum.AnswersGrid Then
                     MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.NoGrid
                     MyActiveElectionAppUserControl.ApplyNoGridSettings(question.NoGridLayout)
                 End If
@@ -208,7 +200,7 @@ Partial Public Class ElectionApp
             ' field, and an empty field leaves groups unchanged. Otherwise participants are
             ' grouped under the fixed "Offline_Grouping" key. GroupingField keeps its value after
             ' this handler returns.
-            If question.VotingGridType = VotingGridTypeEnum.OnlineParticipantGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
                 If MyActiveElectionAppUserControl.OnlineSession = True = True AndAlso question.QuestionState.IsOnline = True Then
                     GroupingField = question.OnlineParticipantGridGroupingField
                     If String.IsNullOrEmpty(GroupingField) = False Then
@@ -226,7 +218,7 @@ Partial Public Class ElectionApp
                         MyActiveElectionAppUserControl.SetGroups(GroupModels)
                         OperatorPanel.ElectionAppUserControl.SetGroups(GroupModels)
                     End If
-                ElseIf question.VotingGridType = VotingGridTypeEnum.OnlineParticipantGrid Then
+                ElseIf question.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
                     GroupingField = "Offline_Grouping"
                     Dim GroupModels = ElectionParticipantListViewModel.SetParticipantGroupOflineViewModels(
                                             GroupingField,
@@ -384,7 +376,7 @@ Partial Public Class ElectionApp
         MyElectionAppUserControl.CurrentGridType = question.VotingGridType
         MyElectionAppUserControl.SetCustomAnswerText(Coll)
 
-        If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+        If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
             MyElectionAppUserControl.SetupAnswerGridPolledQuestionState(question.QuestionState, question.Title)
         Else
             ' Poll status is calculated only for grids other than the answer grid.
@@ -397,7 +389,7 @@ Partial Public Class ElectionApp
         End If
 
         If question.IsAnonymousPoll = True Then
-            If question.VotingGridType <> VotingGridTypeEnum.AnswerGrid Then
+            If question.VotingGridType <> VotingGridTypeEnum.AnswersGrid Then
                 MyElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.NoGrid
                 MyElectionAppUserControl.ApplyNoGridSettings(question.NoGridLayout)
             End If
@@ -457,7 +449,6 @@ Partial Public Class ElectionApp
 
 #Region "HybridSessionIntegration"
 
-    Private IsHybridClicked
     Private Sub StopHybridSession_clicked()
 
         ' Hybrid is cleared on the controls before the online session is stopped.
@@ -504,7 +495,7 @@ Partial Public Class ElectionApp
         ' control.
         ElectionAppUserControl.BlockedParticipants.Clear()
         ' The session type goes back to regular, and that state is then applied and reported.
-        _SessionState.Type = SessionTypeEnum.RegularSession
+        _SessionState.Type = SessionTypeEnum.Offline
         SetSessionState(_SessionState)
         UpdateCurrentSessionState(_SessionState)
 
@@ -536,3 +527,4 @@ Partial Public Class ElectionApp
 #End Region
 
 End Class
+End Namespace

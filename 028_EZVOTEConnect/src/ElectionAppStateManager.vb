@@ -417,7 +417,7 @@ Public Class ElectionAppStateManager
 
                 ' Only finished polls are unloaded: never polled, still polling or open questions
                 ' keep their state in memory.
-                If Not electionQuestion.HasPolled OrElse electionQuestion.PollingInProgress OrElse electionQuestion.Status = ElectionAppEnums.VotingStatus.Open Then
+                If Not electionQuestion.HasPolled OrElse electionQuestion.PollingInProgress OrElse electionQuestion.Status = ElectionAppEnums.VotingStatus.InProgress Then
                     Continue For
                 End If
 

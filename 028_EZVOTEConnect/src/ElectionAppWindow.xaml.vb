@@ -35,16 +35,14 @@ Imports System.Media
 Imports System.Data.SqlTypes
 Imports System.ComponentModel.Design
 
-Partial Public Class ElectionAppWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
     Implements IDisposable
 
-    Dim _RefMainWindow As MainWindow
     Dim OperatorPanel As EZVOTEConnect.OperatorPanel
 
-    Dim OperatorPanelViewModel As OperatorPanelViewModel
 
-    Dim _LogerTest As LoggingLibrary.Logging
 
 #Region "Sorting By Column"
 
@@ -157,14 +155,14 @@ Partial Public Class ElectionAppWindow
             For Each ctrl As ElectionAppControlLibrary.ElectionAppUserControl In allControls
 
                 ' Controls of type Grid are not sorted here. Table and every other type are.
-                If ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Table AndAlso ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Grid Then
+                If ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid AndAlso ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid Then
 
                     ' The lambda reads SortingOnlineColumn and SortOnlineDirection when the
                     ' dispatcher runs it, not when it is queued. A change made before it runs is
                     ' the one applied.
                     ctrl.Dispatcher.BeginInvoke(Sub() ctrl.SortOnlineParticipants(SortingOnlineColumn, SortOnlineDirection, True))
 
-                ElseIf ctrl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Table Then
+                ElseIf ctrl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid Then
 
                     ctrl.Dispatcher.BeginInvoke(Sub()
 
@@ -191,11 +189,11 @@ Partial Public Class ElectionAppWindow
             Dim allControls = GetAllElectionAppUserControls()
             For Each ctrl As ElectionAppControlLibrary.ElectionAppUserControl In allControls
 
-                If ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Table AndAlso ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Grid Then
+                If ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid AndAlso ctrl.CurrentGridType <> ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid Then
 
                     ctrl.Dispatcher.BeginInvoke(Sub() ctrl.SortOfflineParticipant(SortingOfflineColumn, SortOfflineDirection))
 
-                ElseIf ctrl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Table Then
+                ElseIf ctrl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid Then
 
                     ctrl.Dispatcher.BeginInvoke(Sub()
 
@@ -289,8 +287,8 @@ Partial Public Class ElectionAppWindow
 
             ' Grid and Table views are not reloaded. Every other view reloads its current page
             ' from the first ordinal shown.
-            If Not {ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Grid,
-            ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Table
+            If Not {ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid,
+            ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid
             }.Contains(MyActiveElectionAppUserControl.CurrentGridType) Then
                 MyActiveElectionAppUserControl.LoadParticipantView(MyActiveElectionAppUserControl.FirstParticipantOrdinalToDisplay, MyActiveElectionAppUserControl.NumberOfParticipantsToDisplay, False)
             End If
@@ -546,7 +544,7 @@ Partial Public Class ElectionAppWindow
 
     Private Sub SetProjectorEnabled(value As Boolean)
         Try
-            GetAllElectionAppUserControls().ForEach(Sub(ctrl) ctrl.ProjectorEnabled = value)
+            GetAllElectionAppUserControls().ForEach(Sub(ctrl) ctrl.IsProjectorViewEnabled = value)
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "SetProjectorEnabled")
         End Try
@@ -582,9 +580,9 @@ Partial Public Class ElectionAppWindow
 
         ' Standard grid settings are also copied to the Compact type, before being applied to the
         ' Standard type itself.
-        If girdType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Standard Then
-            MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Compact)
-            _ElectionAppStateManager.GetTopicTypeGridSettings().UpdateGridSetting(ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Compact, gridSettings)
+        If girdType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid Then
+            MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid)
+            _ElectionAppStateManager.GetTopicTypeGridSettings().UpdateGridSetting(ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid, gridSettings)
         End If
 
         MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, CType(girdType, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum))
@@ -608,22 +606,13 @@ Partial Public Class ElectionAppWindow
     End Sub
 
 
-    ''' <summary>
-    ''' The sort timer waits while this queue holds batch operations.
-    ''' </summary>
-    Dim _ParticipantOpQueue As ConcurrentQueue(Of ParticipantBatchOp)
 
 #Region "Sort query callback"
 
 
-    Dim _ParticipantGridSortTimer As DispatcherTimer
-
-    ''' <summary>
-    ''' Set by ScheduleParticipantGridSorting and cleared only when the timer actually sorts.
-    ''' </summary>
-    Dim _ParticipantGridSortPending As Boolean
 
 
 #End Region
 
 End Class
+End Namespace

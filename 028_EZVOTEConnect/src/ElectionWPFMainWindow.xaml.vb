@@ -13,38 +13,26 @@ Imports PollServiceLibrary
 Imports ScholarGameAppControlLibrary
 Imports TriviaGameAppControlLibrary
 
-Partial Public Class ElectionWPFMainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
     Private _PresenterViewModelObj As EZVOTEConnect.PresenterViewModel
 
-    Private _BackToReportsView As Boolean
 
-    Dim OperatorPanel As EZVOTEConnect.OperatorPanel
     Dim OperatorPanelViewModel As EZVOTEConnect.OperatorPanelViewModel
 
     ''' <summary>
     ''' Local Poll Service
     ''' </summary>
-    Private _MyLocalPollService As PollServiceLibrary.PollService
 
     ''' <summary>
     ''' State manager used to save elections data
     ''' </summary>
-    Private _ElectionAppStateManager As ElectionAppStateManager
-    Dim ElectionParticipantListViewModel As ElectionAppControlLibrary.ElectionParticipantListViewModel
     ''' <summary>
     ''' To store the active Votinggride and display in the Voting Grid window 
     ''' </summary>
-    Dim VotingGrid As VotingGrid
-    Dim MyActiveElectionAppUserControl As ElectionAppUserControl
-    Private _ExitButtonPressed As Boolean
 
-    Friend WithEvents AudienceDeviceTypeView As System.Windows.Controls.Grid
-    Friend WithEvents btnAllTemplates As System.Windows.Controls.Button
-    Friend WithEvents btnPlaylists As System.Windows.Controls.Button
-    Friend WithEvents TemplateListViewerControl As Global.ListViewerControl.ListViewerControl
-    Friend WithEvents PlaylistsListViewerControl As Global.ListViewerControl.ListViewerControl
 
 #Region "Save question/session/participant data"
 
@@ -96,7 +84,7 @@ Partial Public Class ElectionWPFMainWindow
 
             'set up question state
 
-            If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
 
 
                 ' Answer-grid re-saves reuse the single- and multi-vote managers of the active
@@ -133,7 +121,7 @@ Partial Public Class ElectionWPFMainWindow
 
             ' For answer grids this overrides the pass/fail set above. IsPollPassed alone decides
             ' Status, and Winner is taken from WinText in both branches.
-            If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                 If ElectionAppUserControl.IsPollPassed Then
                     question.Winner = CStr(ElectionAppUserControl.WinText)
                     question.Status = VotingStatus.Passed
@@ -182,7 +170,7 @@ Partial Public Class ElectionWPFMainWindow
             ' The grid type must be set before participants and results are pushed into it.
             SetCurrentGrid(question)
             'If votingCycle > 1, alter participant list to show slides before current slide as answered
-            If question.VotingGridType = VotingGridTypeEnum.VoterGrid OrElse question.VotingGridType = VotingGridTypeEnum.NoGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.ParticipantsGrid OrElse question.VotingGridType = VotingGridTypeEnum.NoGrid Then
                 ' Voter and no-grid topics redraw from the participants saved with the topic.
                 ' Answer grids keep the current participant list.
                 Dim participants = New List(Of GridParticipant)(question.QuestionState.DisplayParticipants.Select(Function(s) s.ToGridParticipant()))
@@ -201,7 +189,7 @@ Partial Public Class ElectionWPFMainWindow
                 Me.MyElectionAppUserControl.CurrentMultiVoteSettings = question.MultiVoteSettings
                 Me.MyElectionAppUserControl.SetGridSettings(question.GridSettings)
                 Me.MyElectionAppUserControl.SetCustomAnswerText(customAnswerText)
-                If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+                If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                     Me.MyElectionAppUserControl.SetupAnswerGridPolledQuestionState(question.QuestionState, question.Title)
                 Else
                     Me.MyElectionAppUserControl.SetupPolledQuestionState(question.QuestionState, question.Title)
@@ -242,25 +230,25 @@ Partial Public Class ElectionWPFMainWindow
             VotingGrid.VotingGridElectionAppUserControl.SetGridSettings(question.GridSettings)
             VotingGrid.VotingGridElectionAppUserControl.SetCustomAnswerText(customAnswerText)
 
-            If question.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                 VotingGrid.VotingGridElectionAppUserControl.SetupAnswerGridPolledQuestionState(question.QuestionState, question.Title)
             Else
                 VotingGrid.VotingGridElectionAppUserControl.SetupPolledQuestionState(question.QuestionState, question.Title)
             End If
 
-            Dim gridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.VoterGrid)
+            Dim gridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.ParticipantsGrid)
 
             ' When the operator panel shows an answer grid, it is switched back to a participant
             ' grid sized from the last voter-grid settings. For example, 5 rows by 8 columns shows
             ' 40 participants per page. The panel control and the view model's active control are
             ' both set, so the two agree. Page settings are reset after the size change.
-            If OperatorPanel.ElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswerGrid Then
+            If OperatorPanel.ElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid Then
 
                 OperatorPanel.ElectionAppUserControl.RowCount = CStr(gridSettings.Rows)
                 OperatorPanel.ElectionAppUserControl.ColumnCount = CStr(gridSettings.Cols)
                 OperatorPanel.ElectionAppUserControl.NumberOfParticipantsToDisplay = gridSettings.Rows * gridSettings.Cols
-                OperatorPanel.ElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGrid
-                OperatorPanelViewModel.MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGrid
+                OperatorPanel.ElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
+                OperatorPanelViewModel.MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
                 OperatorPanel.ElectionAppUserControl.ResetParticipantGridPageSettings()
             End If
 
@@ -278,7 +266,7 @@ Partial Public Class ElectionWPFMainWindow
             VotingGrid.VotingGridElectionAppUserControl.UpdateStatusBarColor(statusText, isAnswerStatus)
 
             ' The title bar is refreshed only for voter grids.
-            If question.VotingGridType = VotingGridTypeEnum.VoterGrid Then
+            If question.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
                 VotingGrid.VotingGridElectionAppUserControl.SetupTitleBarVisibility()
             End If
         End If
@@ -469,7 +457,7 @@ Partial Public Class ElectionWPFMainWindow
         End If
     End Sub
 
-    Private Sub SetCountdownSettingsEvent_Hanlder(_CountdownVM As CountdownViewModel)
+    Private Sub SetCountdownSettingsEvent_Hanlder(_CountdownVM As ElectionAppControlLibrary.CountdownViewModel)
 
         ' Countdown settings go to every election control, so the operator and projector views
         ' stay in step.
@@ -627,3 +615,4 @@ Partial Public Class ElectionWPFMainWindow
 #End Region
 
 End Class
+End Namespace

@@ -18,7 +18,8 @@ Imports System.Windows
 Imports ScreenLibrary.Screens
 
 
-Partial Public Class ElectionWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
     ''' <summary>
@@ -466,12 +467,12 @@ Partial Public Class ElectionWindow
                 ' connection; AndAlso skips the hub call otherwise. If the connection is missing
                 ' or the hub reports no running session for the join key, no popup is shown and
                 ' the lists are restored directly through the Else branch.
-                If sessionState.Type = SessionTypeEnum.OnlineSession AndAlso IsConnectedToInternet() AndAlso CommonComponents.PollingHubService.IsSessionRunning(CommonComponents.MyCloudCredential.JoinAccessKey) Then
-                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.OnlineSession)
-                ElseIf sessionState.Type = SessionTypeEnum.Hybird Then
-                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.Hybird)
-                ElseIf sessionState.Type = SessionTypeEnum.MeetingDialog Then
-                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.MeetingDialog)
+                If sessionState.Type = SessionTypeEnum.Online AndAlso IsConnectedToInternet() AndAlso CommonComponents.PollingHubService.IsSessionRunning(CommonComponents.MyCloudCredential.JoinAccessKey) Then
+                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.Online)
+                ElseIf sessionState.Type = SessionTypeEnum.Hybrid Then
+                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.Hybrid)
+                ElseIf sessionState.Type = SessionTypeEnum.Offline Then
+                    MyElectionMainAppUserControl.ShowResumeSessionConfirmationPopup(SessionTypeEnum.Offline)
                 Else
                     ' Any other session type restores the topic and participant lists without
                     ' asking.
@@ -499,3 +500,4 @@ Partial Public Class ElectionWindow
     End Sub
 
 End Class
+End Namespace

@@ -11,7 +11,7 @@ Imports EZVOTEConnect.Utils.ElectionUtils
 Imports ElectionAppControlLibrary
 Imports LoadingImageLibrary
 Imports LoggingLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports WelneVex
 Imports Newtonsoft.Json
 Imports OfficeOpenXml
@@ -35,7 +35,8 @@ Imports System.Collections.ObjectModel
 Imports PollModels
 Imports CloudVotePathsLocator
 
-Partial Public Class ElectionWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
 #Region "Local Initialization"
@@ -407,12 +408,6 @@ Partial Public Class ElectionWindow
         _LogerTest.LogInformation(NameOf(HubResumePollingSession) & "()", "End")
     End Sub
 
-    Public Delegate Sub OnlineSessionStartedEventHandler()
-
-    ''' <summary>
-    ''' raise event if online session has started
-    ''' </summary>
-    Public Event OnlineSessionStarted As OnlineSessionStartedEventHandler ' To let other views know the online session has started
 
 
     ''' <summary>
@@ -422,7 +417,7 @@ Partial Public Class ElectionWindow
         Try
             ' Need to update my global list of metadata about the online participant group columns just sent to website
             Mouse.OverrideCursor = Nothing
-            Dim newtargetOnlineParticipantsManageCloumnsMetaData As ObservableCollection(Of GroupColumnMetaData) = CommonComponents.CloudVoteApiClientObj.GetGlobalListColumnInfo
+            Dim newtargetOnlineParticipantsManageCloumnsMetaData = CommonComponents.CloudVoteApiClientObj.GetGlobalListColumnInfo
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
 
                 MyElectionMainAppUserControl.OnlineSessionStarted(CommonComponents.MyCloudCredential.JoinAccessKey)
@@ -433,20 +428,16 @@ Partial Public Class ElectionWindow
 
                 ' The participant view loads for both Starting and Resuming, but never for Cancel.
                 If ResumeSessionActionState <> DorravoCloudVoteEnums.ResumeSessionActionState.Cancel Then
-                    Dim isResuming As Boolean = ResumeSessionActionState = DorravoCloudVoteEnums.ResumeSessionActionState.Resuming
                     ' This is queued, so it runs after this handler returns and after the session
                     ' state below has been set.
                     Me.Dispatcher.BeginInvoke(Sub()
-                                                  MyOnlineParticipantsUserControl.LoadManageParticipantsView(_TemplateSessionKey, isResuming,
-                                                                                                        ElectionDataGrid, ElectionListView, TownhallDataGrid, TownhallListView, TownhallGridHeaderRow, TownHallDataTemplateForListViewItem,
-                                                                                                        CasstingBallotDataGrid, CasstingBallotListView, CasstingBallotGridHeaderRow,
-                                                                                                        FromTemplateTextBox, SearchTextBox)
+                                                  GetParticipantGroup(ElectionParticipantListViewModel.ParticipantGroupId)
                                               End Sub)
                 End If
 
                 ' Only a fresh start hides the popup and starts a session. Resuming or cancelling
                 ' raises OnlineSessionStarted instead.
-                If ResumeSessionActionState = DorravoCloudVoteEnums.ResumeSessionActionState.Starting Then
+                If ResumeSessionActionState = DorravoCloudVoteEnums.ResumeSessionActionState.None Then
                     Me.Dispatcher.BeginInvoke(Sub() HideLongOperationPopup())
 
                     ' This copies the selected columns, so later changes to the selection do not
@@ -459,7 +450,7 @@ Partial Public Class ElectionWindow
                         _SessionState.Type = SessionTypeEnum.Hybrid
                         _SessionState.StartHybridSession(ElectionParticipantListViewModel.ParticipantGroupId, columnNames, _SessionState.PolledSessionType, _SessionState.HasPolled)
                     Else
-                        _SessionState.Type = SessionTypeEnum.OnlineSession
+                        _SessionState.Type = SessionTypeEnum.Online
                         _SessionState.StartOnlineSession(ElectionParticipantListViewModel.ParticipantGroupId, columnNames, _SessionState.PolledSessionType, _SessionState.HasPolled)
                     End If
 
@@ -638,3 +629,4 @@ Partial Public Class ElectionWindow
     End Sub
 
 End Class
+End Namespace

@@ -1,21 +1,10 @@
 Imports System.Windows
 Imports System.Windows.Media
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
-    Friend WithEvents JoinCodeView As System.Windows.Controls.Grid
-    Friend WithEvents CategoriesOperatorView As System.Windows.Controls.Grid
-    Friend WithEvents ScholarOperatorView As System.Windows.Controls.Grid
-    Friend WithEvents LongOperationPopup As System.Windows.Controls.StackPanel
-    Friend WithEvents LongOperationPopupImage As System.Windows.Controls.Image
-    Friend WithEvents LongOperationPopupTitle As System.Windows.Controls.TextBlock
-    Friend WithEvents txtProxyAddress As System.Windows.Controls.TextBox
-    Friend WithEvents txtProxyPort As System.Windows.Controls.TextBox
-    Friend WithEvents txtProxyUserName As System.Windows.Controls.TextBox
-    Friend WithEvents pbxProxyPassword As System.Windows.Controls.PasswordBox
-    Friend WithEvents cbxUseDefaultCreds As System.Windows.Controls.CheckBox
-    Friend WithEvents txtPlaylistName As System.Windows.Controls.TextBox
 
 #Region "Categories Game"
 
@@ -446,3 +435,4 @@ Partial Public Class u
 
 
 End Class
+End Namespace

@@ -55,7 +55,7 @@ Partial Public Class MainWindow
             Try
                 ' The second source depends on the subscription type. If it fails, that is only
                 ' logged, and the user's own archived templates are still returned.
-                If MyCloudCredential.SubscriptionType = Credential.SubscriptionTypeEnumeration.Child Then
+                If MyCloudCredential.SubscriptionType = PollModels.Credential.SubscriptionTypeEnumeration.Child Then
                     ArchivedTemplatesInfo2 = CloudVoteApiClientObj.GetChildArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)
                 Else
                     ArchivedTemplatesInfo2 = CloudVoteApiClientObj.GetSharedArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)

@@ -37,15 +37,10 @@ Partial Public Class MainWindow
     Private _SelectedPollsToUpload As ObjectModel.ObservableCollection(Of ListItemViewModel)
     Private _UnprocessedPollsFailedToSync As Boolean
 
-    Friend WithEvents ShowSyncNotification As Global.System.Windows.Controls.CheckBox
 
-    Friend WithEvents PollsListViewerControl As Global.ListViewerControl.ListViewerControl
 
-    Friend WithEvents tblSyncTemplatesStatus As Global.System.Windows.Controls.TextBlock
 
-    Friend WithEvents tblSyncPollsStatus As Global.System.Windows.Controls.TextBlock
 
-    Friend WithEvents tblProcessPollsStatus As Global.System.Windows.Controls.TextBlock
 #End Region
 
 #Region "Methods"
@@ -564,7 +559,7 @@ Partial Public Class MainWindow
                 Dispatcher.BeginInvoke(DispatcherPriority.Normal, New ThreadStart(AddressOf Me.UpdateDownloadPollsCount))
                 ' An exception from one download ends the loop, and later IDs in the list are not
                 ' downloaded in this run.
-                MyCloudPollService.MoveSessionFromCloudDrive(CommonComponents.MyLocalCredential, PollId, Session.SessionTypeEnumeration.POLLING, Session.SessionState.Active)
+                MyCloudPollService.MoveSessionFromCloudDrive(CommonComponents.MyLocalCredential, PollId, PollModels.Session.SessionTypeEnumeration.POLLING, PollModels.Session.SessionState.Active)
             Next
         Catch ex As Exception
             HandleException(NameOf(DownloadActivePolls), ex)
@@ -584,7 +579,7 @@ Partial Public Class MainWindow
                 Dispatcher.BeginInvoke(DispatcherPriority.Normal, New ThreadStart(AddressOf Me.UpdateDownloadPollsCount))
                 ' An exception from one download ends the loop, and later IDs in the list are not
                 ' downloaded in this run.
-                MyCloudPollService.MoveSessionFromCloudDrive(CommonComponents.MyLocalCredential, PollId, Session.SessionTypeEnumeration.POLLING, Session.SessionState.Archived)
+                MyCloudPollService.MoveSessionFromCloudDrive(CommonComponents.MyLocalCredential, PollId, PollModels.Session.SessionTypeEnumeration.POLLING, PollModels.Session.SessionState.Archived)
             Next
         Catch ex As Exception
             HandleException(NameOf(DownloadArchivedPolls), ex)

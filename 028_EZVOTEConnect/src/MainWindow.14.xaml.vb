@@ -14,18 +14,10 @@ Imports System.Windows.Threading
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Friend WithEvents LoadingSpinner As LoadingSpinnerControl.LoadingSpinnner
-    Friend WithEvents ReportTypeTabControl As System.Windows.Controls.TabControl
-    Friend WithEvents CompareResponsesQ1ComboBox As System.Windows.Controls.ComboBox
-    Friend WithEvents CompareResponsesQ2ComboBox As System.Windows.Controls.ComboBox
-    Friend WithEvents DataFilteringQuestionComboBox As System.Windows.Controls.ComboBox
-    Friend WithEvents TimelineQuestionCombobox As System.Windows.Controls.ComboBox
-    Friend WithEvents DemographicQuestionCombobox As System.Windows.Controls.ComboBox
-    Friend WithEvents ScreenShot_Tab As System.Windows.Controls.TabItem
 
     Private MyExportManager As ExportManager
 
-    Private UniqueParticipants As List(Of Participant)
+    Private UniqueParticipants As List(Of PollModels.Participant)
 
     Private TimelineExportQuestions As ObservableCollection(Of ExportQuestion)
 
@@ -439,7 +431,7 @@ Partial Public Class MainWindow
 
                 Dim AnswerTable As New List(Of List(Of String))
 
-                For Each MyAnswer As Answer In TargetPollingSession.Slides(MyPoll.SlideOrdinal - 1).Question.Answers
+                For Each MyAnswer As PollModels.Answer In TargetPollingSession.Slides(MyPoll.SlideOrdinal - 1).Question.Answers
                     MyExportManager.SetAnswerText(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerText)
                     MyExportManager.SetAnswerIsCorrect(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerIsCorrect)
                     MyExportManager.SetAnswerPoints(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerPoints)
@@ -489,7 +481,7 @@ Partial Public Class MainWindow
                 Dim VotingRuleLocal = MySlide?.VotingRule
                 ' Insert voting rule
                 If VotingRuleLocal IsNot Nothing Then
-                    MyExportManager.SetVotingRule(MyPoll.PollOrdinal, VotingRuleLocal.Rule, VotingRuleLocal.PassPercentag, VotingRuleLocal.IsCustomSubRulePercent, VotingRuleLocal.IgnoreNonVoters)
+                    MyExportManager.SetVotingRule(MyPoll.PollOrdinal, VotingRuleLocal.Rule, VotingRuleLocal.DefinedPassPercentage, VotingRuleLocal.IsCustomSubRulePercent, VotingRuleLocal.IgnoreNonVoters)
                 End If
             Next
 
@@ -502,7 +494,7 @@ Partial Public Class MainWindow
             Dim descriptorList As List(Of String) = UniqueParticipants.Where(Function(p) p.Descriptors IsNot Nothing).OrderByDescending(Function(p) p.Descriptors.Count).FirstOrDefault()?.Descriptors?.Keys.ToList()
             ' Participant rows are numbered from 1, in the order returned by GetParticipants.
             Dim dataRowIndex As Integer = 1
-            For Each MyParticipant As Participant In UniqueParticipants
+            For Each MyParticipant As PollModels.Participant In UniqueParticipants
                 Dim CurrentParticipantStatus = GetParticipantStatus(MyParticipant)
                 MyExportManager.SetParticipant(dataRowIndex, MyParticipant.ParticipantKey, MyParticipant.Weight)
                 If MyParticipant.Descriptors IsNot Nothing AndAlso MyParticipant.Descriptors.Count > 0 Then
@@ -568,7 +560,7 @@ Partial Public Class MainWindow
 
                     Dim AnswerTable As New List(Of List(Of String))
 
-                    For Each MyAnswer As Answer In TargetPollingSession.Slides(MyPoll.SlideOrdinal - 1).Question.Answers
+                    For Each MyAnswer As PollModels.Answer In TargetPollingSession.Slides(MyPoll.SlideOrdinal - 1).Question.Answers
                         MyExportManager.SetAnswerText(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerText)
                         MyExportManager.SetAnswerIsCorrect(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerIsCorrect)
                         MyExportManager.SetAnswerPoints(MyPoll.PollOrdinal, MyAnswer.AnswerOrdinal, MyAnswer.AnswerPoints)

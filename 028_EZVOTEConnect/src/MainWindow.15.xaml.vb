@@ -64,7 +64,7 @@ Partial Public Class MainWindow
                 MyExportManager.SetQuestion(PollObject.PollOrdinal, TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.QuestionText, 0)
 
                 Dim AnswerAssociatedUsers = New List(Of List(Of String))
-                For Each AnswerOptionObject As Answer In TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.Answers
+                For Each AnswerOptionObject As PollModels.Answer In TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.Answers
 
                     MyExportManager.SetAnswerText(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerText)
                     MyExportManager.SetAnswerIsCorrect(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerIsCorrect)
@@ -78,7 +78,7 @@ Partial Public Class MainWindow
                 Next
                 ' Responses always come from the general poll collection here, whatever the slide
                 ' type.
-                Dim PollResponses As BindingList(Of Response) = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION)
+                Dim PollResponses As BindingList(Of PollModels.Response) = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION, False)
                 For Each ResponseObject In PollResponses
                     If ResponseObject.SelectedAnswerOrdinal <= MaxPossibleAnswersAllowed Then
                         ' Buckets are positional: bucket i-1 belongs to the i-th answer in list
@@ -120,7 +120,7 @@ Partial Public Class MainWindow
         Dim result As Boolean
         Try
             Dim MaxPossibleAnswersAllowed As Integer = 0
-            Dim ActualPollingSessionParticpants As BindingList(Of Participant)
+            Dim ActualPollingSessionParticpants As BindingList(Of PollModels.Participant)
             Dim currentOrdinal As Integer
             result = True
 
@@ -131,7 +131,7 @@ Partial Public Class MainWindow
                 MyExportManager.SetQuestion(PollObject.PollOrdinal, TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.QuestionText, 0)
 
                 Dim AnswerAssociatedUsers = New List(Of List(Of String))
-                For Each AnswerOptionObject As Answer In TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.Answers
+                For Each AnswerOptionObject As PollModels.Answer In TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).Question.Answers
 
                     MyExportManager.SetAnswerText(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerText)
                     MyExportManager.SetAnswerIsCorrect(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerIsCorrect)
@@ -139,14 +139,14 @@ Partial Public Class MainWindow
                     AnswerAssociatedUsers.Add(New List(Of String))
                 Next
 
-                Dim collectionType = Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION
+                Dim collectionType = PollModels.Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION
                 ' Question slides keep their responses in the trivia collection. Every other slide
                 ' type is read from the general poll collection.
-                If TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).SlideType = Slide.SlideTypeEnumeration.QUESTION_SLIDE Then
-                    collectionType = Slide.ResponseCollectionTypeEnumeration.TRIVIA_COLLECTION
+                If TargetPollingSession.Slides(PollObject.SlideOrdinal - 1).SlideType = PollModels.Slide.SlideTypeEnumeration.QUESTION_SLIDE Then
+                    collectionType = PollModels.Slide.ResponseCollectionTypeEnumeration.TRIVIA_COLLECTION
                 End If
 
-                Dim PollResponses As BindingList(Of Response) = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, collectionType)
+                Dim PollResponses As BindingList(Of PollModels.Response) = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, collectionType, False)
                 For Each ResponseObject In PollResponses
                     If ResponseObject.SelectedAnswerOrdinal <= MaxPossibleAnswersAllowed Then
                         AnswerAssociatedUsers(ResponseObject.SelectedAnswerOrdinal - 1).Add(ResponseObject.ParticipantKey)
@@ -198,7 +198,7 @@ Partial Public Class MainWindow
     ''' Returns True only for participant keys longer than 12 characters. Callers use it to choose
     ''' between a participant's own descriptors and the name and tag fields.
     ''' </summary>
-    Private Function GetParticipantStatus(ByVal TargetParticipant As Participant)
+    Private Function GetParticipantStatus(ByVal TargetParticipant As PollModels.Participant)
         If TargetParticipant.ParticipantKey.Length > 12 Then
             Return True
         Else
@@ -219,7 +219,7 @@ Partial Public Class MainWindow
             For Each PollObject As Poll In TargetPollingSession.Polls
 
                 'Transfer the answer options from the session to the export manager!
-                Dim tempSlide As Slide = GetSpecifiedSlide(TargetPollingSession, PollObject.SlideOrdinal)
+                Dim tempSlide As PollModels.Slide = GetSpecifiedSlide(TargetPollingSession, PollObject.SlideOrdinal)
                 MaxPossibleAnswersAllowed = tempSlide.Question.Answers.Count()
                 Dim fullQuestionText As String = tempSlide.Question.QuestionText
                 Dim countThirdVote As Boolean = tempSlide.Question.Count3rdAnswerVote
@@ -229,10 +229,10 @@ Partial Public Class MainWindow
                     fullQuestionText = tempSlide.Question.QuestionText + "[Edited Topic (Editor Name: " + tempSlide.EditorName + " ,initials: " + tempSlide.initials + ")]"
                 End If
 
-                MyExportManager.SetQuestion(PollObject.PollOrdinal, fullQuestionText, 0, tempSlide.SlideType = Slide.SlideTypeEnumeration.MOTION_SLIDE, tempSlide.IsAnonymous, tempSlide.MotionPersonName, tempSlide.SecondPersonName, tempSlide.notes, tempSlide.PreVotedResult, countThirdVote)
+                MyExportManager.SetQuestion(PollObject.PollOrdinal, fullQuestionText, 0, tempSlide.SlideType = PollModels.Slide.SlideTypeEnumeration.MOTION_SLIDE, tempSlide.IsAnonymous, tempSlide.MotionPersonName, tempSlide.SecondPersonName, tempSlide.notes, tempSlide.PreVotedResult, countThirdVote)
 
                 Dim AnswerAssociatedUsers = New List(Of List(Of String))
-                For Each AnswerOptionObject As Answer In tempSlide.Question.Answers
+                For Each AnswerOptionObject As PollModels.Answer In tempSlide.Question.Answers
 
                     MyExportManager.SetAnswerText(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerText)
                     MyExportManager.SetAnswerIsCorrect(PollObject.PollOrdinal, AnswerOptionObject.AnswerOrdinal, AnswerOptionObject.AnswerIsCorrect)
@@ -240,12 +240,12 @@ Partial Public Class MainWindow
                     AnswerAssociatedUsers.Add(New List(Of String))
                 Next
 
-                Dim PollResponses As BindingList(Of Response)
+                Dim PollResponses As BindingList(Of PollModels.Response)
                 Select Case tempSlide.SlideType
-                    Case Slide.SlideTypeEnumeration.QUESTION_SLIDE
-                        PollResponses = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.TRIVIA_COLLECTION)
+                    Case PollModels.Slide.SlideTypeEnumeration.QUESTION_SLIDE
+                        PollResponses = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.TRIVIA_COLLECTION, False)
                     Case Else
-                        PollResponses = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION)
+                        PollResponses = MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, TargetPollingSession.SessionKey, PollObject.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.GENERAL_POLL_COLLECTION, False)
                 End Select
 
                 For Each ResponseObject In PollResponses
@@ -350,7 +350,7 @@ Partial Public Class MainWindow
                 ' A poll gets a voting rule only when its slide is found and carries one.
                 Dim VR = SlideObject?.VotingRule
                 If VR IsNot Nothing Then
-                    MyExportManager.SetVotingRule(Poll.PollOrdinal, VR.Rule, VR.PassPercentag, VR.IsCustomSubRulePercent, VR.IgnoreNonVoters)
+                    MyExportManager.SetVotingRule(Poll.PollOrdinal, VR.Rule, VR.DefinedPassPercentage, VR.IsCustomSubRulePercent, VR.IgnoreNonVoters)
                 End If
             Next
 
@@ -365,13 +365,13 @@ Partial Public Class MainWindow
         End Try
     End Function
 
-    Private Function GetParticipants(SessionKey As String) As List(Of Participant)
+    Private Function GetParticipants(SessionKey As String) As List(Of PollModels.Participant)
 
-        Dim AllParticipant As BindingList(Of Participant) = MyLocalPollService.GetPollingSessionParticipants(CommonComponents.MyLocalCredential, SessionKey)
+        Dim AllParticipant As BindingList(Of PollModels.Participant) = MyLocalPollService.GetPollingSessionParticipants(CommonComponents.MyLocalCredential, SessionKey)
 
         ' Duplicate keys collapse to their first occurrence. The result is sorted by key with the
         ' default string comparer, so report ordinals follow key order rather than service order.
-        Dim UniqueParticipants As List(Of Participant) = AllParticipant.GroupBy(Function(p) p.ParticipantKey).Select(Function(group) group.First()).OrderBy(Function(p) p.ParticipantKey).ToList()
+        Dim UniqueParticipants As List(Of PollModels.Participant) = AllParticipant.GroupBy(Function(p) p.ParticipantKey).Select(Function(group) group.First()).OrderBy(Function(p) p.ParticipantKey).ToList()
 
         For Each UniqueParticipant In UniqueParticipants
             ' Names are overwritten from the "First Name" and "Last Name" descriptors, and become
@@ -408,7 +408,7 @@ Partial Public Class MainWindow
                 Dim SlideObject = GetSpecifiedSlide(TargetPollingSession, Poll.SlideOrdinal)
                 Dim VR = SlideObject?.VotingRule
                 If VR IsNot Nothing Then
-                    MyExportManager.SetVotingRule(Poll.PollOrdinal, VR.Rule, VR.PassPercentag, VR.IsCustomSubRulePercent, VR.IgnoreNonVoters)
+                    MyExportManager.SetVotingRule(Poll.PollOrdinal, VR.Rule, VR.DefinedPassPercentage, VR.IsCustomSubRulePercent, VR.IgnoreNonVoters)
                 End If
             Next
 

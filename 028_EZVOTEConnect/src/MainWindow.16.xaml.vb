@@ -18,15 +18,6 @@ Partial Public Class MainWindow
     Private IsComputerAlreadyActivated As Boolean
     Private _UploadTemplateActionState As UploadTemplateActionsState
     Private BackwardCompatibilityTaskRunning As Boolean
-    Friend WithEvents btnActiveTemplates As Button
-    Friend WithEvents btnArchivedTemplates As Button
-    Friend WithEvents TemplateListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents ArchivedTemplateListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents btnArchiveTemplates As Button
-    Friend WithEvents btnRestoreTemplates As Button
-    Friend WithEvents ArchivedPollsListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents DeletedPollsListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents glassYesNoPrompt As Global.GlassYesNoPrompt.GlassYesNoPrompt
 
     ''' <summary>
     ''' Fills MyExportManager with questions, answer texts, per-answer responders and

@@ -36,15 +36,6 @@ Partial Public Class MainWindow
     Private _HideUnprocessedSessions As Boolean
     Private _CloudVoteAccountLoginURL As String
 
-    Friend WithEvents btnActivePolls As Button
-    Friend WithEvents btnArchivedPolls As Button
-    Friend WithEvents btnDeletedPolls As Button
-    Friend WithEvents PollReportsButton As Button
-    Friend WithEvents btnRestorePolls As Button
-    Friend WithEvents SyncPollsButton As Button
-    Friend WithEvents btnArchivePolls As Button
-    Friend WithEvents btnDeletePolls As Button
-    Friend WithEvents btnRestoreDeletedPolls As Button
 
 #Region "POLL NAVIGATION AND MANIPULATION METHODS"
 
@@ -598,6 +589,7 @@ Partial Public Class MainWindow
                 ' progress bar animates. The continuation runs whether the relocation finishes,
                 ' faults or is cancelled, so InitializeApp is called only after the relocation
                 ' task has ended.
+                BackwardCompatibilityTaskRunning = True
                 _PerformSubscriptionSpecificTask = Task.Run(AddressOf _BackwardCompatibiltyMngrObj.PerformDataFilesRelocation)
                 _PerformSubscriptionSpecificTask.ContinueWith(Sub() InitializeApp())
             Else

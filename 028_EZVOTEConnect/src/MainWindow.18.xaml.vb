@@ -37,11 +37,6 @@ Partial Public Class MainWindow
 
     Private Const LockboxKey_MediaPlayer As String = "MediaPlayer"
 
-    Friend WithEvents OnlineStoreLaunchArea As System.Windows.Controls.Viewbox
-    Friend WithEvents NotificationPanel As NotificationPanelView
-    Friend WithEvents ConfigureTwoFAErrorMsg As RichTextBoxWithHyperlink
-    Friend WithEvents TwoFAErrorMsg As RichTextBoxWithHyperlink
-    Friend WithEvents RecoveryCodErrorMsg As RichTextBoxWithHyperlink
 #End Region
 
 #Region "Timeline Video Report"
@@ -136,9 +131,9 @@ Partial Public Class MainWindow
 
             'Now to populate the individual response viewmodel doc
             'First get all the responses for the main timeline question
-            Dim Responses As BindingList(Of Response) = MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, PollingSessionToExport.SessionKey, TimelineQuestionCombobox.SelectedItem.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Timeline, False)
+            Dim Responses As BindingList(Of PollModels.Response) = MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, PollingSessionToExport.SessionKey, TimelineQuestionCombobox.SelectedItem.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Timeline, False)
             'Now for the Demographic question
-            Dim DemographicResponses As BindingList(Of Response) = Nothing
+            Dim DemographicResponses As BindingList(Of PollModels.Response) = Nothing
             Dim kp As String = String.Empty
             If DemoGraphicSlide Is Nothing = False Then
                 DemographicResponses = MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, PollingSessionToExport.SessionKey, DemographicQuestionCombobox.SelectedItem.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Reponse, False)
@@ -189,7 +184,7 @@ Partial Public Class MainWindow
                 End If
             Next
 
-            Dim FinalFullRowDetailForWrite As List(Of Response) = New List(Of Response)
+            Dim FinalFullRowDetailForWrite As List(Of PollModels.Response) = New List(Of PollModels.Response)
             For Each tmp In Responses
                 kp = tmp.ParticipantKey.TrimStart(New Char() {"0"c})
                 ' TryGetValue writes straight into the response's GroupName. For a participant
@@ -340,7 +335,7 @@ Partial Public Class MainWindow
 #End Region
 
 #Region "Back to presenter"
-    Private presenterAppObj As CloudVoteApplication
+    Private presenterAppObj As MelvoZa.AppScreen
 
     ''' <summary>
     ''' The window is hidden rather than closed, so it can be shown again. presenterAppObj must be

@@ -35,40 +35,8 @@ Imports System.ComponentModel
 
 Partial Public Class MainWindow
     Inherits Window
-    Implements IComponentConnector, IStyleConnector
+    Implements IComponentConnector
 
-    Friend WithEvents MyMainWindow As MainWindow
-    Friend WithEvents outermostGrid As System.Windows.Controls.Grid
-    Friend WithEvents MainViewGrid As System.Windows.Controls.Grid
-    Friend WithEvents TopMessageBanner As System.Windows.Controls.Grid
-    Friend WithEvents imgBrandLogo As System.Windows.Controls.Image
-    Friend WithEvents SoftwareTabSelectedIndicator As System.Windows.Controls.Border
-    Friend WithEvents TemplateTabSelectedIndicator As System.Windows.Controls.Border
-    Friend WithEvents PollsTabSelectedIndicator As System.Windows.Controls.Border
-    Friend WithEvents SettingsTabSelectedIndicator As System.Windows.Controls.Border
-    Friend WithEvents SettingsView As System.Windows.Controls.Grid
-    Friend WithEvents ActivationStatusArea As System.Windows.Controls.StackPanel
-    Friend WithEvents ActivationStatusImage As System.Windows.Controls.Image
-    Friend WithEvents ActivationStatusMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents ActivationExpirationDate As System.Windows.Controls.TextBlock
-    Friend WithEvents SubscriptionLoginButton As System.Windows.Controls.Button
-    Friend WithEvents WindowsMediaPlayer_CheckBox As System.Windows.Controls.CheckBox
-    Friend WithEvents CbBaseList As System.Windows.Controls.ComboBox
-    Friend WithEvents GeneralSettings As System.Windows.Controls.StackPanel
-    Friend WithEvents FromRange As System.Windows.Controls.TextBox
-    Friend WithEvents ToRange As System.Windows.Controls.TextBox
-    Friend WithEvents ProVoteSettings As System.Windows.Controls.StackPanel
-    Friend WithEvents PollingGroup1 As System.Windows.Controls.CheckBox
-    Friend WithEvents PollingGroup2 As System.Windows.Controls.CheckBox
-    Friend WithEvents PollingGroup3 As System.Windows.Controls.CheckBox
-    Friend WithEvents PollingGroup4 As System.Windows.Controls.CheckBox
-    Friend WithEvents PollingGroup5 As System.Windows.Controls.CheckBox
-    Friend WithEvents TestKeypadsButton As System.Windows.Controls.Button
-    Friend WithEvents ProxySettingsButton As System.Windows.Controls.Button
-    Friend WithEvents HelpView As System.Windows.Controls.Grid
-    Friend WithEvents HelpMediaElement As System.Windows.Controls.MediaElement
-    Friend WithEvents TogglePlayPauseButton As System.Windows.Controls.Button
-    Friend WithEvents TogglePlayPauseButtonImage As System.Windows.Controls.Image
 
 #Region "Form load"
     Private Sub DisplayConfigure2FA()

@@ -26,31 +26,19 @@ Imports System.Windows.Media.Animation
 Imports SlideShowPollingControl
 Imports Microsoft.Win32
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "EZVotePropertiesAndPutAtDocTop"
 
-    Private _RefMainWindow As MainWindow
 
 
 #Region "private_member_variable"
 
-    Private Const LockboxKey_SaveEthernetIp As String = "EthernetIp"
-    Private Const LockboxKey_SaveEthernetId As String = "EthernetId"
-    Private _LogerTest As Logging
-    Private OperatorPanel As OperatorPanel
-    Private OperatorPanelViewModel As OperatorPanelViewModel
-    Private _ElectionAppStateManager As ElectionAppStateManager
-    Private ElectionParticipantListViewModel As ElectionAppControlLibrary.ElectionParticipantListViewModel
     Private _TownvoteTemplateSettings As MelreTor.ViewModels.Template.TemplateSettingGetViewModel
-    Private VotingGrid As VotingGrid
-    Private MyActiveElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Private WithEvents OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
 #End Region
 
-    Friend WithEvents MyElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
 
 #End Region
 
@@ -474,8 +462,8 @@ Partial Public Class MainWindow
         ' A ControlQuestion grid takes its size from the last Confirmations grid settings. For
         ' example, 3 rows and 4 columns show 12 participants. In this branch ShowCloseConfirmation
         ' is left unchanged.
-        Dim lastGridSettings As ElectionAppControlLibrary.QuestionGridSettings = Me.MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.Confirmations)
-        If (Me.MyElectionAppUserControl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ControlQuestion) Then
+        Dim lastGridSettings As ElectionAppControlLibrary.QuestionGridSettings = Me.MyElectionMainAppUserControl?.GetLastGridSettings(ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid)
+        If (Me.MyElectionAppUserControl.CurrentGridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid) Then
             Me.OperatorPanel.ElectionAppUserControl.RowCount = lastGridSettings.Rows
             Me.OperatorPanel.ElectionAppUserControl.ColumnCount = lastGridSettings.Cols
             Me.OperatorPanel.ElectionAppUserControl.NumberOfParticipantsToDisplay = lastGridSettings.Rows * lastGridSettings.Cols
@@ -577,3 +565,4 @@ Partial Public Class MainWindow
 
 #End Region
 End Class
+End Namespace

@@ -8,7 +8,7 @@ Imports CloudVoteAPIViewModels
 Imports EZVOTEConnect.ARModels
 Imports EZVOTEConnect.GlassYesNoPrompt
 Imports EZVOTEConnect.MelreTor.ViewModels.Estimator
-Imports EZVOTEConnect.MelreTor.ViewModels.Polling
+Imports MelreTor.ViewModels.Polling
 Imports EZVOTEConnect.My.Resources
 Imports EZVOTEConnect.PollDataStore
 Imports EZVOTEConnect.PollExtAppControlLibrary
@@ -84,7 +84,7 @@ Partial Public Class MainWindow
             Hide()
             ' The test keypads are stopped before the presenter view is built.
             Await _MainWindowViewModelObj.EnsureTestKeypadsStoppedAsync()
-            presenterAppObj = New PresenterApp.PresenterApp(Me, "POLLINGAPPTYPE=SLIDESHOW;SETUPSLIDESHOWVIEW=TRUE", False)
+            presenterAppObj = New MelvoZa.AppScreen(Me, "POLLINGAPPTYPE=SLIDESHOW;SETUPSLIDESHOWVIEW=TRUE", False)
             presenterAppObj.ShowEndSessionView(sessionKey)
             StartingPresenterFirstTime = False
         Catch ex As Exception
@@ -118,7 +118,7 @@ Partial Public Class MainWindow
                 ' every session reached, processed or not.
                 Dispatcher.BeginInvoke(DispatcherPriority.Normal, New ThreadStart(AddressOf UpdateUploadPollsCount))
 
-                Dim sessionheader As PollingSessionHeader = MyLocalPollService.GetPollingSessionHeader(CommonComponents.MyLocalCredential, CStr(SessionId))
+                Dim sessionheader As SessionHeader = MyLocalPollService.GetPollingSessionHeader(CommonComponents.MyLocalCredential, CStr(SessionId))
 
                 ' Only processed sessions are uploaded. Unprocessed ones are skipped and raise
                 ' _UnprocessedPollsFailedToSync, which this loop never clears.

@@ -46,6 +46,7 @@ Partial Public Class MainWindow
         Full = 0
         Demo = 1
         Test = 2
+        Production = 3
     End Enum
 #End Region
 
@@ -67,7 +68,7 @@ Partial Public Class MainWindow
             ' operation other than Login or LoginWithRecoveryCode reads from the
             ' AuthVerificationCode box.
             Select Case AuthenticationOperation
-                Case DorravoCloudVoteEnums.TwoFactorAuthOpertion.Login
+                Case DorravoCloudVoteEnums.TwoFactorAuthOpertion.LoginWith2FA
                     ' Text boxes are read through Dispatcher.Invoke so the read happens on the UI
                     ' thread whichever thread runs this method.
                     Dispatcher.Invoke(Sub() AuthVerificationCode = TwoFactorAuthVerificationCode.Text)

@@ -19,19 +19,18 @@ Imports SubscriptionModels
 Imports System.Net.Http.Headers
 Imports ARServiceForFileSystem
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Declarations"
 
-    Private IsLastPollingSessionOnProjectorScreen As Boolean
-    Private CurrentPreVoteVM As PreVoteViewModel
 
     ''' <summary>
     ''' Open online and offline polling 
     ''' </summary>
     ''' <param name="NoGridLayout">Text layout that will display in NoGrid</param>
-    Private Sub InitiateHybridElectionPolling(ByVal questionIndex As Integer, SessionVotingRule As VotingRule, AnonymousPoll As Boolean, NoGridLayout As List(Of String))
+    Private Sub InitiateHybridElectionPolling(ByVal questionIndex As Integer, SessionVotingRule As ElectionAppControlLibrary.VotingRule, AnonymousPoll As Boolean, NoGridLayout As List(Of String))
 
         ' A projector grid left open by an earlier poll is closed before this one is set up. Later
         ' steps still call VotingGrid even when projector view is off, so the field must hold an
@@ -128,18 +127,18 @@ Partial Public Class MainWindow
         setCurrentQuestionGridHandler(questionToOpen.GridSettings.Rows, questionToOpen.GridSettings.Cols)
 
         MyElectionMainAppUserControl.ElectionParticipantListViewModel.SortOnlineParticipantsOnStart()
-        MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Hybrid)
+        MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Preload)
         ' A question that defers to the session takes a copy of the session rule. Clone also
         ' copies the session's own Rule value, so Rule is set back to UseSessionRule to keep the
         ' marker that this question follows the session.
-        If questionToOpen.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.UseSessionRule Then
+        If questionToOpen.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.SessionRule Then
             questionToOpen.VotingRule = SessionVotingRule.Clone()
-            questionToOpen.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.UseSessionRule
+            questionToOpen.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.SessionRule
         End If
 
         'Set Voting Rules
-        Dim activeSessionVotingRule As VotingRule = SessionVotingRule.Clone()
-        Dim activeQuestionVotingRule As VotingRule = questionToOpen.VotingRule.Clone()
+        Dim activeSessionVotingRule As ElectionAppControlLibrary.VotingRule = SessionVotingRule.Clone()
+        Dim activeQuestionVotingRule As ElectionAppControlLibrary.VotingRule = questionToOpen.VotingRule.Clone()
 
         OperatorPanelViewModel?.MyActiveElectionAppUserControl.SetVotingRules(activeSessionVotingRule, activeQuestionVotingRule)
         OperatorPanel.ElectionAppUserControl.SetVotingRules(activeSessionVotingRule, activeQuestionVotingRule)
@@ -162,7 +161,7 @@ Partial Public Class MainWindow
 
         ' Answer grids load their answers. Otherwise the grid type depends on whether the session
         ' is online or offline.
-        If questionToOpen.VotingGridType = VotingGridTypeEnum.AnswerGrid Then
+        If questionToOpen.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
             MyActiveElectionAppUserControl.SetAnswers(questionToOpen.Answers, True)
             MyActiveElectionAppUserControl.ApplyAnswerGridSettings()
         ElseIf MyActiveElectionAppUserControl.OnlineSession Then
@@ -171,16 +170,16 @@ Partial Public Class MainWindow
             GroupingField = questionToOpen.OnlineParticipantGridGroupingField
             If Not String.IsNullOrEmpty(GroupingField) Then
                 Dim groups = ElectionParticipantListViewModel.GetParticipantGroupOnlineViewModels(GroupingField)
-                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.GroupGrid
+                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGroupsGrid
                 MyActiveElectionAppUserControl.SetGroups(groups)
             End If
         Else
-            If questionToOpen.VotingGridType = VotingGridTypeEnum.GroupGrid Then
+            If questionToOpen.VotingGridType = VotingGridTypeEnum.ParticipantGroupsGrid Then
                 ' For offline sessions, only questions already set to GroupGrid are grouped, and
                 ' always by the fixed "Offline_Grouping" field.
                 GroupingField = "Offline_Grouping"
                 Dim groups = ElectionParticipantListViewModel.GetParticipantGroupOflineViewModels(GroupingField)
-                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.GroupGrid
+                MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGroupsGrid
                 MyActiveElectionAppUserControl.SetGroups(groups)
             End If
         End If
@@ -195,8 +194,8 @@ Partial Public Class MainWindow
             MyActiveElectionAppUserControl.ApplyNoGridSettings(NoGridLayout)
         End If
 
-        If questionToOpen.VotingGridType = VotingGridTypeEnum.ParticipantGrid Then
-            MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGrid
+        If questionToOpen.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
+            MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
             MyActiveElectionAppUserControl.SetParticipantListBoxSourceForParticipantGrid()
         End If
 
@@ -228,7 +227,7 @@ Partial Public Class MainWindow
         ' Anonymous polls replace every grid except the answer grid with NoGrid and hide names.
         ' This runs after all grid setup, so it overrides the choices above.
         If AnonymousPoll Then
-            If questionToOpen.VotingGridType <> VotingGridTypeEnum.AnswerGrid Then
+            If questionToOpen.VotingGridType <> VotingGridTypeEnum.AnswersGrid Then
                 MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.NoGrid
                 MyActiveElectionAppUserControl.ApplyNoGridSettings(NoGridLayout)
             End If
@@ -310,7 +309,7 @@ Partial Public Class MainWindow
         ' grid settings.
         Dim _allElectionAppUCs As List(Of ElectionAppUserControl) = GetAllElectionAppUserControls
         For Each electionAppUserControl As ElectionAppUserControl In _allElectionAppUCs
-            If electionAppUserControl.CurrentGridType <> VotingGridTypeEnum.AnswerGrid Then
+            If electionAppUserControl.CurrentGridType <> VotingGridTypeEnum.AnswersGrid Then
                 electionAppUserControl.ChangeFontHandler()
             End If
         Next
@@ -344,14 +343,14 @@ Partial Public Class MainWindow
         Try
             Dim _allElectionAppUCs As List(Of ElectionAppUserControl) = GetAllElectionAppUserControls
             For Each PollingUserControl As ElectionAppUserControl In _allElectionAppUCs
-                If votingQuestion.VotingGridType = VotingGridTypeEnum.ParticipantGrid Then
-                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGrid
+                If votingQuestion.VotingGridType = VotingGridTypeEnum.ParticipantsGrid Then
+                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
                 ElseIf votingQuestion.VotingGridType = VotingGridTypeEnum.NoGrid Then
                     PollingUserControl.CurrentGridType = VotingGridTypeEnum.NoGrid
-                ElseIf votingQuestion.VotingGridType = VotingGridTypeEnum.GroupGrid Then
-                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.GroupGrid
+                ElseIf votingQuestion.VotingGridType = VotingGridTypeEnum.ParticipantGroupsGrid Then
+                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantGroupsGrid
                 Else
-                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.AnswerGrid
+                    PollingUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid
                 End If
             Next
         Catch ex As Exception
@@ -375,3 +374,4 @@ Partial Public Class MainWindow
 #End Region
 
 End Class
+End Namespace

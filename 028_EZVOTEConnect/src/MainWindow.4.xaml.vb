@@ -22,20 +22,10 @@ Imports System.Data.SqlTypes
 Imports CloudVoteAPIClientLibrary
 Imports SubscriptionModels
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
-    Private _IsDemoMode As Boolean
-    Private _PresenterViewModelObj As PresenterViewModel
-    Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
-    Private _MaxDemoModeKeypadResponses As Integer
-    Private _MyLocalPollService As PollServiceLibrary.PollService
-    Private _ActiveTemplateSession As Session
-    Private _SessionState As PollingSessionState
-    Dim AutoPreview As Boolean
-    Dim _ExitButtonPressed As Boolean
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
-    Friend WithEvents MyPreVoteElectionApp As PreVote
 
 
     Private Sub StopAndResetPlayingVideo()
@@ -69,7 +59,7 @@ Partial Public Class MainWindow
             StopAndResetPlayingVideo()
             ' Saving is offered only while a session is running and no save is already in
             ' progress. Otherwise the else branch closes the app directly.
-            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.Running AndAlso AppStateModel.DataSavingState = DataSavingStates.Idle Then
+            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.Running AndAlso AppStateModel.DataSavingState = DorravoCloudVoteEnums.DataSavingState.Unsaved Then
                 ' Records that the exit came from this button, before the save or discard path
                 ' runs.
                 _ExitButtonPressed = True
@@ -221,8 +211,6 @@ Partial Public Class MainWindow
 
 #Region "PreVote"
     ' this is clloing when user click on  btn inside each row inside question list calling PreVote name
-    Private baseInitializingForPreVote As Boolean
-    Private isPollTypePrePoll As Boolean
     ''' <summary>
     ''' The index selects from QuestionList. An out-of-range index throws and is handled by the
     ''' catch below.
@@ -239,7 +227,7 @@ Partial Public Class MainWindow
 
             ' On a secret grid, voting is enabled only for a question that is neither anonymous
             ' nor already polled. Other grids check only HasPolled.
-            If pvquestion.VotingGridType = ElectionAppEnums.VotingGridTypeEnum.Secret Then
+            If pvquestion.VotingGridType = ElectionAppEnums.VotingGridTypeEnum.NoGrid Then
                 CurrentPreVoteVM.IsVotigEnable = Not pvquestion.IsAnonymousPoll AndAlso Not pvquestion.HasPolled
             Else
                 CurrentPreVoteVM.IsVotigEnable = Not pvquestion.HasPolled
@@ -259,7 +247,7 @@ Partial Public Class MainWindow
             '!!!in use when user want to review
             If pvquestion.HasPolled Then
                 CurrentPreVoteVM.Notes = pvquestion.notes
-                If pvquestion.HasPolled Then CurrentPreVoteVM.result_status = "none" Else CurrentPreVoteVM.result_status = If(pvquestion.Status = ElectionAppEnums.VotingStatus.Fail, "failed", "passed")
+                If pvquestion.HasPolled Then CurrentPreVoteVM.result_status = "none" Else CurrentPreVoteVM.result_status = If(pvquestion.Status = ElectionAppEnums.VotingStatus.Failed, "failed", "passed")
                 ' An already polled question opens for review only. It asks for initials and
                 ' returns before any polling starts.
                 CurrentPreVoteVM.isAlreadyPolled = True
@@ -458,7 +446,7 @@ Partial Public Class MainWindow
                 End If
                 'change status here
                 If CurrentPreVoteVM.result_status = "passed" OrElse CurrentPreVoteVM.result_status = "failed" Then
-                    pvquestion.Status = If(CurrentPreVoteVM.result_status = "passed", ElectionAppEnums.VotingStatus.Pass, ElectionAppEnums.VotingStatus.Fail)
+                    pvquestion.Status = If(CurrentPreVoteVM.result_status = "passed", ElectionAppEnums.VotingStatus.Passed, ElectionAppEnums.VotingStatus.Failed)
                 End If
                 ' The pre-polled flag is set only on a first pre-vote, not when a polled question
                 ' is being reviewed.
@@ -523,3 +511,4 @@ Partial Public Class MainWindow
 #End Region
 
 End Class
+End Namespace

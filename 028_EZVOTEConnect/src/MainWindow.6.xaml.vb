@@ -36,7 +36,8 @@ Imports SlideShowViewerControl
 Imports SubscriptionModels
 Imports CloudVoteAPIViewModels.CVEnum
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 
@@ -64,7 +65,7 @@ Partial Public Class MainWindow
 
                         ' The chart is flagged for refresh only while a poll is open. The offline
                         ' state is updated either way.
-                        If _ActivePollingSessionHeader.PollingState = Session.PollingStateEnumeration.PollingOpen Then
+                        If _ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.PollingOpen Then
                             _UpdateChartData = True
                         End If
 
@@ -76,10 +77,10 @@ Partial Public Class MainWindow
                     ' For Clickers and Video slides, the first press plays the video and keeps
                     ' reloadQRCode False, so the slide is not left. Only a later press moves on.
                     Select Case CommonComponents.ActiveTemplateSlide.SlideType
-                        Case Slide.SlideTypeEnumeration.Clickers
+                        Case PollModels.Slide.SlideTypeEnumeration.Clickers
                             ' During Play the media branch is skipped and reloadQRCode stays True,
                             ' so the slide advances.
-                            If _ActivePollingSessionHeader.SlideShowState = Session.SlideShowStateEnumeration.Play Then
+                            If _ActivePollingSessionHeader.SlideShowState = PollModels.Session.SlideShowStateEnumeration.Play Then
                                 Exit Select
                             Else
                                 If SlideShowViewerControlObj.MediaPlayer.MediaState = Enums.MediaStateEnum.NoMedia _
@@ -120,7 +121,7 @@ Partial Public Class MainWindow
                                     SlideShowViewerControlObj.TimelineOverlay.Reset()
                                 End If
                             End If
-                        Case Slide.SlideTypeEnumeration.Video
+                        Case PollModels.Slide.SlideTypeEnumeration.Video
                             ' Playing or Opening lets the slide advance. Paused, Buffering or
                             ' NoMedia restarts the slide's video instead.
                             If SlideShowViewerControlObj.MediaPlayer.MediaState = Enums.MediaStateEnum.Playing Then
@@ -135,7 +136,7 @@ Partial Public Class MainWindow
                                 reloadQRCode = False
                                 SlideShowViewerControlObj.MediaPlayer.PlayVideo(_ActiveTemplatesSessionResourcePath & "\Slide" & _ActivePollingSessionHeader.ActivePollSlideOrdinal & ".mp4")
                             End If
-                        Case Slide.SlideTypeEnumeration.LiveMobileVote
+                        Case PollModels.Slide.SlideTypeEnumeration.LiveMobileVote
                             ' Audio is cancelled before leaving a live mobile vote slide.
                             ' reloadQRCode stays True, so the slide advances.
                             audioPlayTokenSource.Cancel()
@@ -153,13 +154,13 @@ Partial Public Class MainWindow
                     ' Pause closes polling instead of advancing. Stop, Play and Idle all move to
                     ' the next slide.
                     Select Case _ActivePollingSessionHeader.SlideShowState
-                        Case Session.SlideShowStateEnumeration.Stop
+                        Case PollModels.Session.SlideShowStateEnumeration.Stop
                             OnNextSlide()
-                        Case Session.SlideShowStateEnumeration.Pause
+                        Case PollModels.Session.SlideShowStateEnumeration.Pause
                             OnClosePolling()
-                        Case Session.SlideShowStateEnumeration.Play
+                        Case PollModels.Session.SlideShowStateEnumeration.Play
                             OnNextSlide()
-                        Case Session.SlideShowStateEnumeration.Idle
+                        Case PollModels.Session.SlideShowStateEnumeration.Idle
                             OnNextSlide()
                     End Select
                 End If
@@ -183,7 +184,7 @@ Partial Public Class MainWindow
             ' The keypad-to-participant map from any earlier session is dropped before the new
             ' session starts.
             Me._DictKeypadIdParticipantPollingId.Clear()
-            If Me._ActivePollingSessionHeader Is Nothing Then Me._ActivePollingSessionHeader = New SessionHeader
+            If Me._ActivePollingSessionHeader Is Nothing Then Me._ActivePollingSessionHeader = New PollModels.SessionHeader
 
             ' A new session starts from slide ordinal 0.
             Me._ActivePollingSessionHeader.ActivePollSlideOrdinal = 0
@@ -200,8 +201,8 @@ Partial Public Class MainWindow
             If Me._RequiredMetadataKeyValuePairViewModels.Count > 0 Then
                 Dim metaData As List(Of AddPolledTemplateMetaDataViewModel) = Me._RequiredMetadataKeyValuePairViewModels.Select(Function(kvp As MetadataKeyValuePairViewModel) New AddPolledTemplateMetaDataViewModel With {
                                                                                                                                     .PollingDataId = pollingViewModel.PollingDataId,
-                                                                                                                                    .Key = kvp.Key,
-                                                                                                                                    .Value = kvp.Value
+                                                                                                                                    .MetaDataKey = kvp.MetadataKey,
+                                                                                                                                    .MetaDataValue = kvp.MetadataValue
                                                                                                                                 }).ToList()
                 CommonComponents.CloudVoteApiClientObj.AddPolledTemplateMetaData(metaData)
             End If
@@ -247,6 +248,34 @@ Partial Public Class MainWindow
         Catch ex As Exception
             Me.HandleException(ex, "HubCreatePollingSession")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the town vote slideshow on the hub with the columns of the session's participant
+    ''' list, so joining participants are checked against it.
+    ''' </summary>
+    Private Sub LoadParticipantListForTownvote(participantListId As Integer)
+        Dim templateSettings As TemplateSettings = CommonComponents.CloudVoteApiClientObj.GetSubscriptionTemplateSettings()
+        Me.OperatorPollHubProxy.InitializeSlideshowForTownVote(CommonComponents.MyCloudCredential, Me._ActivePollingTemplateSessionKey, CInt(Me._ActivePollingSessionHeader.ActivePollingDataId), Me.MyElectionAppUserControl.ShowChart, templateSettings, CommonComponents.CloudVoteApiClientObj.GetParticipantGroupColumnsNames(participantListId), Me.IsWebProjectorAllowed)
+        Me.OnlineParticipantsManageCloumnsMetaData = CommonComponents.CloudVoteApiClientObj.GetGlobalListColumnInfo
+    End Sub
+
+    ''' <summary>
+    ''' Starts the mobile polling slideshow on the hub with the template's settings and the columns
+    ''' of the participant list they name, if any.
+    ''' </summary>
+    Private Sub LoadParticipantListForMobilePolling(settings As TemplateSettings)
+        Dim columnNames As List(Of String) = Nothing
+        If settings.ParticipantListId > 0 Then columnNames = CommonComponents.CloudVoteApiClientObj.GetParticipantGroupColumnsNames(settings.ParticipantListId)
+        Me.OperatorPollHubProxy.InitializeSlideshowForTownVote(CommonComponents.MyCloudCredential, Me._ActivePollingTemplateSessionKey, CInt(Me._ActivePollingSessionHeader.ActivePollingDataId), settings.ShowChart, settings, columnNames, False)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the slideshow of any other app type on the hub with the template's settings.
+    ''' </summary>
+    Private Sub LoadParticipantListForNonTownvote(targetTemplateSessionKey As String, isWebProjectorAllowed As Boolean)
+        Dim settings As TemplateSettings = CommonComponents.CloudVoteApiClientObj.GetTemplateSettings(CInt(targetTemplateSessionKey))
+        Me.OperatorPollHubProxy.InitializeSlideshowForTownVote(CommonComponents.MyCloudCredential, targetTemplateSessionKey, CInt(Me._ActivePollingSessionHeader.ActivePollingDataId), settings.ShowChart, settings, Nothing, isWebProjectorAllowed)
     End Sub
 
     Private Async Sub Authenticate(targetAccessKey As String, targetPassword As String)
@@ -304,7 +333,7 @@ Partial Public Class MainWindow
                     Me._PendingView = ""
                     ' The imported session key becomes both the credential's session key and the
                     ' active template key before initialization continues.
-                    CommonComponents.MyCloudCredential.SessionKey = Await ImportSessionToDatastore(Session.SessionTypeEnumeration.Slide, Me._SlideDeckSource_ImportPptxFullPathName, True)
+                    CommonComponents.MyCloudCredential.SessionKey = Await ImportSessionToDatastore(PollModels.Session.SessionTypeEnumeration.Slide, Me._SlideDeckSource_ImportPptxFullPathName, True)
                     Me._ActivePollingTemplateSessionKey = CommonComponents.MyCloudCredential.SessionKey
                     Me.ContinueWithPollingInitialization()
 
@@ -319,7 +348,7 @@ Partial Public Class MainWindow
         Dim targetResponses As New BindingList(Of PollModels.Response)
 
         ' When no poll is open, an empty list is returned.
-        If Me._ActivePollingSessionHeader.PollingState = Session.PollingStateEnumeration.PollingOpen Then
+        If Me._ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.PollingOpen Then
             For Each hwResponse As HardwarePollingManager.Response In Me.HardwarePollingManagerObj.GetNewResponsesForOpenPoll(20)
                 Select Case hwResponse.SelectedAnswerOrdinal
                     ' Only answer ordinals from 1 to 30 are recorded. Any other keypad value is
@@ -346,3 +375,4 @@ Partial Public Class MainWindow
 
 
 End Class
+End Namespace

@@ -29,7 +29,8 @@ Imports System.Windows.Markup
 Imports EZVOTEConnect.My.Resources
 
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Globals"
@@ -149,7 +150,7 @@ Partial Public Class MainWindow
                                 End If
                             Else
                                 'max attendees; ignore response
-                                Dispatcher.BeginInvoke(New updateUI(AddressOf NewKeypadAlertToast))
+                                Dispatcher.BeginInvoke(New VoidNoArgDelegate(AddressOf NewKeypadAlertToast))
                             End If
                         Else
                             ' Offline slideshow 
@@ -230,7 +231,7 @@ Partial Public Class MainWindow
 
                     Await DisplayTemplateSessionsAsync()
 
-                Case DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.Smartphones_Tablets, DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.Laptops_Computers
+                Case DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.WebpadsOnly, DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.BothKeypadsAndWebpads
                     'Step Online 2: Import Template pptx into Cloud 
                     CreateCloudTemplateFromPptx()
 
@@ -364,3 +365,4 @@ Partial Public Class MainWindow
 
 
 End Class
+End Namespace

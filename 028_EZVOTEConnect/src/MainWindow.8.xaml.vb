@@ -4,7 +4,8 @@ Imports ElectionAppControlLibrary
 Imports PollHubProxyForWPF
 Imports PollModels
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
     Private Async Function SaveCloudVoteDesktopDataAsync() As Task
@@ -156,7 +157,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Async Sub ResumeHybridSession()
         _LogerTest.LogInformation("ResumeHybridSession()", "Start")
-        Dim previousPollState As PollState = _ElectionAppStateManager.GetPollingSessionState()
+        Dim previousPollState As ElectionAppControlLibrary.PollingSessionState = _ElectionAppStateManager.GetPollingSessionState()
         SetPreviousPollingSession(False)
         Dim activeQuestion As ElectionQuestion = GetOngoingPollingQuestion()
         Dim lstPrevResp As List(Of Response) = GetPreviousResponsesOnCurrentPoll()
@@ -175,7 +176,7 @@ Partial Public Class MainWindow
         _LogerTest.LogInformation("ResumeHybridSession()", "End")
     End Sub
     Private Async Sub ResumeOnlineSession()
-        Dim previousPollState As PollState = _ElectionAppStateManager.GetPollingSessionState()
+        Dim previousPollState As ElectionAppControlLibrary.PollingSessionState = _ElectionAppStateManager.GetPollingSessionState()
         SetPreviousPollingSession(True)
         Dim activeQuestion As ElectionQuestion = GetOngoingPollingQuestion()
         Dim lstPrevResp As List(Of Response) = GetPreviousResponsesOnCurrentPoll()
@@ -276,18 +277,15 @@ Partial Public Class MainWindow
             ' return also skips the End log entry.
             If ResumeSessionActionState = DorravoCloudVoteEnums.ResumeSessionActionState.None Then Return
 
-            ' Invoke runs synchronously on the UI thread, so the filters are reset before the
-            ' cloud lookup starts.
-            Dispatcher.Invoke(Sub()
-                                  ShowListOfSessionsView(_MyCloudPollService.GetPollingSearchFilters)
-                                  SearchFiltersInstance?.ResetFilters()
-                                  ListOfSessionsView?.BtnAddOrClearFilters.OnClick()
-                              End Sub)
-            ' The resumable cloud poll is fetched on a worker thread and kept in
-            ' _CloudPollingSession. The popup is hidden here only when an exception occurs.
+            ' The resumable cloud poll of the saved session (its polling data id and participant
+            ' count) is fetched on a worker thread and kept in _CloudPollingSession, then the hub
+            ' session is resumed on it. The popup is hidden here only when an exception occurs.
+            Dim pollingDataId As String = MyActiveElectionAppUserControl.PollingDataId
+            Dim totalParticipants As Integer = MyActiveElectionAppUserControl.MyParticipants.Count
             Await Task.Run(Sub()
-                               _CloudPollingSession = _MyCloudPollService.GetSingleResumableCloudPoll(MyEZVoteDatabaseId, TotalParticipants)
+                               _CloudPollingSession = _MyCloudPollService.GetSingleResumableCloudPoll(CInt(pollingDataId), totalParticipants)
                            End Sub)
+            If _CloudPollingSession IsNot Nothing Then ResumeOnlineSession(_CloudPollingSession, pollingDataId)
         Catch ex As Exception
             HandleException(ex, "ResumeOngoingSession()")
             HideLongOperationPopup()
@@ -295,3 +293,4 @@ Partial Public Class MainWindow
         _LogerTest.LogInformation("ResumeOngoingSession()", "End")
     End Sub
 End Class
+End Namespace

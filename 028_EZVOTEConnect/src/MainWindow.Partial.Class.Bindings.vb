@@ -16,30 +16,18 @@ Imports EZVOTE.CloudVotePathsLocator
 Imports EZVOTEConnect.AppState
 Imports PollModels
 
-Partial Public Class MainWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "VariableDeclarations"
-    Private _ParticipantValidationManager As ParticipantValidationManager
 
-    Friend WithEvents AnywherePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
-    Friend WithEvents MobilePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
 
-    Private _ActivePollResponseCount As Integer
-    Private _SlideShowType As SlideShowTypeEnumeration
-    Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
 
-    Private _ActivePollingSessionKey As String
-    Private _ActivePollingSessionHeader As SessionHeader
-    Private _NumberOfAnswers As Integer
-    Private _ActivePollingSession As Session
-    Private _MyPollingSessionResourcesPath As String
     ''' <summary>
     ''' This flag is set to True when navigation lands on a slide whose disposition is Active,
     ''' and to False otherwise.
     ''' </summary>
-    Private _UpdateChartData As Boolean
 #End Region
 
 #Region "SignalR 2021 Client Implementation - Config Changes"
@@ -607,3 +595,4 @@ Partial Public Class MainWindow
 
 
 End Class
+End Namespace

@@ -28,7 +28,7 @@ Partial Public Class MainWindow
             Dim templatesSyncDate As Date = CommonComponents.MyLockboxManager.GetTemplatesLastSyncDate(CommonComponents.MyCloudCredential.SubscriptionId)
 
             SyncLock loadTemplatesLock
-                For Each template In _TemplateListItemViewModels
+                For Each template As ListItemViewModel In _TemplateListItemViewModels
                     If template.LastModifiedDate > templatesSyncDate Then
                         modifiedTemplateIds.Add(template.ID)
                     End If
@@ -36,7 +36,7 @@ Partial Public Class MainWindow
             End SyncLock
 
             SyncLock loadArchiveTemplatesLock
-                For Each template In _ArchivedTemplateListItemViewModels
+                For Each template As ListItemViewModel In _ArchivedTemplateListItemViewModels
                     If template.LastModifiedDate > templatesSyncDate Then
                         modifiedTemplateIds.Add(template.ID)
                     End If

@@ -17,7 +17,7 @@ Imports LockboxManager.EncryptDecrypt
 Imports LockboxManager.FileHandler
 Imports LockboxManager.KeyValuePairManager
 Imports LoggingLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports OfficeOXMLLibrary
 Imports Microsoft.AspNetCore.SignalR.Client
 Imports System.Threading
@@ -35,7 +35,8 @@ Imports PollModels.Session.Polling
 
 #Region " PresenterWindow "
 
-Partial Public Class PresenterWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
     Implements IDisposable
 
@@ -43,18 +44,15 @@ Partial Public Class PresenterWindow
 
 #Region "Settings Properties"
 
-    Private _RefMainWindow As MainWindow
 #End Region
 
 #Region "Regular Members"
 
 #Region "Common Members"
-    Private _IsDemoMode As Boolean
 
     '   The path to the folder which contains the content of the most recently applied PPTX asset package.
     '                                                                         -  or  -
     '   The folder where imported template assets are extracted to and read from.
-    Private _ResouresPackRootPath As String
 #End Region
 
 #Region "OperatorView MainMembers"
@@ -62,9 +60,7 @@ Partial Public Class PresenterWindow
 #Region "Explore Playlists and All Templates"
 
     '   A reference to the selected playlist
-    Private _PresenterViewModelObj As PresenterViewModel
 
-    Private _LstPlaylists As List(Of PlaylistModel)
 
     ''' <summary>
     ''' Template IDs are held as Double. An ID compared for equality must match exactly, with no
@@ -84,13 +80,11 @@ Partial Public Class PresenterWindow
 
 
 #Region "Warning Balloon"
-    Private _BalloonLocation As Point
 #End Region
 
     ''' <summary>
     ''' Shared, so there is one value for every PresenterWindow instance rather than one per window.
     ''' </summary>
-    Public Shared BalloonVisFlag As Boolean
 
     ''' <summary>
     ''' A DispatcherTimer keeps raising Tick until Stop is called, so a one-time hide has to stop
@@ -102,7 +96,6 @@ Partial Public Class PresenterWindow
     ''' stopped.
     ''' </summary>
     Private _HideToastTimer As System.Windows.Threading.DispatcherTimer
-    Private _Balloon As WarningBallon.WarningBalloonControl
 
 #End Region
 
@@ -110,17 +103,14 @@ Partial Public Class PresenterWindow
 
     '   Keys used to define application settings for storing the Ethernet ID and IP address.  So that
     '   the settings can be retrieved.
-    Private Const LockboxKey_SaveEthernetIp As String = "EthernetIp"
     ''' <summary>
     ''' Stored settings are retrieved by these key strings. Renaming either key leaves values saved
     ''' under the old name unreachable.
     ''' </summary>
-    Private Const LockboxKey_SaveEthernetId As String = "EthernetId"
 
 #End Region
 
     '   The Timer that prints AutoSave reports for VR files.
-    Private _AutosavePlTimer As System.Windows.Forms.Timer
 
     '   The export folder (file path) for the auto generated report files.
     Private _ExportPlFilePath As String
@@ -138,7 +128,6 @@ Partial Public Class PresenterWindow
 
     '   Flag that indicates whether a Playlist is selected or not, this to
     '   enable or disable the Start Button.
-    Private _IsPlSelected As Boolean
 
     '   A flag that prevents the user from starting the pending (next template ) session.
     '   This is useful for those scenarios those require the current session to end in order
@@ -146,7 +135,6 @@ Partial Public Class PresenterWindow
     '   end the current session before starting the next session.
     Private _ForceEndSession As Boolean
 
-    Private _SlideShowExecutionType As SlideShowExecutionType
 
     '   An instance of the class responsible for participant validation logic.
     '   The reason we created a separate and new instance of such a manager instead of using
@@ -175,7 +163,6 @@ Partial Public Class PresenterWindow
 
     'When Operator End and Restart session from view report then this flag is used
     'which will redirect operator to view report window
-    Private _BackToReportsView As Boolean
 
     'This is the number of participants initially, when Initial Participant List is Importing.
     Private _InitialParticipantCount As Integer
@@ -188,7 +175,6 @@ Partial Public Class PresenterWindow
     ''' </summary>
     Private _TempTimelineFilters As BindingList(Of PollModels.TimelineFilter)
 
-    Private _isJoinedActivePoll As Boolean
 
 #End Region
 
@@ -201,12 +187,10 @@ Partial Public Class PresenterWindow
     ''' Ticks on the dispatcher thread, so hiding the sidebar from the Tick handler needs no
     ''' Dispatcher.Invoke.
     ''' </summary>
-    Private _HideSettingsSidebarTimer As DispatcherTimer
     ''' <summary>
     ''' Counted in seconds, while DispatcherTimer.Interval is a TimeSpan, so the value must be
     ''' converted when applied.
     ''' </summary>
-    Private _SidebarAutoHideTime As Integer 'in seconds
 
     Private _LocalSubscriptionSettingsMngr As LocalSubscriptionSettingsManager
 
@@ -219,9 +203,6 @@ Partial Public Class PresenterWindow
     ''' The three response operation codes must stay distinct from one another, or two operations
     ''' would become indistinguishable.
     ''' </summary>
-    Private Const ResponseOperationAdd As String = "ADD"
-    Private Const ResponseOperationRemove As String = "REMOVE"
-    Private Const ResponseOperationRemoveAll As String = "REMOVE_ALL"
     ''' <summary>
     ''' A cap of 100 operations per tick, with ticks every 250 ms, limits participant work to 400
     ''' operations per second. For example, a burst of 1,000 queued operations needs 10 ticks, about
@@ -232,7 +213,6 @@ Partial Public Class PresenterWindow
     ''' 250 ms gives four ticks per second. A smaller value shows queued changes sooner but runs the
     ''' tick handler more often.
     ''' </summary>
-    Private Const ParticipantBatchIntervalMs As Integer = 250
     ''' <summary>
     ''' A single response batch has two limits: a count of 500 operations here, and the 100 ms time
     ''' budget below.
@@ -256,42 +236,33 @@ Partial Public Class PresenterWindow
     ''' <summary>
     ''' ConcurrentQueue accepts Enqueue and TryDequeue from any thread without an outer lock.
     ''' </summary>
-    Private _ParticipantOpQueue As ConcurrentQueue(Of ParticipantBatchOp)
 
     ''' <summary>
     ''' A DispatcherTimer raises Tick on its dispatcher's thread. Tick code can therefore touch WPF
     ''' controls directly, but a long tick blocks the UI.
     ''' </summary>
-    Private _ParticipantBatchTimer As DispatcherTimer
 
-    Private _ParticipantBatchProcessing As Boolean
 
     ''' <summary>
     ''' Same thread-safe queue behaviour as _ParticipantOpQueue, but for response operations.
     ''' </summary>
-    Private _ResponseOpQueue As ConcurrentQueue(Of ResponseBatchOp)
     ''' <summary>
     ''' SemaphoreSlim is IDisposable and should be disposed when the worker stops. If it was created
     ''' with a maximum count, releasing it past that count throws SemaphoreFullException.
     ''' </summary>
-    Private _ResponseQueueSignal As SemaphoreSlim
     ''' <summary>
     ''' Integer flag (0 or 1) so that Interlocked can test and set it atomically; Interlocked has no
     ''' Boolean form.
     ''' </summary>
-    Private _ResponseWorkerStarted As Integer
     ''' <summary>
     ''' Same 0-or-1 Integer convention as _ResponseWorkerStarted.
     ''' </summary>
-    Private _ResponseWorkerStopping As Integer
     ''' <summary>
     ''' Same 0-or-1 Integer convention, switchable with Interlocked.
     ''' </summary>
-    Private _ResponseQueueSignaled As Integer
     ''' <summary>
     ''' Same 0-or-1 Integer convention as the other response-worker flags.
     ''' </summary>
-    Private _ResponseBatchInProgress As Integer
 
 #End Region
 
@@ -324,7 +295,6 @@ Partial Public Class PresenterWindow
     ''' Same 0-or-1 Integer convention as _PollingResponsesSaveWorkerStarted, so it can be switched
     ''' atomically.
     ''' </summary>
-    Private _PollingResponsesSaveWorkerStopping As Integer
     ''' <summary>
     ''' Same 0-or-1 Integer convention; a plain Boolean could not take part in an Interlocked
     ''' compare-and-set.
@@ -347,23 +317,17 @@ Partial Public Class PresenterWindow
     ''' ConcurrentDictionary allows lookups and updates from several threads without an outer lock.
     ''' A compound step such as "check, then add" still needs GetOrAdd or TryAdd to stay atomic.
     ''' </summary>
-    Private _PollingIdToUniqueIdMap As ConcurrentDictionary(Of Integer, String)
     ''' <summary>
     ''' Same thread-safety rule as _PollingIdToUniqueIdMap. Both maps are keyed by the same Integer
     ''' polling ID.
     ''' </summary>
-    Private _PollingIdToSnMap As ConcurrentDictionary(Of Integer, String)
-    Private _VotingMemoryCleanupInProgress As Boolean
 #End Region
 
 
-    Private _Loger As LoggingLibrary.Logging
-    Private _LogerTest As LoggingLibrary.Logging
 
 #Region "Extra: SlideShow Polling Members"
 
     '   Provides access to the HardwarePollingManager interface exposed by the HardwarePollingManager class.
-    Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
 
     ''' <summary>
     ''' Holds the list of ParticipantID for each KeypadID.
@@ -377,7 +341,6 @@ Partial Public Class PresenterWindow
     Dim _DictKeypadIdParticipantPollingId As Dictionary(Of String, Integer)
 
 
-    Private _AdhocIsConnectedToInternet As Boolean
     ''' <summary>
     ''' Holds the total number of KeypadResponse, for a polling session, that exist in the database.
     ''' </summary>
@@ -390,8 +353,6 @@ Partial Public Class PresenterWindow
     ''' <summary>
     ''' Dim at class level declares a Private field; it starts as False until assigned.
     ''' </summary>
-    Dim _ByPassAutoDetectionPrompt As Boolean
-    Dim _ByPassStartPollingPrompt As Boolean
 
     ''' <summary>
     ''' Maps a group name to its key. A Dictionary rejects a duplicate key passed to Add, so each
@@ -406,12 +367,9 @@ Partial Public Class PresenterWindow
 
 #Region "Variables Added As a part of TownVote Release, 2023"
 
-    Private ClickerParticipants As Integer
 
     '   OperatorPanel holds the module of Election App wher all the PollType creation begins.
-    Private OperatorPanel As ElectionOperatorView 'OperatorPanel = OperatorView, Who is playlist creator or ElectionOperator can access this panel.
 
-    Private OperatorPanelViewModel As OperatorPanelViewModel
 
     ''' <summary>
     ''' Timer used to debounce TownVote settings persistence after app-level property changes.
@@ -446,7 +404,6 @@ Partial Public Class PresenterWindow
 
 #Region "Version Members"
 
-    Private _AppVersionTag As String
 
     ''' <summary>
     ''' Flag that holds if the logging will be enabled or not
@@ -460,28 +417,18 @@ Partial Public Class PresenterWindow
     ''' <summary>
     '''   Holds the full path to the import image file folder
     ''' </summary>
-    Private _ImportedSlideImageFilesFolderPath As String
 
-    Private _PendingView As String
 
-    Private _SlideShowType As SlideShowTypeEnumeration
 
-    Private _AudienceDeviceType As AudienceDeviceTypeEnumeration
 
-    Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
 
-    Private _SlideDeckSource_ImportPptxFullPathName As String
 
-    Private _SlideDeckSource_TemplateSessionKey As String
 
 #End Region
 
 
 #Region "Drag Drop Branding Image"
-    Private _IsDragging As Boolean
 
-    Private _DragOriginPoint As Point
-    Private _LockboxKey_AppVersionLastLaunched As String
 #End Region
 
     ''' <summary>
@@ -495,10 +442,7 @@ Partial Public Class PresenterWindow
 #Region "Extra: OPERATORVIEW MainMembers -- Hub Proxy Members"
 
     '   OperatorPollHubProxy: Provides controlled access communciate with the remote PollHub.
-    Friend WithEvents OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
-    Private _IsConnectedToCloudVoteHub As Boolean
     'the participant view model for chart
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
     Private _IsOperatorAuthenticated As Boolean
 
 #End Region
@@ -539,7 +483,6 @@ Partial Public Class PresenterWindow
     ''' </summary>
     Private _IsPollingSessionActivated As Boolean
 
-    Private _IsJoinedToPollingSession As Boolean
 
     'These fields are used to implement the pending spinner view for addition of participant.
     Private _NumberOfParticipantRegistrationsStarted As Integer
@@ -568,7 +511,6 @@ Partial Public Class PresenterWindow
     ''' vote responses recorded to server will be passed to OperatorView's Hub proxy faster as more time passes.  After 80 seconds
     ''' have passed from the beginning of the timer, then a check (time event will be triggered) will occur every 10 seconds.
     ''' </remarks>
-    Private _OffflinePollingTimerIntervalInSeconds As Double
 
 #End Region
 
@@ -584,24 +526,18 @@ Partial Public Class PresenterWindow
     '''      Participant information must be instantiated, edited, and uploaded using the active poll session.  Therefore we cannot use the
     '''      "ActiveTemplateSession" in the Explore Templates View.
     ''' </remarks>
-    Private _ActivePollingTemplateSessionKey As String
-    Private _ActivePollingSessionKey As String
-    Private _ActivePollingSessionHeader As SessionHeader
 
     Private _PreviousActivePollSlideOrdinal As Integer
     Private _PreviousPollingState As PollModels.Session.PollingStateEnumeration
     Private _LengthOfParticipantKey As Integer
-    Private _NumberOfAnswers As Integer
 
     ''' <summary>
     ''' Account name for the proxy storage account or what is dubbed as "production home."  This is set from the AppSetting file.
     ''' </summary>
-    Private _StorageAccountName As String
 
     ''' <summary>
     ''' Account key for the proxy storage account.  This is set from the AppSetting file.
     ''' </summary>
-    Private _StorageAccountKey As String
 
     Private _MyCloudPollService As PollServiceLibrary.PollService
     Private _MyLocalPollService As PollServiceLibrary.PollService
@@ -627,7 +563,6 @@ Partial Public Class PresenterWindow
 
     '   Current active polling session.
     Private _ActivePollingSession As PollModels.Session
-    Private _ActiveTemplateSession As PollModels.Session
 
 
     Private _MyPollingSessionResourcesPath As String
@@ -671,25 +606,17 @@ Partial Public Class PresenterWindow
 #End Region
 
     'the report type list
-    Private _ReportTypeList As List(Of ReportType)
 
     'Online and Offline Grid Soring Column Name
-    Private _SortingOnlineColumn As String
-    Private _SortingOfflineColumn As String
 
     'Online and Offline Grid Soring Direction
-    Private _SortOfflineDirection As ListSortDirection
     ''' <summary>
     ''' ListSortDirection.Ascending has the value 0, so this field means Ascending until it is
     ''' assigned.
     ''' </summary>
-    Private _SortOnlineDirection As ListSortDirection
 
-    Private _IsOnlineTab As Boolean
 
     'This flag is used to indicate OfflineSupport
-    Private _OfflineSupport As Boolean
-    Private _SortingEnabled As Boolean
 
 #Region "ParticipantGrid Sort Debouncing"
 
@@ -713,9 +640,7 @@ Partial Public Class PresenterWindow
 
 #Region "ProjectorView Setting's Members"
     'This Flag holds whether the ProjectorView is tuned ON or OFF by Operator.
-    Private _IsProjectorViewEnabled As Boolean
     'Flag that defines that if WebProjector View is on or off.
-    Private _IsWebProjectorAllowed As Boolean
 #End Region
 
 #Region "Operator Cancel or restart Polling"
@@ -727,7 +652,6 @@ Partial Public Class PresenterWindow
     ''' <summary>
     ''' Shared, so every instance of this class reads and writes the same keypad serial number.
     ''' </summary>
-    Private Shared _KeypadSN As String
 
 #End Region
 
@@ -743,7 +667,6 @@ Partial Public Class PresenterWindow
     Dim tempResponsePerAnswersCount As Dictionary(Of Integer, Integer)
 
     '-- passed startup parameters to the application.
-    Private _StartupParameters As String
 
     'The session key that the operator/vendor has selected and wants to view the report.
     Private _ShowEndSessionViewSessionKey As String
@@ -761,14 +684,12 @@ Partial Public Class PresenterWindow
     ''' re-initializing the hardware is costly to the overall performance of the application, therefore the hardware
     ''' should only be intialized once for each polling session or tempalte.
     ''' </remarks>
-    Private _PlaylistUnsavedSessionFlag As Boolean
 
     ''' <summary>
     ''' To enbale or disable the KyeboardKeys [1 to 9, A to Z]
     ''' </summary>
     Private _EnabledKeys As List(Of Key)
 
-    Private _ActiveFilterSlidePollOrdinal As Integer
 
 #Region "Events"
     ''' <summary>
@@ -785,16 +706,12 @@ Partial Public Class PresenterWindow
     ''' A CancellationTokenSource cannot be reset once cancelled; a later cancellable run needs a
     ''' new source. It is IDisposable.
     ''' </summary>
-    Private audioPlayTokenSource As CancellationTokenSource
 
-    Private _IsAutoOpenPolling As Boolean
 
-    Private _UpdateChartData As Boolean
 
     ''' <summary>
     ''' Collection of list items that contain the LateComer ViewModels holding state information.
     ''' </summary>
-    Private _LateComersViewModels As ObservableCollection(Of ParticipantViewModel)
 
     ''' <summary>
     ''' If a deferred LINQ query is assigned here, every enumeration re-runs that query against its
@@ -803,16 +720,11 @@ Partial Public Class PresenterWindow
     Private _ExistingLateComersKeypadSn As IEnumerable(Of String)
 
 
-    Private _ElectionAppStateManager As ElectionAppStateManager
-
-    Private _SessionState As PollingSessionState
 
 
-    Private ElectionParticipantListViewModel As ElectionAppControlLibrary.ElectionParticipantListViewModel
-    Private ResumeSessionActionState As ResumeSessionActionState
+
     Private OnlineParticipantsManageCloumnsMetaData As CloudVoteAPIViewModels.ViewModels.ParticipantList.GlobalListMetaDataGetViewModel
 
-    Private _TownvoteTemplateSettings As TemplateSettingGetViewModel
     ''' <summary>
     ''' Declared without an As clause, so its type is Object. It starts as Nothing, not False.
     ''' </summary>
@@ -831,7 +743,6 @@ Partial Public Class PresenterWindow
     Private IsRestored As Boolean
 
     Private VotingGrid As VotingGrid
-    Private MyActiveElectionAppUserControl As ElectionAppUserControl
     Private IsLastPollingSessionOnProjectorScreen As Boolean
     Private AutoPreview As Boolean
 
@@ -850,7 +761,6 @@ Partial Public Class PresenterWindow
     Private _ExitButtonPressed As Boolean
 #End Region
 
-    Private CurrentPreVoteVM As PreVoteViewModel
 
     ''' <summary>
     ''' Flag that indicates if base is initializing for the pre vote screen or not.
@@ -865,16 +775,13 @@ Partial Public Class PresenterWindow
     Private _ProcessLaterPressed As Boolean
 #Region "Base Reconnecting Members"
 
-    Private ReconnectingBases As Boolean
     ''' <summary>
     ''' Declared without an As clause, so it is typed Object and starts as Nothing.
     ''' </summary>
-    Private reconnectFromTownVoteMain
     ''' <summary>
     ''' Dim at class level declares a Private field. Without an As clause it is an Object that
     ''' starts as Nothing.
     ''' </summary>
-    Dim isStarting
 
 #End Region
 
@@ -886,264 +793,156 @@ Partial Public Class PresenterWindow
     ''' WithEvents: Handles clauses follow whichever instance is assigned, and assigning Nothing
     ''' unhooks them.
     ''' </summary>
-    Friend WithEvents Presenter As PresenterWindow
     ''' <summary>
     ''' WithEvents, so replacing this instance re-targets its Handles-bound handlers.
     ''' </summary>
-    Friend WithEvents LoadingSpinner As LoadingSpinnerControl.LoadingSpinnner
 
 #Region "OperatorView"
 
-    Friend WithEvents ContainerView As Grid
 
-    Friend WithEvents TopMessageBanner As Grid
 
 #Region "SlideShowSetupView and SlideShowTypeView"
 
-    Friend WithEvents SlideShowSetupView As Grid
 
-    Friend WithEvents imgBrandLogo As Image
 
-    Friend WithEvents TabSlideShowSettings As Button
 
-    Friend WithEvents SlideShowSettingsLabel As TextBlock
 
-    Friend WithEvents TabAudienceSettings As Button
 
-    Friend WithEvents AudienceSettingsLabel As TextBlock
 
-    Friend WithEvents TabSlideDeckSettings As Button
 
-    Friend WithEvents SyncView As Grid
 
-    Friend WithEvents SyncPageTitle As TextBlock
 
-    Friend WithEvents SyncPageSubtitle As TextBlock
 
-    Friend WithEvents SyncStatusTextBlock As TextBlock
 
-    Friend WithEvents SlideShowTypeView As Grid
 
-    Friend WithEvents SlideShowOnlineButton As Button
 
-    Friend WithEvents SlideShowOfflineButton As Button
 
-    Friend WithEvents SlideShowTypeNextButton As Button
 
 #End Region
 #Region "AudienceDeviceTypeView and ParticipantListView"
 
-    Friend WithEvents AudienceDeviceTypeView As Grid
-
-    Friend WithEvents AudienceDeviceTypeButton_KeypadsOnly As Button
-
-    Friend WithEvents AudienceDeviceTypeButton_WebpadsOnly As Button
-
-    Friend WithEvents AudienceDeviceTypeButton_BothKeypadsAndWebpads As Button
-
-    Friend WithEvents UseParticipantListCheckBox As CheckBox
 
 
-    Friend WithEvents AudienceDeviceTypePreviousButton As Button
 
-    Friend WithEvents AudienceDeviceTypeNextButton As Button
+
+
+
+
 
     'Sheets Changes 
-    Friend WithEvents ParticipantListView As Grid
 
-    Friend WithEvents spnParticipantList As StackPanel
 
-    Friend WithEvents PLValidationError As StackPanel
 
-    Friend WithEvents tblPLValidationError As TextBlock
 
-    Friend WithEvents ParticipantKeypadIDTextBox As TextBox
 
-    Friend WithEvents ParticipantTagTextBox As TextBox
 
-    Friend WithEvents ParticipantListAddButton As Button
 
-    Friend WithEvents ParticipantListBox As ListBox
 
-    Friend WithEvents tbkTotalParticipant As TextBlock
 
-    Friend WithEvents ParticipantListDeleteButton As Button
 
-    Friend WithEvents ParticipantListClearButton As Button
 
-    Friend WithEvents ParticipantListViewPreviousButton As Button
 
-    Friend WithEvents ImportParticipantListButton As Button
 
-    Friend WithEvents ExportParticipantListButton As Button
 
-    Friend WithEvents ParticipantListViewNextButton As Button
 
 #End Region
 #Region "ExploreTemplatesSource and TemplateActionButtonsView"
 
-    Friend WithEvents SlideDeckSourceTypeView As StackPanel
-
-    Friend WithEvents btnAllTemplates As Button
-
-    Friend WithEvents btnPlaylists As Button
 
 
-    Friend WithEvents TemplateListViewerControl As ListViewerControl.ListViewerControl
-
-    Friend WithEvents PlaylistsListViewerControl As ListViewerControl.ListViewerControl
-
-    Friend WithEvents NavigationPanel As StackPanel
-
-    Friend WithEvents SlideDeckSourceTypeViewPreviousButton As Button
-
-    Friend WithEvents ImportNewTemplateButton As Button
-
-    Friend WithEvents JoinActivePollButton As Button
-
-    Friend WithEvents btnStartPresentation As Button
-
-    Friend WithEvents btnDeletePlaylist As Button
 
 
-    Friend WithEvents SlideShowSetupViewFooterMessage As TextBlock
+
+
+
+
+
+
+
+
+
 
 #End Region
 #Region "LocalPolledSessionsView"
 
-    Friend WithEvents LocalPolledSessionsView As Grid
-
-    Friend WithEvents PollListViewerControl As ListViewerControl.ListViewerControl
-
-    Friend WithEvents PollsToBeUploadedMessage As TextBlock
-
-    Friend WithEvents EZVotePollsToBeUploadedMessage As TextBlock
-
-    Friend WithEvents UploadPollsButton As Button
-
-    Friend WithEvents DeleteButton As Button
-
-    Friend WithEvents ReportsButton As Button
-
-    Friend WithEvents ReportSettingsPopup As Grid
-
-    Friend WithEvents ReportTypeComboBox As ComboBox
-
-    Friend WithEvents AllDataReportSettingsView As StackPanel
-
-    Friend WithEvents ResultsPerQuestionReportSettingsView As StackPanel
-
-    Friend WithEvents SlideComparisonReportSettingsView As StackPanel
-
-    Friend WithEvents SlideComparisonReportFirstSlideComboBox As ComboBox
-
-    Friend WithEvents SlideComparisonReportSecondSlideComboBox As ComboBox
 
 
-    Friend WithEvents LocalPolledSessionsViewFooterMessage As TextBlock
+
+
+
+
+
+
+
+
+
+
+
+
+
 
 #End Region
 #Region "SlideShowAudienceView and SlideShowPollingView"
 
-    Friend WithEvents SlideShowAudienceView As Grid
 
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
 
-    Friend WithEvents OperatorView As Grid
 
-    Friend WithEvents OperatorViewTranslateTransform As System.Windows.Media.TranslateTransform
 
-    Friend WithEvents OperatorPollingControlsArea As System.Windows.Controls.Border
 
-    Friend WithEvents MySlideShowPollingControl As SlideShowPollingControl.SlideShowPollingControl
 
-    Friend WithEvents NoSlideDeckSettingsButton As Button
 
-    Friend WithEvents NumberButtonsControl As Grid
 
-    Friend WithEvents JoinCodeView As Grid
 
-    Friend WithEvents JoinCodeViewMessage As Grid
 
-    Friend WithEvents tbJoinMessage As TextBlock
 
-    Friend WithEvents tbJoinMessageKey As TextBlock
 
 #End Region
 #Region "ElectionOperatorView"
 
-    Friend WithEvents ElectionOperatorView As Grid
 
-    Friend WithEvents MyElectionAppUserControl As ElectionAppUserControl
 
 
     'This variable will handle the MainLayout View for all three basing.
-    Friend WithEvents MyPreVoteElectionApp As ElectionAppControlLibrary.PreVote
-
-    Friend WithEvents MyElectionMainAppUserControl As MainLayout
-
-    Friend WithEvents ElectionOperatorSetupView As Grid
-
-    Friend WithEvents imgBrandLogoForTownVote As Image
 
 
-    Friend WithEvents spnElectionsParticipantList As StackPanel
-
-    Friend WithEvents ElectionParticipantKeypadIDTextBox As TextBox
-
-    Friend WithEvents ElectionParticipantTagTextBox As TextBox
-
-    Friend WithEvents ElectionParticipantListAddButton As Button
-
-    Friend WithEvents ElectionParticipantListBox As ListBox
-
-    Friend WithEvents tbkTotalParticipantElections As TextBlock
-
-    Friend WithEvents ElectionParticipantListDeleteButton As Button
-
-    Friend WithEvents ElectionParticipantListClearButton As Button
-
-    Friend WithEvents ImportElectionParticipantListButton As Button
-
-    Friend WithEvents ExportElectionParticipantListButton As Button
 
 
-    Friend WithEvents ElectionParticipantListViewNextButton As Button
 
 
-    Friend WithEvents ElectionSetupViewFooterMessage As TextBlock
 
-    Friend WithEvents elpsConnectivityIndicator As Ellipse
 
-    Friend WithEvents tblAppVersionFooter As TextBlock
+
+
+
+
+
+
+
+
+
+
+
+
 
 #End Region
 #Region "TriviaOperatorView"
 
-    Friend WithEvents TriviaOperatorView As Grid
 
-    Friend WithEvents MyTriviaGameAppUserControl As TriviaGameAppControlLibrary.TriviaGameAppUserControl
 
 #End Region
 #Region "CategoriesOperatorView - Category Game App"
 
-    Friend WithEvents CategoriesOperatorView As Grid
 
-    Friend WithEvents MyCategoryGameAppUserControl As CategoryGameAppControlLibrary.CategoryGameAppUserControl
 
 #End Region
 #Region "ScholarOperatorView"
 
-    Friend WithEvents ScholarOperatorView As Grid
 
-    Friend WithEvents MyScholarGameAppUserControl As ScholarGameAppControlLibrary.ScholarGameAppUserControl
 
 #End Region
 #Region "JoinedToWebPollView"
 
-    Friend WithEvents JoinedToWebPollView As Grid
 
-    Friend WithEvents WebPollConnectionStatusTextBlock As TextBlock
 
 #End Region
 #End Region
@@ -1151,166 +950,86 @@ Partial Public Class PresenterWindow
 #Region "GENERIC POPUP AND PROGRESS BAR"
 
 
-    Friend WithEvents tbpGeneric As TwoButtonPrompt.TwoButtonPrompt
-
-    Friend WithEvents mbpGeneric As TwoButtonPrompt.MultiButtonPrompt
-    Friend WithEvents tutorialPlayer As WelneVex.MediaPlayerMain
-    Friend WithEvents HideTutorialBtn As Button
-
-    Friend WithEvents LongOperationPopup As StackPanel
-
-    Friend WithEvents LongOperationPopupImage As Image
-
-    Friend WithEvents LongOperationPopupTitle As TextBlock
-
-    Friend WithEvents LongOperationPopupSubtitle As TextBlock
-
-    Friend WithEvents GenericPopupBody As StackPanel
-
-    Friend WithEvents AuthenticationPopupBody As StackPanel
-
-    Friend WithEvents AccessKeyTextBox As TextBox
-
-    Friend WithEvents PasswordBox As PasswordBox
-
-    Friend WithEvents RememberMeCheckBox As CheckBox
 
 
-    Friend WithEvents ProxySettingsPopupBody As StackPanel
-
-    Friend WithEvents rbtnAutoProxy As RadioButton
-
-    Friend WithEvents rbtnManualProxy As RadioButton
-
-    Friend WithEvents txtProxyAddress As TextBox
-
-    Friend WithEvents txtProxyPort As TextBox
-
-    Friend WithEvents txtProxyUserName As TextBox
-
-    Friend WithEvents pbxProxyPassword As PasswordBox
-
-    Friend WithEvents cbxUseDefaultCreds As CheckBox
 
 
-    Friend WithEvents DownloadTemplatesPopupBody As StackPanel
 
-    Friend WithEvents DownloadTemplatesStatusTextBlock As TextBlock
 
-    Friend WithEvents ResumeSessionPopupBody As StackPanel
 
-    Friend WithEvents ResumeSessionRestoringTopicListMsg As StackPanel
 
-    Friend WithEvents ResumeSessionSetParticipantGroupMsg As StackPanel
 
-    Friend WithEvents ResumeSessionGettingSessionInformationMsg As StackPanel
 
-    Friend WithEvents ResumeSessionStartingOnlineSessionMsg As StackPanel
 
-    Friend WithEvents ResumeSessionOpeningPollMsg As StackPanel
 
-    Friend WithEvents ResumeSessionFinalMsg As StackPanel
 
-    Friend WithEvents UploadPollsPopupBody As StackPanel
 
-    Friend WithEvents UploadPollsStatusTextBlock As TextBlock
 
-    Friend WithEvents InitializeHardwarePopupBody As StackPanel
 
-    Friend WithEvents InitializeHardwareStatusTextBlock As TextBlock
 
-    Friend WithEvents CreatePollPopupBody As StackPanel
 
-    Friend WithEvents CreatePollStatusTextBlock As TextBlock
 
-    Friend WithEvents MetadataPopupBody As StackPanel
 
-    Friend WithEvents MetadataListBox As ItemsControl
 
-    Friend WithEvents ReviewPLBody As StackPanel
 
-    Friend WithEvents hicLateComers As ItemsControl
 
-    Friend WithEvents hicParticipants As ItemsControl
-    Friend WithEvents tbNoLateComers As TextBlock
-    Friend WithEvents tbNoParticipantExists As TextBlock
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
     'Sheets changes
-    Friend WithEvents btnSwapColumns As Button
-
-    Friend WithEvents SaveDataPopupBody As StackPanel
-
-    Friend WithEvents btnDontSaveData As Button
-
-    Friend WithEvents btnSaveDataCancel As Button
-
-    Friend WithEvents AnywhereHardwarePromptPopupBody As StackPanel
-
-    Friend WithEvents CreatePlaylistPopupBody As StackPanel
 
 
-    Friend WithEvents txtPlaylistName As TextBox
-
-    Friend WithEvents txtDescription As TextBox
 
 
-    Friend WithEvents TimelineFiltersPopupBody As StackPanel
-
-    Friend WithEvents ProgressBarSlider As Shapes.Rectangle
-
-    Friend WithEvents ProgressBarTranslateTransform As System.Windows.Media.TranslateTransform
-
-    Friend WithEvents GenericPopupFooter As StackPanel
-
-    Friend WithEvents HidePopupFooter As StackPanel
-
-    Friend WithEvents AuthenticationPopupFooter As StackPanel
-
-    Friend WithEvents DownloadTemplatesPopupFooter As StackPanel
-
-    Friend WithEvents InitializeHardwarePopupFooter As StackPanel
-
-    Friend WithEvents CreatePollPopupFooter As StackPanel
-
-    Friend WithEvents MetadataPopupFooter As StackPanel
-
-    Friend WithEvents ProxySettingsPopupFooter As StackPanel
-
-    Friend WithEvents ElectionEndSessionFooter As StackPanel
-
-    Friend WithEvents EndSessionFooter As StackPanel
 
 
-    Friend WithEvents btnReviewPL As Button
-
-    Friend WithEvents btnCheckLateComers As Button
 
 
-    Friend WithEvents btnImportPL As Button
-
-    Friend WithEvents btnSaveCurrentPL As Button
-
-    Friend WithEvents btnStartNextTemplate As Button
-
-    Friend WithEvents CreatePlaylistPopupFooter As StackPanel
-
-    Friend WithEvents btnSavePlaylist As Button
-
-    Friend WithEvents TimelineFiltersPopupFooter As StackPanel
-
-    Friend WithEvents CloseAppPopupFooter As StackPanel
-
-    Friend WithEvents btnGoToStart As Button
-
-    Friend WithEvents btnExitApp As Button
-
-    Friend WithEvents CloseElectionAppPopupFooter As StackPanel
-
-    Friend WithEvents ElectionAutoSaveMsg As TextBlock
 
 
-    Friend WithEvents SettingSidebar As Grid
-    Friend WithEvents SettingsPopup As Image
-    Friend WithEvents TutorialBtn1 As Button
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
+
 
 
 #End Region
@@ -1320,29 +1039,23 @@ Partial Public Class PresenterWindow
     ''' <summary>
     ''' The section of the ParticipantListView that allows for online polling Setup and Offline polling Setup.
     ''' </summary>
-    Friend WithEvents AnywherePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
     ''' <summary>
     ''' Same control type as AnywherePollingSlideShowSetupControl, but a separate instance with its
     ''' own state.
     ''' </summary>
-    Friend WithEvents MobilePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
-    Friend WithEvents TutorialBtn As Button
 
 
 
-    Friend WithEvents MobilePollingSettingsMenuFooter As StackPanel
 
 #End Region
 
 #Region "Toast Message"
 
-    Friend WithEvents ToastMessageMainGrid As Grid
-    Friend WithEvents imgToastLogo As Image
 
-    Friend WithEvents ToastMessageWithHyperlinkMainGrid As Grid
 
 #End Region
 
 #End Region
 
 End Class
+End Namespace

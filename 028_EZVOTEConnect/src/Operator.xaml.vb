@@ -5,24 +5,15 @@ Imports ElectionAppControlLibrary.ElectionAppUserControl
 Imports LoggingLibrary
 Imports PollModels
 
-Partial Public Class [Operator]
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
     Implements IDisposable
 
 #Region "Properties"
-    Private _LogerTest As Logging
-    Private OperatorPanel As OperatorPanel
-    Private OperatorPanelViewModel As OperatorPanelViewModel
-    Private ElectionParticipantListViewModel As ElectionParticipantListViewModel
-    Private OnlineParticipantsManageCloumnsMetaData As CloudVoteAPIViewModels.ViewModels.ParticipantList.GlobalListMetaDataGetViewModel
-    Private VotingGrid As VotingGrid
-    Private MyActiveElectionAppUserControl As ElectionAppUserControl
 
-    Private _GroupingField As String
 
-    Friend WithEvents MyElectionAppUserControl As ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
 #End Region
 
     ''' <summary>
@@ -43,16 +34,16 @@ Partial Public Class [Operator]
 
             mainScreenControl.SetCustomAnswerText(mainControl.GetAnswerOptionSettings())
             RefreshParticipants(onlineParticipants, True)
-            mainScreenControl.SetPollType(PollingType.Election)
+            mainScreenControl.SetPollType(PollingType.Preload)
 
             ' Here the switch is on the projector control's current grid type rather than a
             ' parameter. UpdateGridType has already set that type before the projector path is
             ' taken.
             Select Case mainScreenControl.CurrentGridType
-                Case VotingGridTypeEnum.AnswerOptions
+                Case VotingGridTypeEnum.AnswersGrid
                     mainScreenControl.SetAnswers(answers, True)
                     mainScreenControl.ApplyAnswerGridSettings()
-                Case VotingGridTypeEnum.ParticipantGrid
+                Case VotingGridTypeEnum.ParticipantsGrid
                     SetupParticipantGrid(groupingField, mainScreenControl)
                 Case VotingGridTypeEnum.NoGrid
                     mainScreenControl.ApplyNoGridSettings(noGridLayout)
@@ -77,7 +68,7 @@ Partial Public Class [Operator]
     ''' <param name="gridType">An enum of election grid type</param>
     ''' <param name="noGridLayout">The noGrid layout content</param>
     ''' <param name="SessionVotingRule">The session voting rules</param>
-    Private Sub PreviewElectionQuestionEvent_Handler(currentQuestion As ElectionQuestion, questionText As String, answers As List(Of ElectionAnswer), gridSettings As QuestionGridSettings, groupingField As String, gridType As VotingGridTypeEnum, noGridLayout As List(Of String), SessionVotingRule As VotingRule)
+    Private Sub PreviewElectionQuestionEvent_Handler(currentQuestion As ElectionQuestion, questionText As String, answers As List(Of ElectionAnswer), gridSettings As QuestionGridSettings, groupingField As String, gridType As VotingGridTypeEnum, noGridLayout As List(Of String), SessionVotingRule As ElectionAppControlLibrary.VotingRule)
         Try
             Dim blockedGroups As List(Of String)
             Dim allowedGroups As List(Of String)
@@ -103,9 +94,9 @@ Partial Public Class [Operator]
             ' question's rule never touch the shared session rule. The clone carries the session
             ' rule's own Rule value, so Rule is set back to Session afterwards to keep the
             ' question marked as session-driven for later previews.
-            If currentQuestion.VotingRule.Rule = VotingRuleEnum.Session Then ' To fetch the session voting rule value if use question voting rule value
+            If currentQuestion.VotingRule.Rule = VotingRuleEnum.SessionRule Then ' To fetch the session voting rule value if use question voting rule value
                 currentQuestion.VotingRule = SessionVotingRule.Clone()
-                currentQuestion.VotingRule.Rule = VotingRuleEnum.Session
+                currentQuestion.VotingRule.Rule = VotingRuleEnum.SessionRule
             End If
 
             OperatorPanelViewModel?.MyActiveElectionAppUserControl.SetVotingRules(SessionVotingRule, currentQuestion.VotingRule)
@@ -127,12 +118,12 @@ Partial Public Class [Operator]
 
                 mainScreenControl.SetCustomAnswerText(mainControl.GetAnswerOptionSettings())
                 RefreshParticipants(onlineParticipants, True)
-                mainScreenControl.SetPollType(PollingType.Election)
+                mainScreenControl.SetPollType(PollingType.Preload)
                 Select Case gridType
-                    Case VotingGridTypeEnum.AnswerOptions
+                    Case VotingGridTypeEnum.AnswersGrid
                         mainScreenControl.SetAnswers(answers, True)
                         mainScreenControl.ApplyAnswerGridSettings()
-                    Case VotingGridTypeEnum.ParticipantGrid
+                    Case VotingGridTypeEnum.ParticipantsGrid
                         SetupParticipantGrid(groupingField, mainScreenControl)
                     Case VotingGridTypeEnum.NoGrid
                         mainScreenControl.ApplyNoGridSettings(noGridLayout)
@@ -218,7 +209,7 @@ Partial Public Class [Operator]
         ApplyVotingGridSettingToVotingGridScreen()
         ' Fonts are re-applied only for non-answer grids. Answer grids get their layout from
         ' ApplyAnswerGridSettings instead.
-        If control.CurrentGridType <> VotingGridTypeEnum.AnswerOptions Then
+        If control.CurrentGridType <> VotingGridTypeEnum.AnswersGrid Then
             control.ChangeFontHandler()
             MyElectionAppUserControl.ChangeFontHandler()
             OperatorPanelViewModel.MyActiveElectionAppUserControl.ChangeFontHandler()
@@ -234,13 +225,13 @@ Partial Public Class [Operator]
             ' An answer-options grid is turned into an all-responses participant view, sized from
             ' the last participant grid settings. For example, 4 rows by 5 columns shows 20
             ' participants.
-            Dim oldGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.ParticipantGrid)
-            If control.CurrentGridType = VotingGridTypeEnum.AnswerOptions Then
+            Dim oldGridSettings As QuestionGridSettings = MyElectionMainAppUserControl?.GetLastGridSettings(VotingGridTypeEnum.ParticipantsGrid)
+            If control.CurrentGridType = VotingGridTypeEnum.AnswersGrid Then
                 OperatorPanel.ElectionAppUserControl.RowCount = oldGridSettings.Rows
                 OperatorPanel.ElectionAppUserControl.ColumnCount = oldGridSettings.Cols
                 OperatorPanel.ElectionAppUserControl.NumberOfParticipantsToDisplay = oldGridSettings.Rows * oldGridSettings.Cols
-                control.CurrentGridType = VotingGridTypeEnum.AllParticipantResponses
-                OperatorPanelViewModel.MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AllParticipantResponses
+                control.CurrentGridType = VotingGridTypeEnum.ParticipantAnswersGrid
+                OperatorPanelViewModel.MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.ParticipantAnswersGrid
                 control.ResetParticipantGridPageSettings()
             End If
         End If
@@ -248,10 +239,10 @@ Partial Public Class [Operator]
         ' no case here matches. That control therefore gets no answers, groups or no-grid layout
         ' from this method.
         Select Case control.CurrentGridType
-            Case VotingGridTypeEnum.AnswerOptions
+            Case VotingGridTypeEnum.AnswersGrid
                 control.SetAnswers(answers, True)
                 control.ApplyAnswerGridSettings()
-            Case VotingGridTypeEnum.ParticipantGrid, VotingGridTypeEnum.GroupedGrid
+            Case VotingGridTypeEnum.ParticipantsGrid, VotingGridTypeEnum.ParticipantGroupsGrid
                 If Not String.IsNullOrEmpty(groupingField) Then
                     Dim groups As Object
                     ' "Offline_Grouping" selects the offline group list. Any other non-empty name
@@ -302,10 +293,10 @@ Partial Public Class [Operator]
             Else
                 groups = ElectionParticipantListViewModel.GetParticipantGroupOnlineViewModels(groupingField)
             End If
-            control.CurrentGridType = VotingGridTypeEnum.GroupedGrid
+            control.CurrentGridType = VotingGridTypeEnum.ParticipantGroupsGrid
             control.SetGroups(groups)
         Else
-            control.CurrentGridType = VotingGridTypeEnum.ParticipantGrid
+            control.CurrentGridType = VotingGridTypeEnum.ParticipantsGrid
         End If
     End Sub
 
@@ -325,7 +316,7 @@ Partial Public Class [Operator]
 
             VotingGrid.VotingGridElectionAppUserControl._CurrentQuestionGridSettings = MyElectionAppUserControl._CurrentQuestionGridSettings
             ' Answer grid settings are re-applied only for an answer-options grid.
-            If VotingGrid.VotingGridElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswerOptions Then
+            If VotingGrid.VotingGridElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid Then
                 VotingGrid.VotingGridElectionAppUserControl.ApplyAnswerGridSettings()
             End If
         End If
@@ -355,9 +346,9 @@ Partial Public Class [Operator]
             MyElectionAppUserControl.AllowedGroups = allowedGroups
             MyElectionAppUserControl.BlockingEnabled = question.BlockingEnabled
             RefreshParticipants(onlineParticipants, True)
-            MyElectionAppUserControl.SetPollType(PollingType.Election)
+            MyElectionAppUserControl.SetPollType(PollingType.Preload)
             MyElectionAppUserControl.SessionName = MyElectionMainAppUserControl.TownVoteSessionName
-            MyElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswerOptions
+            MyElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid
             Dim answers As List(Of ElectionAnswer) = GetAnswersForSpeakerQueue()
             MyActiveElectionAppUserControl.SetAnswers(answers, True)
             ' The speaker queue is always a single-choice vote: multi-vote is off, and at most one
@@ -415,3 +406,4 @@ Partial Public Class [Operator]
     End Function
 
 End Class
+End Namespace

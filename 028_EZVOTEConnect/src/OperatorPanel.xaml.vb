@@ -198,7 +198,7 @@ Public Class OperatorPanel
 
                         If joins.Count > 0 Then
                             AddParticipantTableFixedColumns(DorravoCloudVoteEnums.ParticipantTables.ActiveParticipants)
-                            For Each join In joins
+                            For Each join As (List(Of GetPLJoinSessionDataViewModel), Boolean, Boolean) In joins
                                 Dim participantSteps = join.Item1
 
                                 ' A join with no steps carries no id and is skipped.
@@ -1170,9 +1170,9 @@ Public Class OperatorPanel
             ' scrolling down, and Left gives +120. This applies only while the voting grid is
             ' shown as a data grid.
             Dim WheelingClicked As Integer = 0
-            If e.Key = Key.Right AndAlso ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.Datagrid Then
+            If e.Key = Key.Right AndAlso ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid Then
                 WheelingClicked = -120
-            ElseIf e.Key = Key.Left AndAlso ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.Datagrid Then
+            ElseIf e.Key = Key.Left AndAlso ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid Then
                 WheelingClicked = 120
             End If
             If WheelingClicked <> 0 Then
@@ -1438,15 +1438,15 @@ Public Class OperatorPanel
                     ' example because there is no current item, it falls back to the joined grid.
                     ' Index 1 is ParticipantUniqueId.
                     ParticipantUniqueId = InactiveParticipantDataGrid.CurrentItem.Row.ItemArray(1)
-                    KeypadSN = InactiveParticipantDataGrid.CurrentItem.Row.ItemArray(1)
+                    MelvoZa.AppScreen.KeypadSN = InactiveParticipantDataGrid.CurrentItem.Row.ItemArray(1)
                 Catch
                     ParticipantUniqueId = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
-                    KeypadSN = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
+                    MelvoZa.AppScreen.KeypadSN = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
                 End Try
 
             Else
                 ParticipantUniqueId = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
-                KeypadSN = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
+                MelvoZa.AppScreen.KeypadSN = JoinedParticipantDataGrid.CurrentItem.Row.ItemArray(1)
             End If
 
             ShowPopup(DorravoCloudVoteEnums.OperatorPanelPopups.ConfirmKickoutParticipant)

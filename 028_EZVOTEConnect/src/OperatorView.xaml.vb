@@ -11,7 +11,8 @@ Imports ElectionAppControlLibrary.ElectionAppEnums
 Imports Newtonsoft.Json
 Imports PollModels
 
-Partial Public Class OperatorView
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
 #Region "Playlist"
@@ -468,7 +469,7 @@ Partial Public Class OperatorView
 
                 ' Stored playlists are matched to list rows by Name equal to Title, which relies
                 ' on names being unique as IsValidPlaylist enforces.
-                _LstPlaylists.RemoveAll(Function(playList) tmpSelectedPlaylistListViewModel.Exists(Function(listItemModel) playList.Name.Equals(listItemModel.Title)))
+                _LstPlaylists.RemoveAll(Function(playList) tmpSelectedPlaylistListViewModel.Exists(Function(listItemModel) playList.Name.Equals(listItemModel.Caption)))
 
                 ' The whole remaining list is serialized and written back, replacing the stored
                 ' playlists.
@@ -482,12 +483,12 @@ Partial Public Class OperatorView
 
     Private Sub MergeAndSaveLatecomerViewModel()
         Try
-            Dim participant As Participant = Nothing
+            Dim participant As PollModels.Participant = Nothing
             ' Each latecomer becomes a regular participant, with IsLatecomer set to False, and is
             ' registered in the active session and every polled session.
             For Each lateComer In _LateComersViewModels
                 _ParticipantViewModels.Add(lateComer)
-                participant = New Participant
+                participant = New PollModels.Participant
                 participant.ParticipantKey = lateComer.ParticipantKey
                 participant.Tag = lateComer.ParticipantTag
                 participant.IsLatecomer = False
@@ -506,3 +507,4 @@ Partial Public Class OperatorView
         End Try
     End Sub
 End Class
+End Namespace

@@ -16,14 +16,11 @@ Imports System.IO
 
 #End Region
 
-Partial Public Class PollListViewer
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
-    Private _MyLocalPollService As PollService
 
-    Friend WithEvents PollListViewerControl As Global.ListViewerControl.ListViewerControl
-    Friend WithEvents SlideComparisonReportFirstSlideComboBox As System.Windows.Controls.ComboBox
-    Friend WithEvents SlideComparisonReportSecondSlideComboBox As System.Windows.Controls.ComboBox
 
 #Region "Methods - Utility"
 
@@ -535,3 +532,4 @@ Partial Public Class PollListViewer
 
 
 End Class
+End Namespace

@@ -13,37 +13,27 @@ Imports ListViewerControl
 Imports System.IO
 Imports OfficeOXMLLibrary
 
-Partial Public Class PollReportsView
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
-    Private _MyLocalPollService As PollService
-    Private _PollListItemViewModels As ObservableCollection(Of ListItemViewModel)
 
-    Friend WithEvents PollListViewerControl As Global.ListViewerControl.ListViewerControl
-    Friend WithEvents PollsToBeUploadedMessage As TextBlock
-    Friend WithEvents ReportSettingsPopup As Grid
-    Friend WithEvents ReportTypeComboBox As ComboBox
-    Friend WithEvents AllDataReportSettingsView As StackPanel
-    Friend WithEvents ResultsPerQuestionReportSettingsView As StackPanel
-    Friend WithEvents SlideComparisonReportSettingsView As StackPanel
-    Friend WithEvents SlideComparisonReportFirstSlideComboBox As ComboBox
-    Friend WithEvents SlideComparisonReportSecondSlideComboBox As ComboBox
 
     ''' <summary>
     ''' Reloads the list with every closed EzVote session. Ordinals start at 1 and follow the order
     ''' the service returns.
     ''' </summary>
     Private Sub DisplayPollSessions()
-        Dim sessionHeaders As BindingList(Of SessionHeader)
+        Dim sessionHeaders As BindingList(Of PollModels.SessionHeader)
         Dim pollListItemViewModel As ListItemViewModel
         Dim sessionOrdinal As Integer
         Try
-            sessionHeaders = New BindingList(Of SessionHeader)
+            sessionHeaders = New BindingList(Of PollModels.SessionHeader)
             sessionOrdinal = 1
-            sessionHeaders = _MyLocalPollService.GetSessionHeaders(MyLocalCredential, Session.SessionTypeEnumeration.EzVote, Session.SessionState.Closed)
+            sessionHeaders = _MyLocalPollService.GetSessionHeaders(MyLocalCredential, PollModels.Session.SessionTypeEnumeration.EzVote, PollModels.Session.SessionState.Closed)
             ' Cleared first so repeated calls don't add duplicate entries.
             _PollListItemViewModels.Clear()
-            For Each header As SessionHeader In sessionHeaders
+            For Each header As PollModels.SessionHeader In sessionHeaders
                 pollListItemViewModel = New ListItemViewModel
                 pollListItemViewModel.ID = header.SessionKey
                 pollListItemViewModel.Ordinal = sessionOrdinal
@@ -51,7 +41,7 @@ Partial Public Class PollReportsView
                 pollListItemViewModel.Descriptor = header.SessionName
                 pollListItemViewModel.DisplayDate = header.DatePollStarted
                 ' Each entry's image is that session's Slide1.jpg in its resources folder.
-                pollListItemViewModel.ImageSourcePath = _MyLocalPollService.GetPollingSessionResourcesFolderAbsolutePath(MyLocalCredential, header.SessionKey, "\", Session.SessionState.Closed) & "\Slide1.jpg"
+                pollListItemViewModel.ImageSourcePath = _MyLocalPollService.GetPollingSessionResourcesFolderAbsolutePath(MyLocalCredential, header.SessionKey, "\", PollModels.Session.SessionState.Closed) & "\Slide1.jpg"
                 _PollListItemViewModels.Add(pollListItemViewModel)
                 sessionOrdinal += 1
             Next
@@ -67,12 +57,12 @@ Partial Public Class PollReportsView
     Private Sub DeleteMalFormedPollingSessions()
     End Sub
     Private Function CountUploadPollingSessions() As Integer
-        Dim sessionHeaders As BindingList(Of SessionHeader)
+        Dim sessionHeaders As BindingList(Of PollModels.SessionHeader)
         ' Returns 0 when the lookup fails.
         CountUploadPollingSessions = 0
         Try
-            sessionHeaders = New BindingList(Of SessionHeader)
-            sessionHeaders = _MyLocalPollService.GetSessionHeaders(MyLocalCredential, Session.SessionTypeEnumeration.EzVote, Session.SessionState.Closed)
+            sessionHeaders = New BindingList(Of PollModels.SessionHeader)
+            sessionHeaders = _MyLocalPollService.GetSessionHeaders(MyLocalCredential, PollModels.Session.SessionTypeEnumeration.EzVote, PollModels.Session.SessionState.Closed)
             CountUploadPollingSessions = sessionHeaders.Count
         Catch ex As Exception
             HandleException(ex, "CountUploadPollingSessions")
@@ -189,7 +179,7 @@ Partial Public Class PollReportsView
             If Not IsNothing(PollListViewerControl.SelectedItems) Then
                 If PollListViewerControl.SelectedItems.Count = 1 Then
                     Dim sessionKey As String
-                    Dim pollingSession As Session
+                    Dim pollingSession As PollModels.Session
                     sessionKey = PollListViewerControl.SelectedItems(0).ID
                     pollingSession = _MyLocalPollService.GetPollingSession(MyLocalCredential, sessionKey)
                     ' If the session can't be loaded, the panel stays collapsed and no slide lists
@@ -245,7 +235,7 @@ Partial Public Class PollReportsView
 
     Private Sub CreateReportButton_Click()
         Try
-            Dim targetSession As Session
+            Dim targetSession As PollModels.Session
             ' Assumes one item is selected; the popup only opens through ReportsButton_Click with
             ' exactly one. An empty selection throws and ends in the handler.
             targetSession = _MyLocalPollService.GetPollingSession(MyLocalCredential, PollListViewerControl.SelectedItems(0).ID)
@@ -287,11 +277,11 @@ Partial Public Class PollReportsView
     ''' Builds a Word summary with one section per poll and one count per answer. Returns the output
     ''' path, or an empty string on failure.
     ''' </summary>
-    Private Function CreateResponseSummaryWordReport(targetSession As Session) As String
+    Private Function CreateResponseSummaryWordReport(targetSession As PollModels.Session) As String
         CreateResponseSummaryWordReport = String.Empty
         Dim reportManager As ResponseSummaryReportManager
         Dim questionSummary As QuestionResponseSummary
-        Dim targetSlide As Slide
+        Dim targetSlide As PollModels.Slide
         Dim answerSummary As AnswerResponseSummary
         Dim fileSettings As ReportFileSettings
         Try
@@ -305,7 +295,7 @@ Partial Public Class PollReportsView
             reportManager.ShowText = True
             reportManager.ShowImage = True
             reportManager.ShowRating = False
-            For Each targetPoll As Poll In targetSession.Polls
+            For Each targetPoll As PollModels.Poll In targetSession.Polls
                 ' Slide ordinals start at 1 and the Slides list starts at 0, so a poll on slide 3
                 ' reads Slides(2). An ordinal past the end throws, and the handler below stops the
                 ' whole report.
@@ -315,8 +305,8 @@ Partial Public Class PollReportsView
                 questionSummary.QuestionText = targetSlide.Question.QuestionText
                 ' The image file name comes from the slide ordinal; slide 3 uses "Slide3.JPG" in
                 ' the session's resources folder.
-                questionSummary.QuestionImageFilePath = _MyLocalPollService.GetPollingSessionResourcesFolderAbsolutePath(MyLocalCredential, targetSession.SessionKey, "\", Session.SessionState.Closed) & "\" & "Slide" & targetSlide.SlideOrdinal & ".JPG"
-                For Each targetAnswer As Answer In targetSlide.Question.Answers
+                questionSummary.QuestionImageFilePath = _MyLocalPollService.GetPollingSessionResourcesFolderAbsolutePath(MyLocalCredential, targetSession.SessionKey, "\", PollModels.Session.SessionState.Closed) & "\" & "Slide" & targetSlide.SlideOrdinal & ".JPG"
+                For Each targetAnswer As PollModels.Answer In targetSlide.Question.Answers
                     answerSummary = New AnswerResponseSummary
                     answerSummary.AnswerOrdinal = targetAnswer.AnswerOrdinal
                     answerSummary.AnswerText = targetAnswer.AnswerText
@@ -337,10 +327,10 @@ Partial Public Class PollReportsView
     ''' Writes a CSV with one row per keypad and one column per poll, holding the chosen answer
     ''' ordinal. Returns the output path, or an empty string on failure.
     ''' </summary>
-    Private Function CreateAllDataReport(targetSession As Session) As String
+    Private Function CreateAllDataReport(targetSession As PollModels.Session) As String
         CreateAllDataReport = String.Empty
         Dim reportFile As CSVFile
-        Dim targetSlide As Slide
+        Dim targetSlide As PollModels.Slide
         Dim participantsViewModel As SessionParticipantsViewModel
         Dim fileSettings As ReportFileSettings
         Try
@@ -348,7 +338,7 @@ Partial Public Class PollReportsView
             participantsViewModel = New SessionParticipantsViewModel
             reportFile.Header = "KeypadSerialNumber"
 
-            For Each targetPoll As Poll In targetSession.Polls
+            For Each targetPoll As PollModels.Poll In targetSession.Polls
                 ' Same 1-based to 0-based mapping as in the Word report: SlideOrdinal 1 reads
                 ' Slides(0).
                 targetSlide = targetSession.Slides(targetPoll.SlideOrdinal - 1)
@@ -357,7 +347,7 @@ Partial Public Class PollReportsView
                 reportFile.Header = reportFile.Header & "," & targetPoll.PollOrdinal & ") " & targetSlide.Question.QuestionText
                 ' Only the most recent press of each keypad is collected, so a keypad that changed
                 ' its answer counts once.
-                For Each pollResponse As Response In _MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, targetSession.SessionKey, targetPoll.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.MostRecentPressOnly, False)
+                For Each pollResponse As PollModels.Response In _MyLocalPollService.GetPollResponsesFromDataStore(MyLocalCredential.SubscriptionKey, MyLocalCredential.WebAppID, targetSession.SessionKey, targetPoll.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.MostRecentPressOnly, False)
                     participantsViewModel.SaveParticipantPollResponse(pollResponse, targetPoll.PollOrdinal)
                 Next
             Next
@@ -369,7 +359,7 @@ Partial Public Class PollReportsView
                 ' The first field is the participant key, which fills the KeypadSerialNumber
                 ' column.
                 record &= participantResponses.ParticipantKey
-                For Each targetPoll As Poll In targetSession.Polls
+                For Each targetPoll As PollModels.Poll In targetSession.Polls
                     ' The comma is added for every poll, even when this keypad gave no answer, so
                     ' each value stays under its own header column. A keypad that skipped poll 2
                     ' of 3 gives "key,1,,3".
@@ -401,3 +391,4 @@ Partial Public Class PollReportsView
     End Function
 
 End Class
+End Namespace

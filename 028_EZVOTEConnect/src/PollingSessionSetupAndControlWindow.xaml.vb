@@ -18,7 +18,8 @@ Imports System.Windows
 Imports QRCoder
 Imports System.Drawing
 
-Partial Public Class PollingSessionSetupAndControlWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
 #Region "Declarations"
@@ -26,85 +27,59 @@ Partial Public Class PollingSessionSetupAndControlWindow
     '*********************************************************************************************
     '*** Private variables for this window** - columns ordered by ordinal position
     '*********************************************************************************************
-    Friend WithEvents Presenter As PollingSessionSetupAndControlWindow
-    Friend WithEvents SlideShowSetupView As System.Windows.Controls.Grid
-    Friend WithEvents JoinedToWebPollView As System.Windows.Controls.Grid
-    Friend WithEvents WebPollConnectionStatusTextBlock As System.Windows.Controls.TextBlock
-    Friend WithEvents MetadataListBox As System.Windows.Controls.ItemsControl
-    Friend WithEvents SettingsPopup As System.Windows.Controls.Image
-    Friend WithEvents AnywherePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
-    Friend WithEvents MobilePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
 
-    Private _PresenterViewModelObj As PresenterViewModel
     ''' <summary>
     ''' Keys of earlier polled sessions. DeleteAllParticipantsInfo clears participants for each
     ''' of them as well as for "0".
     ''' </summary>
-    Private _LstPolledSessionsKey As List(Of String)
 
-    Private _TempTimelineFilters As BindingList(Of TimelineFilter)
 
     '0-No slide show; 1-Online; 2-Offline
-    Private _SlideShowType As SlideShowTypeEnumeration
     '0-No slide deck(use for anywhere and tying apps); 1-PowerPoint; 2-PDF
-    Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
     '*********************************************************************************************
     '******* Private variables for Participant can be moved from ASC window** 
     '*********************************************************************************************
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
     '*********************************************************************************************
     '*** Private variables for metadata properties** 
     '*********************************************************************************************
-    Private _IsMetadataComplete As Boolean
     ''' <summary>
     ''' Holds only the template metadata entries whose value is blank. It is rebuilt each time
     ''' the offline template is loaded.
     ''' </summary>
-    Private _RequiredMetadataKeyValuePairViewModels As BindingList(Of MetadataKeyValuePairViewModel)
 
     '*********************************************************************************************
     '*** Private variables for Polling properties** 
     '*********************************************************************************************
 
     'Indicates whether the polling session is created
-    Private _IsPollingSessionCreated As Boolean
 
     'Used to keep track of the active polling template session record in the poll data store
-    Private _ActivePollingTemplateSessionKey As String
     'Used keep track of the active polling session record in the poll data store
-    Private _ActivePollingSessionKey As String
 
     'Tracks the length of the character string used to identify a student or object uniquely 
     'This value will be provided by the lead presenter when options are provided to them
-    Private _LengthOfParticipantKey As Integer
 
     ''' <summary>
     ''' Set when a blank slide is added. Taken from the lockbox, or 10 when the lockbox gives
     ''' zero or less.
     ''' </summary>
-    Private _NumberOfAnswers As Integer
 
     'Used to support local polling
-    Private _MyLocalPollService As PollService
 
     ''' <summary>
     ''' Replaced by the create call during initialization. After activation its key is always
     ''' "0".
     ''' </summary>
-    Private _ActivePollingSession As Session
-    Private _ActiveTemplateSession As Session
 
     ''' <summary>
     ''' the path to the translation data for the active polling session
     ''' </summary>
     ''' <remarks></remarks>
-    Private _MyPollingSessionResourcesPath As String
 
     ''' <summary>
     ''' the path to the translation data for the active template session
     ''' </summary>
     ''' <remarks></remarks>
-    Private _ActiveTemplatesSessionResourcePath As String
     '*********************************************************************************************
     '*** Private variables for ComerView properties** 
     '*********************************************************************************************
@@ -112,12 +87,10 @@ Partial Public Class PollingSessionSetupAndControlWindow
     ''' This is a collection of late comers who show up after their name slide is shown;
     ''' these participants and their data need to be saved in a separate directory
     ''' </summary>
-    Private _LateComersViewModels As ObservableCollection(Of ParticipantViewModel)
 
     ''' <summary>
     ''' Reset to False whenever an offline polling session starts.
     ''' </summary>
-    Private _ProcessLaterPressed As Boolean
 
 #End Region
 
@@ -176,11 +149,11 @@ Partial Public Class PollingSessionSetupAndControlWindow
         Try
 
             'Create participant record for each participant
-            Dim alParticipant As Participant = Nothing
+            Dim alParticipant As PollModels.Participant = Nothing
 
             'First save participants record
             For Each objNextParticipantViewModel As ParticipantViewModel In _ParticipantViewModels
-                alParticipant = New Participant
+                alParticipant = New PollModels.Participant
                 alParticipant.ParticipantKey = objNextParticipantViewModel.ParticipantKey
                 alParticipant.Tag = objNextParticipantViewModel.ParticipantTag
                 alParticipant.IsLatecomer = False
@@ -193,7 +166,7 @@ Partial Public Class PollingSessionSetupAndControlWindow
             If _LateComersViewModels IsNot Nothing Then
                 'Then save any late comers record
                 For Each objLateComersInfo As ParticipantViewModel In _LateComersViewModels
-                    alParticipant = New Participant
+                    alParticipant = New PollModels.Participant
                     'Latecomers need to be saved with its corresponding ordinal number
                     'now that the list counts can be as long as 6 numbers
                     alParticipant.ParticipantKey = objLateComersInfo.ParticipantKey.PadLeft(_LengthOfParticipantKey, "0"c)
@@ -596,17 +569,17 @@ Partial Public Class PollingSessionSetupAndControlWindow
                             ' The new ordinal follows the existing slide count. With 3 slides
                             ' the new one is 4, and its question reads "Slide 4".
                             temporaryTemplateAndPollSlide.SlideOrdinal = _ActivePollingSession.Slides.Count + 1
-                            temporaryTemplateAndPollSlide.Question = New Question
+                            temporaryTemplateAndPollSlide.Question = New PollModels.Question
                             temporaryTemplateAndPollSlide.Question.QuestionText = "Slide " & temporaryTemplateAndPollSlide.SlideOrdinal
                             temporaryTemplateAndPollSlide.SlideType = Slide.SlideTypeEnumeration.PollName
-                            Dim alNextAnswer As Answer
+                            Dim alNextAnswer As PollModels.Answer
                             Dim numAnswers = GetNumberOfAnswersFromLockbox()
                             ' A lockbox value of zero or less falls back to 10 answers. The
                             ' field keeps whichever count was used, and answers are numbered
                             ' from 1, as in "Answer 1" to "Answer 10".
                             _NumberOfAnswers = If(numAnswers > 0, numAnswers, 10)
                             For i = 1 To _NumberOfAnswers
-                                alNextAnswer = New Answer
+                                alNextAnswer = New PollModels.Answer
                                 alNextAnswer.AnswerOrdinal = i
                                 alNextAnswer.AnswerText = "Answer " & i
                                 temporaryTemplateAndPollSlide.Question.Answers.Add(alNextAnswer)
@@ -619,7 +592,7 @@ Partial Public Class PollingSessionSetupAndControlWindow
                             ' starts.
                             _MyLocalPollService.PutPollingSession(MyLocalCredential, _ActivePollingSession.SessionKey, _ActivePollingSession)
                         End If
-                    Case SlideShowTypeEnumeration.NoSlideShow
+                    Case SlideShowTypeEnumeration.Undefined
 
                 End Select
             End If
@@ -650,3 +623,4 @@ Partial Public Class PollingSessionSetupAndControlWindow
 #End Region
 
 End Class
+End Namespace

@@ -651,6 +651,13 @@ Partial Public Class PreVoteViewModel
 
     End Sub
 
+    ''' <summary>
+    ''' The clear button of one voted participant; the command parameter is its keypad serial number.
+    ''' </summary>
+    Private Sub ClearParticipantCommand_Handler(keypadId As Object)
+        RemoveResponse(CStr(keypadId))
+    End Sub
+
     Public Sub RemoveResponse(keypadid As String)
         Dim MyParticipant = VotedParticipants.FirstOrDefault(Function(x) x.KeypadSerialNumber = keypadid)
         If MyParticipant.IsOnlineParticipant Then

@@ -14,30 +14,28 @@ Imports ElectionAppControlLibrary
 Imports LoggingLibrary
 Imports Dorravo.SlideDeckService.OfficeOXMLLibrary
 Imports Dorravo.SlideDeckService.PPTXLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports DorravoCloudVoteUtilities
 Imports Dorravo.SlideDeckService.CSVLibrary
 Imports Dorravo.Charting
 Imports SlideShowSetupControl
 Imports Microsoft.AspNetCore.SignalR.Client
 
-Partial Public Class Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
     Implements IDisposable, IComponentConnector
 
 #Region "Class Member Variables"
 
     Private _RefMainWindow As MainWindow
-    Private _Balloon As WarningBallon.WarningBalloonControl
+    Private _Balloon As New WarningBallon.WarningBalloonControl
 
     Private _IsPlSelected As Boolean
     Private _SlideShowExecutionType As SlideShowExecutionType 'Specifies the slideshow execution type
     Private _BackToReportsView As Boolean
 
-    Private _ByPassAutoDetectionPrompt As Boolean
-    Private _ByPassStartPollingPrompt As Boolean
 
-    Private OperatorPanel As OperatorPanel
 
 
     Private _PendingView As String
@@ -46,9 +44,7 @@ Partial Public Class Presenter
     ''' Represents the type of this instance of slide show
     ''' </summary>
     ''' <remarks></remarks>
-    Private _SlideShowType As SlideShowTypeEnumeration
 
-    Private _AudienceDeviceType As AudienceDeviceTypeEnumeration
 
     Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
 
@@ -56,8 +52,6 @@ Partial Public Class Presenter
     Private _SlideDeckSource_TemplateSessionKey As String
 
     Private _OffflinePollingTimerIntervalInSeconds As Double
-    Private _ActivePollingSessionHeader As SessionHeader
-    Private _ActivePollingSession As Session
     Private _StartupParameters As String
     Private _PlaylistUnsavedSessionFlag As Boolean
     ''' <summary>
@@ -70,24 +64,11 @@ Partial Public Class Presenter
 
     Private _UpdateChartData As Boolean 'MER-3070
 
-    Dim VotingGrid As VotingGrid
 
 #End Region
 
 #Region "Controls"
 
-    Friend WithEvents SlideShowSetupView As Grid
-    Friend WithEvents SlideShowOnlineButton As Button
-    Friend WithEvents AudienceDeviceTypeView As Grid
-    Friend WithEvents AudienceDeviceTypeButton_WebpadsOnly As Button
-    Friend WithEvents AudienceDeviceTypeButton_BothKeypadsAndWebpads As Button
-    Friend WithEvents ParticipantListView As Grid
-    Friend WithEvents NoSlideDeckSettingsButton As Button
-    Friend WithEvents MyElectionAppUserControl As ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As MainLayout
-    Friend WithEvents LongOperationPopup As StackPanel
-    Friend WithEvents SettingsPopup As System.Windows.Controls.Image
-    Friend WithEvents AnywherePollingSlideShowSetupControl As Global.SlideShowSetupControl.SlideShowSetupControl
 
 #End Region
 
@@ -97,7 +78,6 @@ Partial Public Class Presenter
     ''' Implements PollingSessionElapsedTimer
     ''' </summary>
     ''' <remarks></remarks>
-    Private WithEvents OfflinePollingTimer As DispatcherTimer
 
 #End Region
 
@@ -405,7 +385,7 @@ Partial Public Class Presenter
     End Sub
 
     Private Sub ResetAppPollingState()
-        AppStateModel.PollingSessionState = PollingSessionState.Idle
+        AppStateModel.PollingSessionState = EZVOTEConnect.DorravoCloudVoteEnums.PollingSessionState.Idle
         If _SlideShowExecutionType = SlideShowExecutionType.Playlist Then
             If _PlaylistUnsavedSessionFlag Then
                 'When polling a playlist session without slides(i.e. pipe, activity), the session will have this flag = False to avoid setting the data saving state to Saved(2)
@@ -583,18 +563,18 @@ Partial Public Class Presenter
                 ' Both ordinals are 1-based. Ordinal 3 reads Polls(2), and if that poll's
                 ' SlideOrdinal is 5 the slide is Slides(4). Below 1 no series are added, but the
                 ' overlay is still sized, shown and started.
-                Dim _activeSlide As Slide = _ActivePollingSession.Slides(_ActivePollingSession.Polls(_ActiveFilterSlidePollOrdinal - 1).SlideOrdinal - 1)
+                Dim _activeSlide As PollModels.Slide = _ActivePollingSession.Slides(_ActivePollingSession.Polls(_ActiveFilterSlidePollOrdinal - 1).SlideOrdinal - 1)
 
                 Dim colorPropertyName As String = String.Empty
                 Dim seriesOrdinal As Integer = 1
                 Dim colorConvertor As BrushConverter = New BrushConverter
-                Dim myAnswerlist As List(Of Answer) = _activeSlide.Question.Answers.ToList
+                Dim myAnswerlist As List(Of PollModels.Answer) = _activeSlide.Question.Answers.ToList
                 ' Series colours follow position after sorting, not the AnswerOrdinal value.
                 ' Answers with ordinals 2, 5 and 7 get ChartOption1Color, ChartOption2Color and
                 ' ChartOption3Color. Sorting works on a copied list, so the question's own order
                 ' is untouched.
                 myAnswerlist.Sort(Function(c1, c2) c1.AnswerOrdinal.CompareTo(c2.AnswerOrdinal))
-                For Each _answer As Answer In myAnswerlist
+                For Each _answer As PollModels.Answer In myAnswerlist
 
                     colorPropertyName = "ChartOption" & seriesOrdinal & "Color"
 
@@ -621,7 +601,7 @@ Partial Public Class Presenter
             If _ActivePollingSessionHeader IsNot Nothing Then
                 ' Back acts only while a session header exists and polling is Running; in any
                 ' other state the press is ignored.
-                If AppStateModel.PollingSessionState = PollingSessionState.Running Then
+                If AppStateModel.PollingSessionState = EZVOTEConnect.DorravoCloudVoteEnums.PollingSessionState.Running Then
 
                     'Dev Note: We will avoid doing a back to the previous slide if something like a Media slide is playing
                     'instead we will stop or pause it, to satisfy the only back control we have
@@ -643,7 +623,7 @@ Partial Public Class Presenter
 
                         'Dev Note: change the foreseen need to double back into a single back
                         Select Case CommonComponents.ActiveTemplateSlide.SlideType
-                            Case Slide.SlideTypeEnumeration.Media
+                            Case PollModels.Slide.SlideTypeEnumeration.Media
                                 ' While media plays, Back pauses it, closes polling on the active
                                 ' poll slide and pauses the timeline, staying on the slide.
                                 ' Otherwise the media is stopped, the timeline is hidden and
@@ -660,7 +640,7 @@ Partial Public Class Presenter
                                     SlideShowViewerControlObj.TimelineOverlay.Reset()
                                 End If
 
-                            Case Slide.SlideTypeEnumeration.AV
+                            Case PollModels.Slide.SlideTypeEnumeration.AV
                                 ' Playing, Paused and Stopped each consume the press without
                                 ' leaving the slide; only Ended lets Back move on.
                                 If SlideShowViewerControlObj.MediaPlayer.MediaState = SlideShowViewerControl.Enums.MediaStateEnum.MEDIA_STATE_PLAYING Then
@@ -681,7 +661,7 @@ Partial Public Class Presenter
 
                                 End If
 
-                            Case Slide.SlideTypeEnumeration.Audio
+                            Case PollModels.Slide.SlideTypeEnumeration.Audio
 
                                 ' On audio slides after the first, pending audio is cancelled and
                                 ' Back proceeds. On the first slide Back does nothing.
@@ -708,20 +688,20 @@ Partial Public Class Presenter
                         'If the slide show is running, Back will have the same effect as Reset.
                         Select Case _ActivePollingSessionHeader.SlideShowState
 
-                            Case Session.SlideShowStateEnumeration.SlideActive
+                            Case PollModels.Session.SlideShowStateEnumeration.SlideActive
 
                                 OnPreviousSlide()
-                            Case Session.SlideShowStateEnumeration.PollResultsDisplay
+                            Case PollModels.Session.SlideShowStateEnumeration.PollResultsDisplay
 
                                 ' From poll results, Back calls OnClosePolling instead of
                                 ' OnPreviousSlide. The other listed states go to the previous
                                 ' slide, and unlisted states do nothing.
                                 OnClosePolling()
 
-                            Case Session.SlideShowStateEnumeration.PollOpen
+                            Case PollModels.Session.SlideShowStateEnumeration.PollOpen
 
                                 OnPreviousSlide()
-                            Case Session.SlideShowStateEnumeration.PollClosed
+                            Case PollModels.Session.SlideShowStateEnumeration.PollClosed
                                 OnPreviousSlide()
                         End Select
                     End If
@@ -741,3 +721,4 @@ Partial Public Class Presenter
 #End Region
 
 End Class
+End Namespace

@@ -1,14 +1,14 @@
 Imports System.Windows
 Imports System.Windows.Input
 Imports System.Windows.Markup
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports PollModels
 
-Partial Public Class Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
     Implements IDisposable
     Implements IComponentConnector
-    Implements IStyleConnector
 
 #Region "Methods - Private"
 
@@ -511,3 +511,4 @@ Partial Public Class Presenter
 #End Region
 
 End Class
+End Namespace

@@ -44,7 +44,8 @@ Imports ListViewerControl
 Imports CloudVotePathsLocator
 Imports PollHubProxy
 
-Partial Public Class Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 #Region "Import / Export Participant List to CSV"
     'For the Participant List functionality the following files were modified: All Dorravo_AppControls,  Landing_Page, CloudPaths, PacketHandler, _Clean, Presenter.xaml and Presenter.vb
@@ -585,3 +586,4 @@ Partial Public Class Presenter
 #End Region
 
 End Class
+End Namespace

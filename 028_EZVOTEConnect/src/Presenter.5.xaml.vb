@@ -34,7 +34,8 @@ Imports HardwarePollingManager
 Imports Microsoft.AspNetCore.SignalR
 #End Region
 
-Partial Class Presenter
+Namespace MelvoZa
+Partial Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Generic Methods"
@@ -229,8 +230,8 @@ Partial Class Presenter
         Try
             ' While no session is running, filters are stored on the template session and
             ' persisted. While a session runs, they are held in _TempTimelineFilters instead.
-            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.NotRunning Then
-                _ActiveTemplateSession.TimelineFilters = New BindingList(Of TimelineFilter)(_PresenterViewModelObj.TimelineFilters)
+            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.Idle Then
+                _ActiveTemplateSession.TimelineFilters = New List(Of TimelineFilter)(_PresenterViewModelObj.TimelineFilters)
                 _MyLocalPollService.PutTemplateSession(CommonComponents.MyLocalCredential, _ActiveTemplateSession.SessionKey, _ActiveTemplateSession)
             Else
                 _TempTimelineFilters = New BindingList(Of TimelineFilter)(_PresenterViewModelObj.TimelineFilters)
@@ -624,7 +625,7 @@ Partial Class Presenter
         Try
             StopAndResetPlayingVideo()
             _ExitButtonPressed = False
-            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.Running AndAlso AppStateModel.DataSavingState = DorravoCloudVoteEnums.DataSavingState.NotSaved Then
+            If AppStateModel.PollingSessionState = DorravoCloudVoteEnums.PollingSessionState.Running AndAlso AppStateModel.DataSavingState = DorravoCloudVoteEnums.DataSavingState.Unsaved Then
                 ' An unsaved running session is discarded without asking in demo mode.
                 ' Otherwise the save prompt is shown.
                 If _IsDemoMode Then
@@ -654,3 +655,4 @@ Partial Class Presenter
 #End Region
 
 End Class
+End Namespace

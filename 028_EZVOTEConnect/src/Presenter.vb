@@ -6,7 +6,8 @@ Imports PollDataStore
 Imports PollModels
 Imports PollModels.Extensions
 
-Partial Public Class Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
     Implements IDisposable
 
@@ -209,7 +210,7 @@ Partial Public Class Presenter
                 ' The header key is passed as the thread's start parameter. The thread is not
                 ' awaited, so this method returns once the download has started, and errors on
                 ' that thread are not caught here.
-                Dim downloadNextSessionsThread As New Threading.Thread(AddressOf DownloadNextTemplateSession)
+                Dim downloadNextSessionsThread As New System.Threading.Thread(AddressOf DownloadTemplateSession)
                 downloadNextSessionsThread.Start(sessionHeaders(0))
             End If
         Catch ex As Exception
@@ -251,7 +252,7 @@ Partial Public Class Presenter
             Try
                 'if load playlist was called from popup's CreateNewCallback then the global playlist variable was already set so it shouldn't be reloaded again
                 If _LstPlaylists Is Nothing Then
-                    Await Task.Run(Sub() LoadLstPlaylistAsync())
+                    Await Task.Run(Sub() LoadPlaylistsData())
                 End If
 
                 PopulatePlaylistListViewModel()
@@ -295,3 +296,4 @@ Partial Public Class Presenter
 #End Region
 
 End Class
+End Namespace

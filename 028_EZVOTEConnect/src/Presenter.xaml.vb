@@ -14,11 +14,11 @@ Imports PPTXConvertor
 Imports Microsoft.Win32
 Imports EZVOTPPTTemplateImages
 
-Partial Public Class Presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
     Private _IsDemoMode As Boolean
-    Private _PresenterViewModelObj As PresenterViewModel
     Private _LstPlaylists As List(Of PlaylistModel)
     Private _Loger As LoggingLibrary.Logging
     Private _AdhocIsConnectedToInternet As Boolean
@@ -29,37 +29,14 @@ Partial Public Class Presenter
 
     Private _StorageAccountName As String
     Private _StorageAccountKey As String
-    Private _MyLocalPollService As PollService
 
-    Private _ActiveTemplateSession As PollModels.Session
-    Private _ActivePollHeader As PollHeader
 
     ''' <summary>
     ''' This holds the last answer from the retry popup. It is declared without a type, so it is
     ''' Object and is read as a Boolean.
     ''' </summary>
-    Private retryConfirmation
-    Private reconnectFromTownVoteMain
 
-    Private Property OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
-    Public Property IsProjectorViewEnabled As Boolean
 
-    Friend WithEvents Presenter As EZVOTEConnect.Presenter
-    Friend WithEvents LoadingSpinner As LoadingSpinnerControl.LoadingSpinnner
-    Friend WithEvents UseParticipantListCheckBox As System.Windows.Controls.CheckBox
-    Friend WithEvents TemplateListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents PlaylistsListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents SlideShowSetupViewFooterMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents PollListViewerControl As ListViewerControl.ListViewerControl
-    Friend WithEvents LocalPolledSessionsViewFooterMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
-    Friend WithEvents imgBrandLogoForTownVote As System.Windows.Controls.Image
-    Friend WithEvents ElectionSetupViewFooterMessage As System.Windows.Controls.TextBlock
-    Friend WithEvents MyTriviaGameAppUserControl As TriviaGameAppControlLibrary.TriviaGameAppUserControl
-    Friend WithEvents MyCategoryGameAppUserControl As CategoryGameAppControlLibrary.CategoryGameAppUserControl
-    Friend WithEvents MyScholarGameAppUserControl As ScholarGameAppControlLibrary.ScholarGameAppUserControl
-    Friend WithEvents tbpGeneric As TwoButtonPrompt.TwoButtonPrompt
-    Friend WithEvents tutorialPlayer As WelneVex.MediaPlayerMain
 
     Private Sub SetupSlideShowViewerControl()
         Try
@@ -559,3 +536,4 @@ Partial Public Class Presenter
 
 
 End Class
+End Namespace

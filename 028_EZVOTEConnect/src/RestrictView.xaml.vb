@@ -13,38 +13,17 @@ Imports TriviaGameAppControlLibrary
 Imports Logging
 Imports Dorravo
 
-Partial Public Class ElectionAppWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region " Declarations "
 
-    Private _IsDemoMode As Boolean
-    Private _PresenterViewModelObj As PresenterViewModel
-    Private _ParticipantValidationManager As ParticipantValidationManager
-    Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
-    Private _LengthOfParticipantKey As Integer
-    Private _MyLocalPollService As PollServiceLibrary.PollService
 
-    Private _ElectionAppStateManager As ElectionAppStateManager
-    Private ElectionParticipantListViewModel As ElectionAppControlLibrary.ElectionParticipantListViewModel
     Private ResumeSessionActionState As DorravoCloudVoteEnums.ResumeSessionActionState
-    Private IsRestored As Boolean
 
-    Private VotingGrid As VotingGrid
-    Private MyActiveElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
     Private isStarting As Object
 
-    Friend WithEvents PLValidationError As System.Windows.Controls.StackPanel
-    Friend WithEvents tblPLValidationError As System.Windows.Controls.TextBlock
-    Friend WithEvents MyElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
-    Friend WithEvents ElectionParticipantKeypadIDTextBox As System.Windows.Controls.TextBox
-    Friend WithEvents ElectionParticipantTagTextBox As System.Windows.Controls.TextBox
-    Friend WithEvents ElectionParticipantListBox As System.Windows.Controls.ListBox
-    Friend WithEvents MyTriviaGameAppUserControl As TriviaGameAppControlLibrary.TriviaGameAppUserControl
-    Friend WithEvents MyCategoryGameAppUserControl As CategoryGameAppControlLibrary.CategoryGameAppUserControl
-    Friend WithEvents MyScholarGameAppUserControl As ScholarGameAppControlLibrary.ScholarGameAppUserControl
 
 
 #End Region
@@ -587,8 +566,8 @@ Partial Public Class ElectionAppWindow
         MyElectionAppUserControl.SetGridSettings(question.GridSettings)
         MyElectionAppUserControl.NoGridLayout = question.NoGridLayout
         ' Anonymous sessions show a topic set to grid-with-slide as grid only.
-        If MyElectionAppUserControl.IsAnonymous = True And question.VotingGridType = ElectionAppEnums.VotingGridTypeEnum.VotingGridWithSlideQuestion Then
-            MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.VotingGridOnly 'set voting grid only
+        If MyElectionAppUserControl.IsAnonymous = True And question.VotingGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
+            MyElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid 'set voting grid only
         Else
             MyElectionAppUserControl.CurrentGridType = question.VotingGridType
         End If
@@ -601,3 +580,4 @@ Partial Public Class ElectionAppWindow
 
 
 End Class
+End Namespace

@@ -13,40 +13,28 @@ Imports PollServiceLibrary.Services.Client
 Imports SlideShowViewerControl
 Imports TimelineGraphicsOverlayLibrary
 
-Partial Public Class SlideShowWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "PRIVATE vars"
 
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
 
-    Dim _IsPlSelected As Boolean
-    Dim _InitialParticipantCount As Integer
 
-    Dim _Loger As LoggingLibrary.Logging
 
-    Dim _ActivePollResponseCount As Integer
     ''' <summary>
     ''' Maps participant keys, without leading zeros, to group names for the timeline overlay.
     ''' </summary>
-    Dim _ParticipantGroupMappingDict As Dictionary(Of String, String)
-    Dim _SlideShowType As SlideShowTypeEnumeration
-    Dim _AudienceDeviceType As DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration
-    Dim _ActivePollingSessionHeader As SessionHeader
 
     ''' <summary>
     ''' The last polling state acted on by UpdateHardwarePollingState.
     ''' </summary>
-    Dim _PreviousPollingState As Session.PollingStateEnumeration
 
-    Dim _MyLocalPollService As PollServiceLibrary.PollService
-    Dim _ActivePollingSession As Session
 
     ''' <summary>
     ''' Keyed by answer ordinal from 1, with response counts as values. It is emptied once charted
     ''' in online Closed updates.
     ''' </summary>
-    Dim tempResponsePerAnswersCount As Dictionary(Of Integer, Integer)
 
 
 #End Region
@@ -155,7 +143,7 @@ Partial Public Class SlideShowWindow
                     If targetPollingSessionHeader.PollingState = Session.PollingStateEnumeration.Open Then
 
                         Dim dps As BindingList(Of Integer)
-                        dps = _MyLocalPollService.CalculatePollResponsesPerAnswerFromDataStore(CommonComponents.MyLocalCredential, _ActivePollingSession.SessionKey, GetActiveSlidePollOrdinal, Slide.ResponseCollectionTypeEnumeration.Current, False)
+                        dps = _MyLocalPollService.CalculatePollResponsesPerAnswerFromDataStore(CommonComponents.MyLocalCredential, _ActivePollingSession.SessionKey, GetActiveSlidePollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
                         If dps.Count > 0 Then
                             ' Sums over the active header's answer count, so the counts list must
@@ -268,11 +256,11 @@ Partial Public Class SlideShowWindow
     Private Sub UpdateFilteredResponseCount(ByVal targetPollingSessionHeader As SessionHeader)
         Try
             Dim answerCounts As New BindingList(Of Integer)
-            Dim pollSlide As Slide = Nothing
+            Dim pollSlide As PollModels.Slide = Nothing
             Dim pollingSession As Session = _MyLocalPollService.GetPollingSession(CommonComponents.MyLocalCredential, targetPollingSessionHeader.SessionKey)
 
             ' No early exit, so if two slides share an ordinal the last one wins.
-            For Each sl As Slide In pollingSession.Slides
+            For Each sl As PollModels.Slide In pollingSession.Slides
                 If sl.SlideOrdinal = targetPollingSessionHeader.ActivePollSlideOrdinal Then
                     pollSlide = sl
                 End If
@@ -283,7 +271,7 @@ Partial Public Class SlideShowWindow
                 ' From here on, pollSlide carries the filter slide's question text and answers, in
                 ' memory only. Their count bounds the loop at 269, so the list at 267 must hold at
                 ' least that many entries.
-                For Each sl As Slide In pollingSession.Slides
+                For Each sl As PollModels.Slide In pollingSession.Slides
                     If sl.SlideOrdinal = pollSlide.FilterSlideOrdinal Then
                         pollSlide.Question.QuestionText = sl.Question.QuestionText
                         pollSlide.Question.Answers.Clear()
@@ -385,9 +373,9 @@ Partial Public Class SlideShowWindow
     Private Sub UpdateComparisonResponseCount(ByVal targetPollingSessionHeader As SessionHeader)
         Try
             Dim allResponses As New BindingList(Of Integer)
-            Dim pollSlide As Slide = Nothing
-            Dim poll1Slide As Slide = Nothing
-            Dim poll2Slide As Slide = Nothing
+            Dim pollSlide As PollModels.Slide = Nothing
+            Dim poll1Slide As PollModels.Slide = Nothing
+            Dim poll2Slide As PollModels.Slide = Nothing
             Dim dp As DataPoint = Nothing
 
             Select Case _SlideShowType
@@ -422,7 +410,7 @@ Partial Public Class SlideShowWindow
 
                     Dim pollingSession As Session = _MyLocalPollService.GetPollingSession(CommonComponents.MyLocalCredential, targetPollingSessionHeader.SessionKey)
 
-                    For Each sl As Slide In pollingSession.Slides
+                    For Each sl As PollModels.Slide In pollingSession.Slides
                         If sl.SlideOrdinal = targetPollingSessionHeader.ActivePollSlideOrdinal Then
                             pollSlide = sl
                         End If
@@ -432,11 +420,11 @@ Partial Public Class SlideShowWindow
 
                         ' The exception goes to the handler, so the comparison series and legend
                         ' at 461 are not switched on.
-                        If pollSlide.SlideType <> Slide.SlideTypeEnumeration.Comparison Then
+                        If pollSlide.SlideType <> PollModels.Slide.SlideTypeEnumeration.Comparison Then
                             Throw New Exception("Active slide Is Not a comparison slide.")
                         End If
 
-                        For Each sl As Slide In pollingSession.Slides
+                        For Each sl As PollModels.Slide In pollingSession.Slides
                             If sl.SlideOrdinal = pollSlide.CompareSlide1Ordinal Then
                                 poll1Slide = sl
                             End If
@@ -455,7 +443,7 @@ Partial Public Class SlideShowWindow
                         Dim responses As BindingList(Of Response)
                         ' Responses are looked up by the slide's PollOrdinal, not its
                         ' SlideOrdinal.
-                        responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll1Slide.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.Current, False)
+                        responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll1Slide.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
                         ' One zero-filled slot per answer of the first slide. Responses with a
                         ' higher ordinal are dropped at 409.
@@ -490,7 +478,7 @@ Partial Public Class SlideShowWindow
                             Throw New Exception("Unable to find second slide to compare.")
                         End If
 
-                        responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll2Slide.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.Current, False)
+                        responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll2Slide.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
                         Dim answerCountList2 As New BindingList(Of Integer)
                         For Each sAnswer As Answer In poll1Slide.Question.Answers
@@ -692,3 +680,4 @@ Partial Public Class SlideShowWindow
     End Function
 
 End Class
+End Namespace

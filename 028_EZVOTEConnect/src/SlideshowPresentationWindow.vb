@@ -17,7 +17,8 @@ Imports System.Threading.Tasks
 Imports System.ComponentModel
 Imports System.Xml.Serialization
 
-Partial Public Class SlideShowPresentationWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
     Implements IDisposable
 
@@ -26,17 +27,11 @@ Partial Public Class SlideShowPresentationWindow
     ''' <summary>
     ''' When True, UpdateAudienceView_SingleResponse does not update the response counts.
     ''' </summary>
-    Private _isJoinedActivePoll As Boolean
 
-    Private _Loger As LoggingLibrary.Logging
 
-    Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
 
-    Private _SlideShowType As SlideShowTypeEnumeration
 
-    Private _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
 
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
 #End Region
 
 #Region "New Member Variables"
@@ -48,19 +43,12 @@ Partial Public Class SlideShowPresentationWindow
     ''' Starts at 0, so the first slide with an ordinal above zero counts as a change. It is updated
     ''' only in UpdateSlideImage.
     ''' </summary>
-    Private _PreviousActivePollSlideOrdinal As Integer
 
-    Private _MyLocalPollService As PollServiceLibrary.PollService
-    Private _ActivePollingSession As PollModels.Session
-    Private _ActiveTemplateSession As PollModels.Session
-    Private _ActiveTemplatesSessionResourcePath As String
 
-    Private audioPlayTokenSource As CancellationTokenSource
 
     ''' <summary>
     ''' Set elsewhere to request one chart recalculation on the next audience refresh.
     ''' </summary>
-    Private _UpdateChartData As Boolean 'True when User is viewing Scores
 
 
 #End Region
@@ -175,7 +163,7 @@ Partial Public Class SlideShowPresentationWindow
                         ' The hide runs 6 seconds later without being awaited. It is marshalled
                         ' back through the Dispatcher because the continuation runs off the UI
                         ' thread and PollingInfo is a UI element.
-                        Task.Run(Async Function() Await Task.Delay(6000)).ContinueWith(Sub()
+                        Task.Delay(6000).ContinueWith(Sub()
                                                                                             Dispatcher.Invoke(DispatcherPriority.ApplicationIdle, New ThreadStart(Sub() SlideShowViewerControlObj.PollingInfo.Hide()))
 
                                                                                         End Sub)
@@ -469,8 +457,8 @@ Partial Public Class SlideShowPresentationWindow
             End If
 
             'Show "fastest Responder Message on the HUB"
-            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Right
-            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.GrowFromBottomLeft
+            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Center
+            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.FromBottom
             SlideShowViewerControlObj.Message.Height = 0.2 '20%
 
             SlideShowViewerControlObj.Message.Show(TeamName)
@@ -579,8 +567,8 @@ Partial Public Class SlideShowPresentationWindow
             End If
 
 
-            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Right
-            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.GrowFromBottomLeft
+            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Center
+            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.FromBottom
 
             ' A count of 1 or 0 falls to Case Else and keeps whatever height the message already
             ' had.
@@ -736,8 +724,8 @@ Partial Public Class SlideShowPresentationWindow
                 displayText = "no scores"
             End If
 
-            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Right
-            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.GrowFromBottomLeft
+            SlideShowViewerControlObj.Message.Location = Enums.MessageLocationEnumeration.Center
+            SlideShowViewerControlObj.Message.Transition = Enums.MessageTransitionEnumeration.FromBottom
 
             ' The height steps with the number of teams. One team or none keeps the previous
             ' height.
@@ -811,14 +799,14 @@ Partial Public Class SlideShowPresentationWindow
                         'Set the Slide Transition direction
                         If targetPollingSessionHeader.ActivePollSlideOrdinal > _PreviousActivePollSlideOrdinal Then
                             'Transition to the Next Slide
-                            SlideShowViewerControlObj.Slide.Transition = Enums.SlideTransitionEnumeration.FromAbove
+                            SlideShowViewerControlObj.Slide.Transition = Enums.SlideTransitionEnumeration.FromRight
                         End If
 
                         ' Equal ordinals never get here, so one of the two transition directions
                         ' is always set before the new slide is shown.
                         If targetPollingSessionHeader.ActivePollSlideOrdinal < _PreviousActivePollSlideOrdinal Then
                             'Transition to the Previous Slide
-                            SlideShowViewerControlObj.Slide.Transition = Enums.SlideTransitionEnumeration.FromBottom
+                            SlideShowViewerControlObj.Slide.Transition = Enums.SlideTransitionEnumeration.FromLeft
                         End If
 
                         'Set the Target Slide URL
@@ -912,3 +900,4 @@ Partial Public Class SlideShowPresentationWindow
 
 
 End Class
+End Namespace

@@ -49,7 +49,7 @@ Public Class VideoReportViewer
         Try
             ' With a 1000 ms interval, waiting 1250 ms leaves room for one more Elapsed tick
             ' before the timer stops.
-            Threading.Thread.Sleep(1250)
+            System.Threading.Thread.Sleep(1250)
             _UpdateOverlayTimer.Stop()
         Catch ex As Exception
             HandleException(ex)

@@ -118,7 +118,7 @@ Public Class VotingGrid
             If VotingGridElectionAppUserControl.IsPolling Then
                 e.Cancel = True
 
-                RaiseEvent ShowVotingGridPopUp(MainLayoutPopupType.StopVoting)
+                RaiseEvent ShowVotingGridPopUp(MainLayoutPopupType.ClosePollingFirst)
             Else
                 e.Cancel = True
 

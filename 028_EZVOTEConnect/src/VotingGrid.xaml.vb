@@ -6,12 +6,11 @@ Imports ElectionAppControlLibrary
 Imports System.Windows.Threading
 Imports LoggingLibrary
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
     Implements IDisposable
 
-    Private _HideBallonTimer As DispatcherTimer
-    Private _HideToastTimer As DispatcherTimer
     Private Const LockboxKey_SaveEthernetIp As String = "EthernetIp"
     Private Const LockboxKey_SaveEthernetId As String = "EthernetId"
     Private _AutosavePlTimer As System.Windows.Forms.Timer
@@ -19,15 +18,6 @@ Partial Public Class u
     Private _SidebarAutoHideTime As Integer
     Private _PollingResponsesSaveWorkerStopping As Integer
 
-    Friend WithEvents LoadingSpinner As LoadingSpinnerControl.LoadingSpinnner
-    Friend WithEvents ContainerView As System.Windows.Controls.Grid
-    Friend WithEvents TopMessageBanner As System.Windows.Controls.Grid
-    Friend WithEvents imgBrandLogo As System.Windows.Controls.Image
-    Friend WithEvents TabSlideShowSettings As System.Windows.Controls.Button
-    Friend WithEvents SlideShowSettingsLabel As System.Windows.Controls.TextBlock
-    Friend WithEvents tutorialPlayer As WelneVex.MediaPlayerMain
-    Friend WithEvents hicParticipants As System.Windows.Controls.ItemsControl
-    Friend WithEvents SettingSidebar As System.Windows.Controls.Grid
 
     Private Sub FocusFirstParticipantTextBox()
         Try
@@ -549,3 +539,4 @@ Partial Public Class u
 
 #End Region
 End Class
+End Namespace

@@ -12,31 +12,12 @@ Imports PollServiceLibrary
 Imports SubscriptionModels
 Imports System.Windows
 
-Partial Public Class VotingGridWindow
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
-    Private ReadOnly _PollingResponsesPersistenceLock As Object
-    Private _PendingPollingResponsesSnapshot As List(Of PollModels.Response)
-    Private _PollingResponsesSaveSignal As SemaphoreSlim
-    Private _PollingResponsesSaveWorkerStarted As Integer
-    Private _PollingResponsesSaveWorkerStopping As Integer
-    Private _PollingResponsesSaveSignaled As Integer
-    Private _PollingResponsesSaveInProgress As Integer
-    Private _PollingResponsesSaveVersion As Long
-    Private _PollingResponsesDiscardVersion As Long
-    Dim _LogerTest As Logging
 
 #Region "Settings Variables"
-    Dim OperatorPanel As OperatorPanel
-    Dim OperatorPanelViewModel As OperatorPanelViewModel
-    Dim _ElectionAppStateManager As ElectionAppStateManager
-    Dim ElectionParticipantListViewModel As ElectionParticipantListViewModel
-    Dim VotingGrid As VotingGrid
-    Dim MyActiveElectionAppUserControl As ElectionAppUserControl
-    Dim IsLastPollingSessionOnProjectorScreen As Boolean
-    Dim CurrentPreVoteVM As PreVoteViewModel
-    Friend WithEvents MyElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
 
 
 #End Region
@@ -89,9 +70,9 @@ Partial Public Class VotingGridWindow
             ' The question's VoteOverwrite is copied onto the session rule. Topic questions then
             ' take a clone of the session rule but stay marked as Topic.
             SessionVotingRule.VoteOverwrite = SessionPollingQuestion.VotingRule.VoteOverwrite
-            If (SessionPollingQuestion.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.Topic) Then
+            If (SessionPollingQuestion.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.SessionRule) Then
                 SessionPollingQuestion.VotingRule = SessionVotingRule.Clone()
-                SessionPollingQuestion.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.Topic
+                SessionPollingQuestion.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.SessionRule
             End If
             ' The same two clones go to every control, so these controls share the rule instances.
             Dim tempSesstionRule = SessionVotingRule.Clone()
@@ -179,7 +160,7 @@ Partial Public Class VotingGridWindow
             setCurrentQuestionGridHandler(SessionPollingQuestion.GridSettings.Rows, SessionPollingQuestion.GridSettings.Cols)
             MyElectionMainAppUserControl.ElectionParticipantListViewModel.SortOfflineParticipantsOnStart()
 
-            MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Group)
+            MyActiveElectionAppUserControl.SetPollType(ElectionAppUserControl.PollingType.Preload)
             Dim sideBarSettings = MyElectionAppUserControl.GetVotingGridSidebarSettings()
             ' The data managers always come from MyElectionAppUserControl, even when the projector
             ' control is active.
@@ -191,7 +172,7 @@ Partial Public Class VotingGridWindow
             'Set Answers
             Dim ClassicVoteSettings = MyElectionMainAppUserControl.GetAnswerOptionSettings()
             MyActiveElectionAppUserControl.SetCustomAnswerText(ClassicVoteSettings)
-            If SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.PreSetAnswers Then
+            If SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                 MyActiveElectionAppUserControl.SetAnswers(SessionPollingQuestion.Answers, True)
                 MyActiveElectionAppUserControl.ApplyAnswerGridSettings()
             ElseIf MyActiveElectionAppUserControl.OnlineSession Then
@@ -200,7 +181,7 @@ Partial Public Class VotingGridWindow
                     Dim ParticipantGroups = ElectionParticipantListViewModel.GetParticipantGroupOnlineViewModels(GroupingField)
                     MyActiveElectionAppUserControl.SetGroups(ParticipantGroups)
                 End If
-            ElseIf SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.LocalParticipantsControl Then
+            ElseIf SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.ParticipantGroupsGrid Then
 
                 ' Offline participants are grouped by this fixed field name.
                 GroupingField = "Offline_Grouping"
@@ -213,7 +194,7 @@ Partial Public Class VotingGridWindow
             ' Anonymous polls switch to an empty grid unless answers are preset. Names are hidden
             ' on both the active control and MyElectionAppUserControl.
             If AnonymousPoll Then
-                If SessionPollingQuestion.VotingGridType <> VotingGridTypeEnum.PreSetAnswers Then
+                If SessionPollingQuestion.VotingGridType <> VotingGridTypeEnum.AnswersGrid Then
                     'Don't change to empty grid if its pre-set answers
                     MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.NoGrid
                     MyActiveElectionAppUserControl.ApplyNoGridSettings(NoGridLayout)
@@ -240,9 +221,8 @@ Partial Public Class VotingGridWindow
             'you cannot remove handlers with lambda non if you ever did addhandler before then do not addhandler in initialize
             RemoveHandler MyActiveElectionAppUserControl.VotesCountUpdated, AddressOf OperatorPanelViewModel.SetVotesCount
             AddHandler MyActiveElectionAppUserControl.VotesCountUpdated, AddressOf OperatorPanelViewModel.SetVotesCount
-            RemoveHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.SetVotesCount
-            ' Both events update the same vote count.
-            AddHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.SetVotesCount
+            RemoveHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.ResponseBoxDataMonitoring
+            AddHandler MyActiveElectionAppUserControl.ResponseMonitoringEvent, AddressOf OperatorPanelViewModel.ResponseBoxDataMonitoring
             RemoveHandler MyActiveElectionAppUserControl.UpdateTipsCount, AddressOf TipsCountUpdated
             AddHandler MyActiveElectionAppUserControl.UpdateTipsCount, AddressOf TipsCountUpdated
             OperatorPanel.IsOnlineSpeakerQueue = False
@@ -266,7 +246,7 @@ Partial Public Class VotingGridWindow
                 MyActiveElectionAppUserControl.SetPreVoteDetails(SessionPollingQuestion.motionPerson, SessionPollingQuestion.secondPerson, SessionPollingQuestion.notes)
             End If
 
-            If SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.DefaultControl OrElse SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.NoGrid Then
+            If SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.ParticipantsGrid OrElse SessionPollingQuestion.VotingGridType = VotingGridTypeEnum.NoGrid Then
                 MyActiveElectionAppUserControl.SetParticipantListBoxSourceForParticipantGrid()
                 OperatorPanel.ElectionAppUserControl.SetParticipantListBoxSourceForParticipantGrid()
             End If
@@ -280,7 +260,7 @@ Partial Public Class VotingGridWindow
     ''' <summary>
     ''' Every control gets the same rule instances, so a change to one rule shows in all controls.
     ''' </summary>
-    Sub SetCurrentTopicVotingRule(ByVal SessionVotingRule As VotingRule, ByVal TopicVotingRule As VotingRule)
+    Sub SetCurrentTopicVotingRule(ByVal SessionVotingRule As ElectionAppControlLibrary.VotingRule, ByVal TopicVotingRule As ElectionAppControlLibrary.VotingRule)
         Try
 
             Dim AllElectionAppUserControls = GetAllElectionAppUserControls()
@@ -518,9 +498,10 @@ Partial Public Class VotingGridWindow
         OperatorPanel.ElectionAppUserControl.CurrentMultiVoteSettings = MyElectionAppUserControl.CurrentMultiVoteSettings
         OperatorPanel.ElectionAppUserControl.ApplyVotingGridSidebarSettings(sideBarSettings)
         ' The participant grid page is refreshed only for preset answer grids.
-        If MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.PreSetAnswers Then
+        If MyActiveElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid Then
             OperatorPanel.ElectionAppUserControl.UpdateParticipantGridPage()
         End If
     End Sub
 #End Region
 End Class
+End Namespace

@@ -5,7 +5,7 @@ Imports System.IO.Ports
 Imports System.Windows.Threading
 Imports Newtonsoft.Json
 Imports CommonComponents = HardwarePollingManager.CommonComponents
-Imports DorravoCloudVoteEnums = HardwarePollingManager.DorravoCloudVoteEnums
+Imports DorravoCloudVoteEnums = EZVOTEConnect.DorravoCloudVoteEnums
 Imports System.Net.WebSockets
 Imports System.Management
 Imports Dorravo_SDK
@@ -16,7 +16,8 @@ Imports Path = System.IO.Path
 Imports Microsoft.AspNetCore.SignalR.Client
 
 
-Partial Public Class presenter
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Queued Online Response Worker"
@@ -53,9 +54,9 @@ Partial Public Class presenter
 
         ' Reconnection only starts from the Disconnected state, so repeated events while a
         ' reconnect is under way do nothing.
-        If OperatorPollHubProxy.HubState = Hub.HubState.Disconnected Then
+        If OperatorPollHubProxy.HubState = Microsoft.AspNetCore.SignalR.Client.HubConnectionState.Disconnected Then
             IsReconnectingWithHub = True
-            HubReconnecting_Handler(presenter.HubState.Reconnecting)
+            HubReconnecting_Handler(Microsoft.AspNetCore.SignalR.Client.HubConnectionState.Reconnecting)
             'reconnect
             Await Task.Run(AddressOf ReconnectWithPollingHub)
 
@@ -64,6 +65,19 @@ Partial Public Class presenter
             MyElectionAppUserControl.AccessKey = MyCloudCredential.JoinAccessKey
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Starts a new connection on the same proxy once its own retries have given up, then restores
+    ''' the session as an automatic reconnect does.
+    ''' </summary>
+    Private Sub ReconnectWithPollingHub()
+        Try
+            OperatorPollHubProxy.InitializeHubConnection()
+            HubReconnected_Handler()
+        Catch ex As Exception
+            HandleExceptionOnUiThread(ex, NameOf(ReconnectWithPollingHub))
+        End Try
     End Sub
 
 #End Region
@@ -214,3 +228,4 @@ Partial Public Class presenter
     End Function
 #End Region
 End Class
+End Namespace

@@ -17,7 +17,8 @@ Imports System.Net.Http
 Imports System.Security.Cryptography
 Imports EZVOTEConnect.PollSession.CloudVotePromptService
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
     ''' <summary>
@@ -105,7 +106,7 @@ Partial Public Class u
         Try
             Await Task.Run(
                 Async Sub()
-                    Await PresenterService.AddParticipantToGlobalList(vpvm)
+                    Await Task.Run(Sub() CommonComponents.CloudVoteApiClientObj.CreateParticipantsInGlobalList(New List(Of Dictionary(Of String, String)) From {vpvm.ParticipantData.ToDictionary(Function(d) d.Key, Function(d) d.Value)}))
                 End Sub
             )
         Catch ex As Exception
@@ -117,7 +118,7 @@ Partial Public Class u
         Try
             Await Task.Run(
                 Async Sub()
-                    Await PollHubApi.RejectLateParticipants(hashString)
+                    Await Task.Run(Sub() OperatorPollHubProxy.RemovePollingParticipant(hashString, CommonComponents.MyCloudCredential.JoinAccessKey))
                 End Sub)
         Catch ex As Exception
             HandleException(ex, "RejectLateParticipants")
@@ -133,8 +134,8 @@ Partial Public Class u
                 Dim gpavm As New DorravoCoreAPI.ViewModels.ParticipantManagement.GroupParticipantAddViewModel
                 gpavm.ParticipantGroupId = participantGroupId
                 Await Task.Run(
-                    Async Sub()
-                        Await ParticipantGroupApi.AddParticipants(gpavm)
+                    Sub()
+                        CommonComponents.CloudVoteApiClientObj.AddParticipantsToGroup(gpavm)
                     End Sub)
             Else
                 ShowToastMessage("Please select/create a participant group first.", "Error")
@@ -154,7 +155,7 @@ Partial Public Class u
             pgavm.ParticipantUniqueIds = New List(Of String)
             Await Task.Run(
                 Sub()
-                    ParticipantGroupApi.CreateParticipantGroup(pgavm)
+                    CommonComponents.CloudVoteApiClientObj.CreateParticipantGroup(pgavm)
                 End Sub)
         Catch ex As Exception
             HandleException(ex, "CreateParticipantGroup")
@@ -166,8 +167,10 @@ Partial Public Class u
             ' The "End" entry is logged only when no exception reached the Catch.
             _LogerTest.LogInformation("Presenter - GetParticipantGroup()", "Start")
             Await Task.Run(
-                Async Sub()
-                    Await ParticipantGroupApi.GetParticipantgroup(participantGroupId)
+                Sub()
+                    Dim group = CommonComponents.CloudVoteApiClientObj.GetParticipantGroup(participantGroupId)
+                    Dim groupMetadata = CommonComponents.CloudVoteApiClientObj.GetParticipantGroupMetaData(participantGroupId)
+                    Me.Dispatcher.Invoke(Sub() ElectionParticipantListViewModel.SetParticipantGroup(group, groupMetadata, False))
                 End Sub)
             _LogerTest.LogInformation("Presenter - GetParticipantGroup()", "End")
         Catch ex As Exception
@@ -175,4 +178,71 @@ Partial Public Class u
         End Try
     End Sub
 
+
+#Region "Town vote online session: template and ad hoc slides"
+    ''' <summary>
+    ''' The type of the slides an online town vote session polls on.
+    ''' </summary>
+    Private Enum SlideShowTypeEnum
+        Question
+    End Enum
+
+    ''' <summary>
+    ''' The participant list an online town vote session is started with.
+    ''' </summary>
+    Private Enum ParticipantListNames
+        ActiveParticipantListId
+    End Enum
+
+    ''' <summary>
+    ''' Creates the cloud template the online session's polls are added to, then the polling
+    ''' session on it with the participant group selected in the participant list.
+    ''' </summary>
+    Private Async Function CreateQuestionTypeSlide(slideShowType As SlideShowTypeEnum, msimv As CloudVoteAPIViewModels.ViewModels.ModeratorList.ModeratorsSendInvitationViewModel, isWebProjectorAllowed As Boolean, participantList As ParticipantListNames) As Task
+        Dim tuvm As New MelreTor.ViewModels.Template.TemplateUploadViewModel With {
+            .TemplateName = slideShowType.ToString & " " & Now.ToString("yyyy-MM-dd HH:mm"),
+            .CreatedDate = Now,
+            .LastModifiedDate = Now,
+            .Slides = New List(Of MelreTor.ViewModels.Template.SlideViewModel)
+        }
+        Dim templateId As Integer = Await Task.Run(Function() CommonComponents.CloudVoteApiClientObj.UploadTemplate(tuvm))
+        If templateId = 0 Then Throw New Exception("The template for the online session could not be created.")
+        _ActivePollingTemplateSessionKey = templateId.ToString
+        Dim participantListId As Integer = ElectionParticipantListViewModel.ParticipantGroupId
+        Me.Dispatcher.Invoke(Sub() HubCreatePollingSession(_ActivePollingTemplateSessionKey, participantListId, msimv, isWebProjectorAllowed))
+    End Function
+
+    ''' <summary>
+    ''' Adds the poll being opened as an ad hoc slide of the session's template, moves the hub to
+    ''' it and opens polling there for the participants who are not blocked.
+    ''' </summary>
+    Private Async Function CreateSlideFromPollOnlineTv(blockedParticipants As List(Of String)) As Task
+        Dim electionControl = MyActiveElectionAppUserControl
+        Dim question As New MelreTor.ViewModels.Template.QuestionViewModel With {
+            .Text = electionControl.VoteTitle,
+            .Answers = electionControl.MyAnswersList.Select(Function(x) New MelreTor.ViewModels.Template.AnswerViewModel With {.AnswerOrdinal = x.AnswerOrdinal, .AnswerText = x.AnswerText}).ToList()
+        }
+        Dim slide As New MelreTor.ViewModels.Template.SlideViewModel With {
+            .TemplateId = CInt(_ActivePollingTemplateSessionKey),
+            .SlideType = SlideShowTypeEnum.Question.ToString,
+            .LastModifiedDate = Now,
+            .Questions = New List(Of MelreTor.ViewModels.Template.QuestionViewModel) From {question},
+            .BlockedParticipants = blockedParticipants
+        }
+        Await Task.Run(Sub() CommonComponents.CloudVoteApiClientObj.AdhocSlide(slide))
+        OperatorPollHubProxy.UpdateBlockedParticipants(blockedParticipants, CommonComponents.MyCloudCredential.JoinAccessKey)
+        OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.Play, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
+        OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.OpenPolling, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
+    End Function
+
+    ''' <summary>
+    ''' Hybrid and pre-vote polls: the keypads are opened by the election control itself, the
+    ''' online participants through the same ad hoc slide.
+    ''' </summary>
+    Private Function CreateSlideFromPresenterOnlineTV(blockedParticipants As List(Of String)) As Task
+        Return CreateSlideFromPollOnlineTv(blockedParticipants)
+    End Function
+#End Region
+
 End Class
+End Namespace

@@ -14,7 +14,7 @@ Imports LoggingLibrary
 Imports LoadingSpinnerControl
 Imports MelreTor.ViewModels.Polling
 Imports DorravoAppControlLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports TorvaNex
 Imports WelneVex
 Imports Microsoft.AspNetCore.SignalR.Client
@@ -27,7 +27,8 @@ Imports PollHubProxyForWPF
 Imports PollServiceLibrary
 Imports SlideShowPollingControl
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
 #Region "SignalR Methods for CloudVote Hub"
@@ -691,3 +692,4 @@ Partial Public Class u
 #End Region
 
 End Class
+End Namespace

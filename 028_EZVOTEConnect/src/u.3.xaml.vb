@@ -5,49 +5,30 @@ Imports ElectionAppControlLibrary
 Imports HardwarePollingManager
 Imports HardwarePollingManager.HardwarePollingManager
 Imports LoggingLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports PollModels
 Imports PollServiceLibrary
 Imports TwoButtonPrompt
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
-    Dim _RefMainWindow As MainWindow
-    Dim _PresenterViewModelObj As PresenterViewModel
 
 
     Public HardwarePollingManagerObj As HardwarePollingManager.HardwarePollingManager
-    Dim OperatorPanelViewModel As OperatorPanelViewModel
 #Region "Hardware"
 
-    Dim _SlideDeckSourceType As SlideDeckSourceTypeEnumeration
 
-    Dim _ActivePollingSessionHeader As SessionHeader
-    Dim _MyLocalPollService As PollService
-    Dim _ActivePollingSession As Session
-    Dim _IsPollingHardwareInitialized As Boolean
 
 
 
 
 #End Region
-    Dim _ActivePollHeader As HardwarePollingManager.PollHeader
 
 
-    Dim ResumeSessionActionState As DorravoCloudVoteEnums.ResumeSessionActionState
-    Dim VotingGrid As VotingGrid
-    Dim baseInitializingForPreVote As Boolean
     Dim reconnectFromTownVoteMain As Object
-    Dim isStarting As Object
 
-    Friend WithEvents MyTriviaGameAppUserControl As TriviaGameAppControlLibrary.TriviaGameAppUserControl
-    Friend WithEvents MyCategoryGameAppUserControl As CategoryGameAppControlLibrary.CategoryGameAppUserControl
-    Friend WithEvents MyScholarGameAppUserControl As ScholarGameAppControlLibrary.ScholarGameAppUserControl
-    Friend WithEvents tbpGeneric As TwoButtonPrompt.TwoButtonPrompt
-    Friend WithEvents mbpGeneric As TwoButtonPrompt.MultiButtonPrompt
-    Friend WithEvents AccessKeyTextBox As System.Windows.Controls.TextBox
-    Friend WithEvents PasswordBox As System.Windows.Controls.PasswordBox
 
     Private Function ThisComputerIsActivated() As Boolean
         Dim myReturn As Boolean = False
@@ -582,3 +563,4 @@ Partial Public Class u
 #End Region
 
 End Class
+End Namespace

@@ -2,7 +2,8 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Threading
 Imports ScholarGameAppControlLibrary.Scholar
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 #Region "Participant List View"
 
@@ -154,13 +155,13 @@ Partial Public Class u
 
             'if there is no view current selection, then jump to the display view
             Select Case _SlideShowType
-                Case SlideShowTypeEnumeration.NotSpecified
+                Case SlideShowTypeEnumeration.Undefined
                     ShowView(NameOf(SlideShowTypeView))
                     Exit Sub
             End Select
 
             Select Case _AudienceDeviceType
-                Case DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.NotSpecified
+                Case DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.Undefined
                     ShowView(NameOf(AudienceDeviceTypeView))
                     Exit Sub
             End Select
@@ -663,3 +664,4 @@ Partial Public Class u
 #End Region 'ParticipantListView
 
 End Class
+End Namespace

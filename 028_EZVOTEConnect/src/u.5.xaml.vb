@@ -16,7 +16,7 @@ Imports LoggingLibrary
 Imports LockboxManager
 Imports Dorravo.Common
 Imports DorravoClientLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports TorvaNex
 Imports Microsoft.AspNetCore.SignalR.Client
 Imports OfficeOpenXml.FormulaParsing.Utilities
@@ -44,7 +44,8 @@ Imports Path = System.IO.Path
 'This partial class contains sub routines that sepcify the next action to follow based on the state of this application and the state of
 'the slideshow download onto the audience viewer device.
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
     Implements IDisposable
 
@@ -789,3 +790,4 @@ Partial Public Class u
 #End Region ' Start Polling Session
 
 End Class
+End Namespace

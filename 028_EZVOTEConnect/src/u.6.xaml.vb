@@ -16,7 +16,8 @@ Imports PollModels.Slide
 Imports PollServiceLibrary
 Imports SlideShowSetupControl
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 #Region "Fields"
@@ -49,15 +50,10 @@ Partial Public Class u
     ''' </summary>
     Private _IsAutoOpenPolling As Boolean
 
-    Friend WithEvents SlideShowSetupView As System.Windows.Controls.Grid
 
-    Friend WithEvents SlideShowViewerControlObj As SlideShowViewerControl.SlideShowViewerControl
 
-    Friend WithEvents CreatePollStatusTextBlock As System.Windows.Controls.TextBlock
 
-    Friend WithEvents AnywherePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
 
-    Friend WithEvents MobilePollingSlideShowSetupControl As SlideShowSetupControl.SlideShowSetupControl
 #End Region
 
 #Region "Methods"
@@ -571,3 +567,4 @@ Partial Public Class u
 #End Region
 
 End Class
+End Namespace

@@ -15,9 +15,10 @@ Imports PollServiceLibrary
 Imports QRCoder
 Imports CloudVoteLEDMatrixSettings
 Imports LoggingLibrary
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
 
     Private _ResouresPackRootPath As String
@@ -29,12 +30,6 @@ Partial Public Class u
 
     Private _LateComersViewModels As ObservableCollection(Of ParticipantViewModel)
 
-    Friend WithEvents Presenter As u
-    Friend WithEvents LocalPolledSessionsView As System.Windows.Controls.Grid
-    Friend WithEvents OperatorView As System.Windows.Controls.Grid
-    Friend WithEvents OperatorViewTranslateTransform As System.Windows.Media.TranslateTransform
-    Friend WithEvents MySlideShowPollingControl As SlideShowPollingControl.SlideShowPollingControl
-    Friend WithEvents SettingsPopup As System.Windows.Controls.Image
 
     Private Sub InitializeOperatorView()
 
@@ -75,7 +70,7 @@ Partial Public Class u
         End Try
 
     End Sub
-    Private Sub UpdateOperatorView(targetPollingSessionHeader As SessionHeader)
+    Private Sub UpdateOperatorView(targetPollingSessionHeader As PollModels.SessionHeader)
         Try
             If targetPollingSessionHeader IsNot Nothing Then
 
@@ -91,19 +86,19 @@ Partial Public Class u
                 ' The listed slide types are always shown in the closed state, whatever their
                 ' PollingState is.
                 Select Case targetPollingSessionHeader.ActivePollSlideType
-                    Case Slide.SlideTypeEnumeration.Keypad,
-                    Slide.SlideTypeEnumeration.LongAnswers,
-                    Slide.SlideTypeEnumeration.AutoLongAnswers,
-                    Slide.SlideTypeEnumeration.AutoMultipleChoice,
-                    Slide.SlideTypeEnumeration.TrueFalse
+                    Case PollModels.Slide.SlideTypeEnumeration.Keypad,
+                    PollModels.Slide.SlideTypeEnumeration.LongAnswers,
+                    PollModels.Slide.SlideTypeEnumeration.AutoLongAnswers,
+                    PollModels.Slide.SlideTypeEnumeration.AutoMultipleChoice,
+                    PollModels.Slide.SlideTypeEnumeration.TrueFalse
                         MySlideShowPollingControl.SetSlideShowStateToPollClosed(False, False, False, False, canEnableQanda, canEnableNextSlide)
                     Case Else
                         Select Case targetPollingSessionHeader.PollingState
-                            Case Session.PollingStateEnumeration.Ready
+                            Case PollModels.Session.PollingStateEnumeration.Ready
                                 MySlideShowPollingControl.SetSlideShowStateToPollReady(False, False, True, False, canEnableNextSlide)
-                            Case Session.PollingStateEnumeration.Open
+                            Case PollModels.Session.PollingStateEnumeration.Open
                                 MySlideShowPollingControl.SetSlideShowStateToPollOpen(False)
-                            Case Session.PollingStateEnumeration.Closed
+                            Case PollModels.Session.PollingStateEnumeration.Closed
                                 MySlideShowPollingControl.SetSlideShowStateToPollClosed(False, False, False, False, canEnableQanda, canEnableNextSlide)
                         End Select
                 End Select
@@ -123,11 +118,11 @@ Partial Public Class u
         Try
             ' The panel is dimmer while a poll is only ready (0.5) than while it is open or closed
             ' (0.8). Any other state leaves the opacity as it was.
-            If _ActivePollingSessionHeader.PollingState = Session.PollingStateEnumeration.Ready Then
+            If _ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.Ready Then
                 OperatorView.Opacity = 0.5
-            ElseIf _ActivePollingSessionHeader.PollingState = Session.PollingStateEnumeration.Open Then
+            ElseIf _ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.Open Then
                 OperatorView.Opacity = 0.8
-            ElseIf _ActivePollingSessionHeader.PollingState = Session.PollingStateEnumeration.Closed Then
+            ElseIf _ActivePollingSessionHeader.PollingState = PollModels.Session.PollingStateEnumeration.Closed Then
                 OperatorView.Opacity = 0.8
             End If
         Catch ex As Exception
@@ -161,11 +156,11 @@ Partial Public Class u
                 ' poll is running or its results are showing. Only the Ready state, or no session
                 ' at all, starts the hide animation.
                 Select Case _ActivePollingSessionHeader.PollingState
-                    Case Session.PollingStateEnumeration.Open
+                    Case PollModels.Session.PollingStateEnumeration.Open
 
-                    Case Session.PollingStateEnumeration.Closed
+                    Case PollModels.Session.PollingStateEnumeration.Closed
 
-                    Case Session.PollingStateEnumeration.Ready
+                    Case PollModels.Session.PollingStateEnumeration.Ready
                         BeginHideOperatorPollingControlsStoryboard()
                 End Select
             Else
@@ -628,3 +623,4 @@ Partial Public Class u
 
     End Sub
 End Class
+End Namespace

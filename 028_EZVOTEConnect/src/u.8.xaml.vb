@@ -10,7 +10,7 @@ Imports EZVOTEConnect.MyPPTSlideShow
 Imports EZVOTEConnect.MyWebProjector
 Imports LoadingSpinnerControl.LoadingSpinner
 Imports MelreTor.ViewModels.Template
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports Microsoft.AspNetCore.SignalR.Client
 Imports PollHubProxyForWPF
 Imports PollHubProxyForWPF.PollHubConstants
@@ -22,7 +22,8 @@ Imports ScreenLibrary
 Imports SlideShowViewerControl.SlideShowViewerControl
 
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 
@@ -32,30 +33,18 @@ Partial Public Class u
     Private _ActivePollingTemplateSessionKey As String
 
     Private _ElectionAppStateManager As ElectionAppStateManager
-    Private _SessionState As PollingSessionState
 
-    Private _TownvoteTemplateSettings As TemplateSettingGetViewModel
 
 
     'Prevote ViewModel
 
-    Private Property OperatorPollHubProxy As PollHubProxy
-    Public Property IsProjectorViewEnabled As Boolean
-    Public Property IsWebProjectorAllowed As Boolean
 
-    Friend WithEvents MyPreVoteElectionApp As ElectionAppControlLibrary.PreVote
 
-    Friend WithEvents ResumeSessionRestoringTopicListMsg As Global.System.Windows.Controls.StackPanel
 
-    Friend WithEvents ResumeSessionSetParticipantGroupMsg As Global.System.Windows.Controls.StackPanel
 
-    Friend WithEvents ResumeSessionGettingSessionInformationMsg As Global.System.Windows.Controls.StackPanel
 
-    Friend WithEvents ResumeSessionStartingOnlineSessionMsg As Global.System.Windows.Controls.StackPanel
 
-    Friend WithEvents ResumeSessionOpeningPollMsg As Global.System.Windows.Controls.StackPanel
 
-    Friend WithEvents ResumeSessionFinalMsg As Global.System.Windows.Controls.StackPanel
 
     Private Sub setCurrentQuestionGridHandler(rows As String, cols As String)
 
@@ -69,7 +58,7 @@ Partial Public Class u
 
                 ' The operator panel grid is resized only when it shows a grid of rows and
                 ' columns; NoGrid and CustomOrder keep their layout.
-                If OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.NoGrid AndAlso OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.CustomOrder Then
+                If OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.NoGrid AndAlso OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.PreVote Then
 
                     OperatorPanel.ElectionAppUserControl.RowCount = rows
                     OperatorPanel.ElectionAppUserControl.ColumnCount = cols
@@ -100,7 +89,7 @@ Partial Public Class u
                 ' Page status 0 moves the main grid back to its first page after the size change.
                 MyActiveElectionAppUserControl.UpdatePageStatus(0)
 
-                If OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.NoGrid AndAlso OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.CustomOrder Then
+                If OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.NoGrid AndAlso OperatorPanel.ElectionAppUserControl.CurrentGridType <> ElectionAppEnums.VotingGridTypeEnum.PreVote Then
 
                     OperatorPanel.ElectionAppUserControl.RowCount = rows
                     OperatorPanel.ElectionAppUserControl.ColumnCount = cols
@@ -164,7 +153,7 @@ Partial Public Class u
 
     Private Sub InitializeOperatorPanel()
         _LogerTest.LogInformation("InitializeOperatorPanel()", "Start")
-        OperatorPanel = New t()
+        OperatorPanel = New OperatorPanel()
         ' Handlers are wired before the data context is set. The view model is then handed the
         ' panel's own election control.
         InitializeOperatorPanelHandler()
@@ -454,7 +443,7 @@ Partial Public Class u
     End Sub
 
 
-    Private Sub SetSessionState(sessionState As PollingSessionState)
+    Private Sub SetSessionState(sessionState As ElectionAppControlLibrary.PollingSessionState)
         ' A null state, or a missing question view model, leaves _SessionState unchanged. Saving
         ' is done separately by UpdateCurrentSessionState.
         If MyElectionMainAppUserControl.QuestionViewModel IsNot Nothing AndAlso sessionState IsNot Nothing Then
@@ -472,7 +461,7 @@ Partial Public Class u
     Private Sub ResetSessionState()
         ' A fresh state replaces the current one, is saved when a state manager exists, and is
         ' mirrored to the question view model.
-        _SessionState = New PollingSessionState()
+        _SessionState = New ElectionAppControlLibrary.PollingSessionState()
         If _ElectionAppStateManager IsNot Nothing Then
             _ElectionAppStateManager.SavePollingSessionState(_SessionState)
         End If
@@ -486,7 +475,7 @@ Partial Public Class u
         End If
     End Sub
 
-    Private Sub UpdateCurrentSessionState(sessionState As PollingSessionState)
+    Private Sub UpdateCurrentSessionState(sessionState As ElectionAppControlLibrary.PollingSessionState)
         If sessionState IsNot Nothing AndAlso _ElectionAppStateManager IsNot Nothing Then
             _ElectionAppStateManager.SavePollingSessionState(sessionState)
         End If
@@ -586,7 +575,7 @@ Partial Public Class u
 
     End Sub
 
-    Private Sub ApplyRestoredResponseOperations(ByVal operations As Global.System.Collections.Generic.List(Of u.ResponseBatchOp), ByVal context As String)
+    Private Sub ApplyRestoredResponseOperations(ByVal operations As Global.System.Collections.Generic.List(Of ResponseBatchOp), ByVal context As String)
 
         ' An empty batch, or no active control, applies nothing and starts no task.
         If (operations Is Nothing OrElse operations.Count = 0 OrElse MyActiveElectionAppUserControl Is Nothing) Then
@@ -600,10 +589,10 @@ Partial Public Class u
             Sub()
 
                 Try
-                    MyActiveElectionAppUserControl.ApplyResponseOperations(operations)
+                    MyActiveElectionAppUserControl.ApplyOnlineResponseBatch(operations.Select(AddressOf ToOnlineResponseOperation).ToList())
 
                     If (IsProjectorViewEnabled) Then
-                        VotingGrid.VotingGridElectionAppUserControl.ApplyResponseOperations(operations)
+                        VotingGrid.VotingGridElectionAppUserControl.ApplyOnlineResponseBatch(operations.Select(AddressOf ToOnlineResponseOperation).ToList())
                     End If
 
                 Catch ex As Exception
@@ -636,9 +625,9 @@ Partial Public Class u
         ' item leaves the grid type unchanged.
         If gridType = DorravoCloudVoteEnums.OperatorPanelMenuItems.NoGrid Then
             'OPeratorPanel total
-            OperatorPanel.ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.Normal2
+            OperatorPanel.ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.NoGrid
         ElseIf gridType = DorravoCloudVoteEnums.OperatorPanelMenuItems.VotingGrid Then
-            OperatorPanel.ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.Normal
+            OperatorPanel.ElectionAppUserControl.CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid
         End If
     End Sub
 
@@ -690,3 +679,4 @@ Partial Public Class u
 #End Region
 
 End Class
+End Namespace

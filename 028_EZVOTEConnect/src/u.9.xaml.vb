@@ -4,7 +4,7 @@ Imports Microsoft.Office.Interop
 Imports System.Data.OleDb
 Imports CsvHelper
 Imports SignalR.EventAggregator
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports Newtonsoft.Json
 Imports Microsoft.AspNetCore.SignalR.Client
 Imports CloudVoteAPIClientLibrary
@@ -40,7 +40,8 @@ Imports CloudVoteAPIViewModels
 Imports ARServiceForFileSystem
 Imports LoggingLibrary
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits System.Windows.Window
     Implements IDisposable
 
@@ -49,31 +50,7 @@ Partial Public Class u
     ''' </summary>
     Private Const ParticipantBatchIntervalMs As Integer = 250
 
-    Private _TemplateListItemViewModels As List(Of ListItemViewModel)
 
-    Friend WithEvents LongOperationPopupSubtitle As System.Windows.Controls.TextBlock
-
-    'we create a class to store the data
-    Private Class VotingMemoryCleanupResult
-
-        ''' <summary>
-        ''' Outcome of one memory cleanup run: what triggered it, whether it ran, and what it freed.
-        ''' </summary>
-        Public Property Trigger As VotingMemoryCleanupTrigger
-        Public Property Succeeded As Boolean
-        ''' <summary>
-        ''' Starts as an empty string rather than Nothing, so it can be read without a null check.
-        ''' </summary>
-        Public Property SkippedReason As String = String.Empty
-        Public Property MemoryBeforeBytes As Long
-        Public Property MemoryAfterBytes As Long
-        Public Property SingleVoteSlidesPurged As Integer
-        Public Property MultiVoteSlidesPurged As Integer
-        Public Property QuestionStatesUnloaded As Integer
-        Public Property ParticipantQueuePending As Integer
-        Public Property ForcedGc As Boolean
-
-    End Class
 
     ''' <summary>
     ''' Async Sub cannot be awaited by its caller, so every failure is caught and reported here.
@@ -140,3 +117,4 @@ Partial Public Class u
     End Sub
 
 End Class
+End Namespace

@@ -14,9 +14,10 @@ Imports PollModels
 Imports PollModels.ExceptionModels
 Imports ProxyAwareComponents
 
-Partial Public Class u
+Namespace MelvoZa
+Partial Public Class AppScreen
     Inherits Window
-    Implements IComponentConnector, IStyleConnector, IDisposable
+    Implements IComponentConnector, IDisposable
 
 #Region "Participant Batch Queue"
 
@@ -67,7 +68,6 @@ Partial Public Class u
     End Function
 
     Private _VotingMemoryCleanupInProgress As Boolean
-    Private VotingMemoryCleanupGcThresholdBytes As Long
 
     Private Enum VotingMemoryCleanupTrigger
         AutoQuestionClosed
@@ -78,7 +78,7 @@ Partial Public Class u
     Private Class VotingMemoryCleanupResult
         Public Property Trigger As VotingMemoryCleanupTrigger
         Public Property Succeeded As Boolean
-        Public Property SkippedReason As String
+        Public Property SkippedReason As String = String.Empty
         Public Property SingleVoteSlidesPurged As Integer
         Public Property MultiVoteSlidesPurged As Integer
         Public Property QuestionStatesUnloaded As Integer
@@ -211,7 +211,7 @@ Partial Public Class u
                 End If
 
                 If .QuestionList IsNot Nothing AndAlso
-                   .QuestionList.Any(Function(q) q.PollingInProgress OrElse q.Status = ElectionAppControlLibrary.ElectionAppEnums.VotingStatus.PollingInProgress) Then
+                   .QuestionList.Any(Function(q) q.PollingInProgress OrElse q.Status = ElectionAppControlLibrary.ElectionAppEnums.VotingStatus.InProgress) Then
                     Return "Cleanup is available after the vote is closed."
                 End If
             End With
@@ -514,7 +514,7 @@ Partial Public Class u
     Private Structure ResponseBatchOp
         Public Type As String ' ResponseOperationAdd/Remove/RemoveAll.
         Public Index As Integer
-        Public MyQuestionState As SingleVoteQuestionState
+        Public MyQuestionState As PollModels.SingleVoteSlide
         Public ParticipantKey As String
         Public AnswerOrdinal As Integer
         Public IsActive As Boolean
@@ -658,13 +658,13 @@ Partial Public Class u
     Private Function ToOnlineResponseOperation(operation As ResponseBatchOp) As ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperation
         ' Any Type other than Remove or RemoveAll is treated as Add.
         Dim operationType As ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType =
-            ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.Add
+            ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.AddResponse
 
         Select Case operation.Type
             Case ResponseOperationRemove
-                operationType = ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.Remove
+                operationType = ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.RemoveResponse
             Case ResponseOperationRemoveAll
-                operationType = ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.RemoveAll
+                operationType = ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperationType.RemoveAllResponses
         End Select
 
         Return New ElectionAppControlLibrary.ElectionAppUserControl.OnlineResponseOperation() With {
@@ -688,7 +688,6 @@ Partial Public Class u
     End Sub
 
     Private Shared BalloonVisFlag As Boolean
-    Private Shared KeypadSN As String
     Private _BalloonLocation As Point
 
     Private Sub ShowHideBalloon()
@@ -742,3 +741,4 @@ Partial Public Class u
 #End Region
 
 End Class
+End Namespace

@@ -4,16 +4,17 @@ Imports System.Windows.Threading
 Imports ElectionAppControlLibrary
 Imports LoggingLibrary
 Imports MelreTor.ViewModels.PollingHub
-Imports DorravoCloudVoteEnums
+Imports EZVOTEConnect.DorravoCloudVoteEnums
 Imports Newtonsoft.Json
 Imports PollHubProxyForWPF
 Imports PollHubProxyForWPF.ViewModel
 Imports PollModels
 
+Namespace MelvoZa
 ''' <summary>
 ''' Interaction logic for u.xaml
 ''' </summary>
-Partial Public Class u
+Partial Public Class AppScreen
     Inherits System.Windows.Window
     Implements System.IDisposable
 
@@ -28,11 +29,8 @@ Partial Public Class u
     ''' </summary>
     Private _PollingIdToUniqueIdMap As ConcurrentDictionary(Of Integer, String)
     Private _PollingIdToSnMap As ConcurrentDictionary(Of Integer, String)
-    Private _Loger As Logging
-    Private OperatorPanel As OperatorPt1
 
     Private WithEvents OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
-    Private WithEvents OfflinePollingTimer As DispatcherTimer
 
     Private _ReportTypeList As List(Of ReportType)
     Private _SortingOnlineColumn As String
@@ -53,8 +51,6 @@ Partial Public Class u
     Private MyActiveElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
     Private CurrentPreVoteVM As PreVoteViewModel
 
-    Friend WithEvents MyElectionAppUserControl As ElectionAppControlLibrary.ElectionAppUserControl
-    Friend WithEvents MyElectionMainAppUserControl As ElectionAppControlLibrary.MainLayout
 
 #Region "Election Public Declares"
     Public Property ReportTypeList As List(Of ReportType)
@@ -214,7 +210,7 @@ Partial Public Class u
         Try
             Dim allAppUserControls As List(Of ElectionAppUserControl) = GetAllElectionAppUserControls()
             ' Every election app user control gets the id, not just the active one.
-            allAppUserControls.ForEach(Sub(appUserCtrl) appUserCtrl.MyPollingDataId = _pollingDataId)
+            allAppUserControls.ForEach(Sub(appUserCtrl) appUserCtrl.PollingDataId = _pollingDataId)
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "SetSessionPollingDataId")
         End Try
@@ -299,7 +295,7 @@ Partial Public Class u
 
     Public Sub UpdateBlockedGroupParticipants(blockedParticipants As List(Of String))
         Me.Dispatcher.BeginInvoke(New VoidNoArgDelegate(Sub()
-
+                                                            OperatorPollHubProxy.UpdateBlockedParticipants(blockedParticipants, CommonComponents.MyCloudCredential.JoinAccessKey)
                                                         End Sub))
     End Sub
 
@@ -454,3 +450,4 @@ Partial Public Class u
     End Sub
 
 End Class
+End Namespace

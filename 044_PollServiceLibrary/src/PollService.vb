@@ -604,7 +604,7 @@ Public Class PollService
                                                                                                            "0",
                                              Session.SessionTypeEnumeration.PollingSession, SessionsDataStore.ResourceTypeEnumeration.SlideBackgroundImage, 1)
             Else
-                ' Stores other than Web get an empty background URL.
+                ' Stores other than Cloud get an empty background URL.
                 TargetPollingSession.ParticipantView.BackgroundImageURL = ""
             End If
             TargetPollingSession.PollingState = Session.PollingStateEnumeration.Idle
@@ -935,7 +935,7 @@ Public Class PollService
             ' Every slide change hides the response counter and the response summary view.
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
-            ' Only a Web store gets a slide background URL; other stores get an empty one.
+            ' Only a Cloud store gets a slide background URL; other stores get an empty one.
             If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,
@@ -969,7 +969,7 @@ Public Class PollService
             TargetPollingSession.SlideShowState = Session.SlideShowStateEnumeration.Active
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
-            ' Only a Web store gets a slide background URL.
+            ' Only a Cloud store gets a slide background URL.
             If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,
@@ -1082,7 +1082,7 @@ Public Class PollService
             TargetPollingSession.AudienceView.IsResponseCounterVisible = False
             TargetPollingSession.AudienceView.ResponseSummaryViewType = AudienceView.ResponseSummaryViewTypeEnumeration.None
             If MySessionsDataStore.DataStoreLocation = GenericDataStore.DataStoreLocationEnumeration.Cloud Then
-                ' When idle, a Web store shows the participant app image, ordinal 0, instead of a
+                ' When idle, a Cloud store shows the participant app image, ordinal 0, instead of a
                 ' slide background.
                 TargetPollingSession.ParticipantView.BackgroundImageURL = MySessionsDataStore.GetSessionResourceURL(TargetCredential.SubscriptionKey,
                                                                                                                     TargetCredential.WebAppID,

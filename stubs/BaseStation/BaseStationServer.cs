@@ -30,11 +30,10 @@ namespace BaseStation
         /// <summary>Polling groups bit mask, as reported to and last set by the client.</summary>
         public byte PollingGroups { get; private set; }
         public bool PollingOpen { get; private set; }
-        /// <summary>Frames received with a CRC that did not match.</summary>
-        public int BadFrames { get; private set; }
 
         public BaseStationServer(string address, int port, int serialNumber, byte baseId = 1, byte pollingGroups = 0x01)
         {
+            if (!IPAddress.IsLoopback(IPAddress.Parse(address))) throw new ArgumentException("Loopback addresses only: " + address);
             listener = new TcpListener(IPAddress.Parse(address), port);
             SerialNumber = serialNumber;
             BaseId = baseId;
@@ -112,7 +111,7 @@ namespace BaseStation
                     var body = new byte[head[1] + 2];
                     body[0] = head[0]; body[1] = head[1];
                     Array.Copy(rest, 0, body, 2, head[1]);
-                    if (Crc(body, 0, body.Length) != (rest[head[1]] << 8 | rest[head[1] + 1])) { BadFrames++; continue; }
+                    if (Crc(body, 0, body.Length) != (rest[head[1]] << 8 | rest[head[1] + 1])) continue;
                     var payload = new byte[head[1]];
                     Array.Copy(rest, payload, head[1]);
                     Handle(stream, head[0], payload);

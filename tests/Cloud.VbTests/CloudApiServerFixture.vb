@@ -16,6 +16,8 @@ Public Class CloudApiServerFixture
     Private ReadOnly _server As Process
 
     Public Sub New()
+        ' The client logs under local application data: keep that in a temp folder.
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")))
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Url = "http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port

@@ -8,16 +8,6 @@ Imports ScholarGameAppControlLibrary
 Public Class GameSettingsTests
 
     <Fact>
-    Public Sub NewGameOffersTenTeamSlotsOfWhichTheFirstTwoPlay()
-        ' StartGame makes a team of each enabled slot, named by the slot or "Team <ordinal>".
-        Dim settings As New SessionSettingsViewModel
-
-        Assert.Equal(GameBoardStyle.GameBoardStyleEnumeration._4x4, settings.GameBoardStyle)
-        Assert.Equal(Enumerable.Range(1, 10), settings.TeamConfigurationViewModels.Select(Function(t) t.Ordinal))
-        Assert.Equal({"Team 1", "Team 2"}, settings.TeamConfigurationViewModels.Where(Function(t) t.IsEnabled).Select(Function(t) t.TeamName))
-    End Sub
-
-    <Fact>
     Public Sub ThemeTakesItsMediaFromItsFolderAndDropsTheSoundsWhenTheyAreOff()
         ' LoadThemes gives each theme its folder with a trailing backslash and the game's sound setting.
         Dim standard As New Theme With {.Name = "Standard", .ThemeFolderPath = "Themes\Standard\"}

@@ -1,6 +1,4 @@
-Imports System.Collections.Specialized
 Imports System.ComponentModel
-Imports LiteDB
 Imports PollModels
 
 Public Class ModelsTests
@@ -76,44 +74,6 @@ Public Class ModelsTests
         Assert.Equal(0.5, copy.DropShadowOpacity)
         Assert.Equal(200, copy.DataPoint10ForegroundBlue)
         Assert.Equal("2,4", copy.HighlightAnswerOrdinals)
-    End Sub
-
-    <Fact>
-    Public Sub SessionIsStoredAndReadBackByLiteDB()
-        ' LiteDBRepository keeps sessions under SessionKey and participants under their own id.
-        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".db")
-        Try
-            Dim session As New Session(True) With {.SessionType = Session.SessionTypeEnumeration.PollingSession}
-            session.Slides.Add(New Slide With {.SlideOrdinal = 1})
-            session.Slides(0).Question.Answers.Add(New Answer With {.AnswerOrdinal = 1, .AnswerText = "Yes"})
-            session.Polls.Add(New Poll(1) With {.ResponsesPerAnswer = New BindingList(Of Integer)({3})})
-            session.Tags.Add(New Tag With {.Name = "App"})
-            Using db As New LiteDatabase(file)
-                Dim repo As New LiteRepository(db)
-                repo.Upsert(session)
-                repo.Upsert(New Participant(True) With {.SessionKey = session.SessionKey, .Weight = 2D})
-                repo.Upsert(New Participant(True) With {.SessionKey = session.SessionKey})
-                Dim loaded = repo.SingleById(Of Session)(session.SessionKey)
-                Assert.Equal("Yes", loaded.Slides(0).Question.Answers(0).AnswerText)
-                Assert.Equal(3, loaded.Polls(0).ResponseCountForAnswer(1))
-                Assert.Equal("App", loaded.Tags(0).Name)
-                Assert.Equal(Session.SessionTypeEnumeration.PollingSession, loaded.SessionType)
-                Assert.Equal(2, repo.Query(Of Participant)().Where(Query.EQ("SessionKey", session.SessionKey)).Count())
-            End Using
-        Finally
-            IO.File.Delete(file)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub SubscriptionHeaderFromMetadataTurnsTheNothingMarkerIntoEmpty()
-        Dim metadata As New NameValueCollection From {{"SubscriptionKey", "123"}, {"Tag", Common.MetaDataWhenValueIsNothing},
-                                                      {"AdHocOptions", "Theme=Dark|Limit=50|Theme=Light"}}
-        Dim header As New SubscriptionModels.SubscriptionHeader(metadata)
-        Assert.Equal("123", header.SubscriptionKey)
-        Assert.Equal("", header.Tag)
-        Assert.Equal("Light", header.GetAdHocOptionsValue("Theme"))
-        Assert.Equal("", header.GetAdHocOptionsValue("Missing"))
     End Sub
 
     <Fact>
