@@ -199,17 +199,21 @@ Partial Public Class AppScreen
     ''' session on it with the participant group selected in the participant list.
     ''' </summary>
     Private Async Function CreateQuestionTypeSlide(slideShowType As SlideShowTypeEnum, msimv As CloudVoteAPIViewModels.ViewModels.ModeratorList.ModeratorsSendInvitationViewModel, isWebProjectorAllowed As Boolean, participantList As ParticipantListNames) As Task
-        Dim tuvm As New MelreTor.ViewModels.Template.TemplateUploadViewModel With {
-            .TemplateName = slideShowType.ToString & " " & Now.ToString("yyyy-MM-dd HH:mm"),
-            .CreatedDate = Now,
-            .LastModifiedDate = Now,
-            .Slides = New List(Of MelreTor.ViewModels.Template.SlideViewModel)
-        }
-        Dim templateId As Integer = Await Task.Run(Function() CommonComponents.CloudVoteApiClientObj.UploadTemplate(tuvm))
-        If templateId = 0 Then Throw New Exception("The template for the online session could not be created.")
-        _ActivePollingTemplateSessionKey = templateId.ToString
-        Dim participantListId As Integer = ElectionParticipantListViewModel.ParticipantGroupId
-        Me.Dispatcher.Invoke(Sub() HubCreatePollingSession(_ActivePollingTemplateSessionKey, participantListId, msimv, isWebProjectorAllowed))
+        Try
+            Dim tuvm As New MelreTor.ViewModels.Template.TemplateUploadViewModel With {
+                .TemplateName = slideShowType.ToString & " " & Now.ToString("yyyy-MM-dd HH:mm"),
+                .CreatedDate = Now,
+                .LastModifiedDate = Now,
+                .Slides = New List(Of MelreTor.ViewModels.Template.SlideViewModel)
+            }
+            Dim templateId As Integer = Await Task.Run(Function() CommonComponents.CloudVoteApiClientObj.UploadTemplate(tuvm))
+            If templateId = 0 Then Throw New Exception("The template for the online session could not be created.")
+            _ActivePollingTemplateSessionKey = templateId.ToString
+            Dim participantListId As Integer = ElectionParticipantListViewModel.ParticipantGroupId
+            Me.Dispatcher.Invoke(Sub() HubCreatePollingSession(_ActivePollingTemplateSessionKey, participantListId, msimv, isWebProjectorAllowed))
+        Catch ex As Exception
+            HandleExceptionOnUiThread(ex, "CreateQuestionTypeSlide")
+        End Try
     End Function
 
     ''' <summary>
@@ -217,22 +221,26 @@ Partial Public Class AppScreen
     ''' it and opens polling there for the participants who are not blocked.
     ''' </summary>
     Private Async Function CreateSlideFromPollOnlineTv(blockedParticipants As List(Of String)) As Task
-        Dim electionControl = MyActiveElectionAppUserControl
-        Dim question As New MelreTor.ViewModels.Template.QuestionViewModel With {
-            .Text = electionControl.VoteTitle,
-            .Answers = electionControl.MyAnswersList.Select(Function(x) New MelreTor.ViewModels.Template.AnswerViewModel With {.AnswerOrdinal = x.AnswerOrdinal, .AnswerText = x.AnswerText}).ToList()
-        }
-        Dim slide As New MelreTor.ViewModels.Template.SlideViewModel With {
-            .TemplateId = CInt(_ActivePollingTemplateSessionKey),
-            .SlideType = SlideShowTypeEnum.Question.ToString,
-            .LastModifiedDate = Now,
-            .Questions = New List(Of MelreTor.ViewModels.Template.QuestionViewModel) From {question},
-            .BlockedParticipants = blockedParticipants
-        }
-        Await Task.Run(Sub() CommonComponents.CloudVoteApiClientObj.AdhocSlide(slide))
-        OperatorPollHubProxy.UpdateBlockedParticipants(blockedParticipants, CommonComponents.MyCloudCredential.JoinAccessKey)
-        OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.Play, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
-        OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.OpenPolling, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
+        Try
+            Dim electionControl = MyActiveElectionAppUserControl
+            Dim question As New MelreTor.ViewModels.Template.QuestionViewModel With {
+                .Text = electionControl.VoteTitle,
+                .Answers = electionControl.MyAnswersList.Select(Function(x) New MelreTor.ViewModels.Template.AnswerViewModel With {.AnswerOrdinal = x.AnswerOrdinal, .AnswerText = x.AnswerText}).ToList()
+            }
+            Dim slide As New MelreTor.ViewModels.Template.SlideViewModel With {
+                .TemplateId = CInt(_ActivePollingTemplateSessionKey),
+                .SlideType = SlideShowTypeEnum.Question.ToString,
+                .LastModifiedDate = Now,
+                .Questions = New List(Of MelreTor.ViewModels.Template.QuestionViewModel) From {question},
+                .BlockedParticipants = blockedParticipants
+            }
+            Await Task.Run(Sub() CommonComponents.CloudVoteApiClientObj.AdhocSlide(slide))
+            OperatorPollHubProxy.UpdateBlockedParticipants(blockedParticipants, CommonComponents.MyCloudCredential.JoinAccessKey)
+            OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.Play, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
+            OperatorPollHubProxy.SetSlideShowState(PollModels.Session.SlideShowStateEnumeration.OpenPolling, True, Nothing, CommonComponents.MyCloudCredential.JoinAccessKey)
+        Catch ex As Exception
+            HandleExceptionOnUiThread(ex, "CreateSlideFromPollOnlineTv")
+        End Try
     End Function
 
     ''' <summary>
