@@ -48,7 +48,7 @@ Partial Public Class AppScreen
                 Dim isEzVoteOrTitleAndContent As Boolean = False
                 Select Case targetPPTXParser.Slide_GetSlideType(slideIndex1)
                     Case "EZVoteBasicPolling"
-                        If targetPPTXParser.Slide_GetItemsCount(slideIndex1 - 1, 0) > 0 Then
+                        If targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0) > 0 Then
                             newSlide.Question.QuestionText = targetPPTXParser.Slide_GetTitleText(slideIndex1)
                             'For each shape in the shapes collection of the slide get the shape text and ordinal number
                             Dim slideShapeCount As Integer = targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
@@ -86,7 +86,7 @@ Partial Public Class AppScreen
                             For ordinal As Integer = 1 To targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
 
                                 Dim newAnswer As New Answer
-                                newAnswer.AnswerText = targetPPTXParser.Slide_GetItemText(slideIndex1, 0, ordinal)
+                                newAnswer.AnswerText = targetPPTXParser.Slide_GetItemText(slideIndex1, ordinal, 0)
                                 If targetPPTXParser.Slide_IsAlphaBullets(slideIndex1) Then
                                     newAnswer.OrdinalLabelType = Answer.OrdinalLabelTypeEnumeration.Alpha
                                 Else
