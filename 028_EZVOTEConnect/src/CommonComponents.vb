@@ -89,7 +89,7 @@ Module CommonComponents
     Public CloudVoteApiClientObj As New CloudVoteAPIClient
     Public MySubscriptionCloudServiceProxy As New SubscriptionProServiceProxy(_Loger)
     Public Repository As New LiteDBRepository(New Logging("Litedb"))
-    Public SubscriptionAppSettings As List(Of SubscriptionAppSetting)
+    Public SubscriptionAppSettings As New List(Of SubscriptionAppSetting)
     Public Const FEATURE_DISABLED_MSG_SHORT As String = "This feature is currently disabled in your subscription."
     Public Const FEATURE_EXPIRED_MSG_SHORT As String = "This feature is currently disabled becuase your subscription has expired."
     Public Const FEATURE_DISABLED_MSG As String = "This feature is currently disabled in your subscription. Please contact " & vbNewLine & "help@vendor.example to learn more about and/or enable it."
@@ -465,7 +465,7 @@ Module CommonComponents
 
 
     ''' <summary>
-    ''' SubscriptionAppSettings starts as Nothing and must be assigned before calling. If entries
+    ''' SubscriptionAppSettings starts empty, every feature off, until a plan is assigned. If entries
     ''' for an app repeat, one enabled entry is enough to return True.
     ''' </summary>
     Public Function IsFeatureEnable(ByVal app As AppSetting) As Boolean

@@ -17,7 +17,7 @@ Namespace MelvoZa
 Partial Public Class AppScreen
     Inherits Window
 
-    Private _PresenterViewModelObj As EZVOTEConnect.PresenterViewModel
+    Private _PresenterViewModelObj As New EZVOTEConnect.PresenterViewModel
 
 
     Dim OperatorPanelViewModel As EZVOTEConnect.OperatorPanelViewModel

@@ -19,9 +19,9 @@ Partial Public Class MainWindow
 
     Private UniqueParticipants As List(Of PollModels.Participant)
 
-    Private TimelineExportQuestions As ObservableCollection(Of ExportQuestion)
+    Private TimelineExportQuestions As New ObservableCollection(Of ExportQuestion)
 
-    Private DemographicExportQuestions As ObservableCollection(Of ExportQuestion)
+    Private DemographicExportQuestions As New ObservableCollection(Of ExportQuestion)
 
     Private Const OFFICE_MISSING_MSG As String = "Please make sure Office is installed on this system or contact your system administrator."
 

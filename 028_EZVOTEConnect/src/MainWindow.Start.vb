@@ -349,6 +349,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub TestKeypadsButton_Click(sender As Object, e As RoutedEventArgs) Handles TestKeypadsButton.Click
+        TestKeypadPopup.Visibility = Visibility.Visible
         _MainWindowViewModelObj.StartTestKeypadCommand.Execute(Nothing)
     End Sub
 

@@ -72,7 +72,7 @@ Partial Public Class AppScreen
     '   A reference to the PollRecord whose specific actions are being performed [Edit Name, Edit Description, Delete...].
     '   This record is adopted from the ListView in the "Polls Completed" or "Polls To Be Uploaded".  This record
     '   is not included in the "Polls Completed On Server" View.
-    Private _LstPolledSessionsKey As List(Of String)
+    Private _LstPolledSessionsKey As New List(Of String)
 
     '   The PendingAction is used to indicate which action is going to be performed after confirmation in the Popup [OK or Cancel].
     '   The possible values for PendingAction are: [EditNameAndDescription, DeletePollReport]
@@ -121,7 +121,7 @@ Partial Public Class AppScreen
     Private _PerformSubscriptionSpecificTask As Task
 
 
-    Private _MyScreenManager As ScreenLibrary.ScreenManager
+    Private _MyScreenManager As New ScreenLibrary.ScreenManager
 #End Region
 
 #Region "Extra: Explore Playlists and All Templates State Management"
@@ -143,7 +143,7 @@ Partial Public Class AppScreen
     '   So, in our current case, all the logic of validation will be exported to external
     '   ParticipantValidationManager.  And we can expose VIewModel callbacks on the instance
     '   if and when needed.  
-    Private _ParticipantValidationManager As ParticipantValidationManager
+    Private _ParticipantValidationManager As New ParticipantValidationManager
 
 #End Region
 
@@ -159,7 +159,7 @@ Partial Public Class AppScreen
     Private _IsWebSlideIndexChanged As Boolean
 
     'This field will store Late Comer id's deleted by operator.
-    Private _DeletedLateComersId As List(Of String)
+    Private _DeletedLateComersId As New List(Of String)
 
     'When Operator End and Restart session from view report then this flag is used
     'which will redirect operator to view report window
@@ -279,13 +279,13 @@ Partial Public Class AppScreen
     ''' Threads that lock on it therefore always share one object. If it could be replaced, two
     ''' threads could hold different locks at the same moment.
     ''' </summary>
-    Private ReadOnly _PollingResponsesPersistenceLock As Object
+    Private ReadOnly _PollingResponsesPersistenceLock As New Object
     ''' <summary>
     ''' This snapshot is shared state. Reads and writes of it belong under
     ''' _PollingResponsesPersistenceLock so that a save never sees a half-replaced list.
     ''' </summary>
     Private _PendingPollingResponsesSnapshot As List(Of PollModels.Response)
-    Private _PollingResponsesSaveSignal As SemaphoreSlim
+    Private _PollingResponsesSaveSignal As New SemaphoreSlim(0, 1)
     ''' <summary>
     ''' Integer rather than Boolean, used as 0 or 1. System.Threading.Interlocked has no Boolean
     ''' overloads, so only an Integer flag can be tested and set atomically from several threads.
@@ -338,7 +338,7 @@ Partial Public Class AppScreen
     ''' The goal is to use the KeypadSN to detect if the keypad is already registered, and retrieve
     ''' its corresponding ParticipantID.
     ''' </remarks>
-    Dim _DictKeypadIdParticipantPollingId As Dictionary(Of String, Integer)
+    Dim _DictKeypadIdParticipantPollingId As New Dictionary(Of String, Integer)
 
 
     ''' <summary>
@@ -358,7 +358,7 @@ Partial Public Class AppScreen
     ''' Maps a group name to its key. A Dictionary rejects a duplicate key passed to Add, so each
     ''' group name maps to exactly one key.
     ''' </summary>
-    Private _ParticipantGroupMappingDict As Dictionary(Of String, String)   '   Mapping the Participant Group Name with the Participant Group Key.
+    Private _ParticipantGroupMappingDict As New Dictionary(Of String, String)   '   Mapping the Participant Group Name with the Participant Group Key.
 
 #End Region
 
@@ -552,7 +552,7 @@ Partial Public Class AppScreen
     ''' Same thread rule as the other ObservableCollection fields: change it on the dispatcher
     ''' thread while it is bound.
     ''' </summary>
-    Private _PollListItemViewModels As ObservableCollection(Of ListViewerControl.ListItemViewModel)
+    Private _PollListItemViewModels As New ObservableCollection(Of ListViewerControl.ListItemViewModel)
 
     Private _PlaylistListViewModel As List(Of ListViewerControl.ListItemViewModel)
 
@@ -688,7 +688,7 @@ Partial Public Class AppScreen
     ''' <summary>
     ''' To enbale or disable the KyeboardKeys [1 to 9, A to Z]
     ''' </summary>
-    Private _EnabledKeys As List(Of Key)
+    Private _EnabledKeys As New List(Of Key)
 
 
 #Region "Events"
@@ -733,7 +733,7 @@ Partial Public Class AppScreen
     ''' A DispatcherTimer ticks on the dispatcher thread, so its handler can update controls but
     ''' must stay short.
     ''' </summary>
-    Private Timer1 As DispatcherTimer
+    Private Timer1 As New DispatcherTimer
 
     ''' <summary>
     ''' Declared without an As clause, so it is an Object that starts as Nothing. Comparisons

@@ -20,7 +20,7 @@ Partial Public Class AppScreen
 
     Private _IsDemoMode As Boolean
     Private _LstPlaylists As List(Of PlaylistModel)
-    Private _Loger As LoggingLibrary.Logging
+    Private _Loger As New LoggingLibrary.Logging("Presenter")
     Private _AdhocIsConnectedToInternet As Boolean
 
     Private _AppVersionTag As String

@@ -13,7 +13,7 @@ Partial Public Class AppScreen
 
     Private Const LockboxKey_SaveEthernetIp As String = "EthernetIp"
     Private Const LockboxKey_SaveEthernetId As String = "EthernetId"
-    Private _AutosavePlTimer As System.Windows.Forms.Timer
+    Private _AutosavePlTimer As New System.Windows.Forms.Timer
     Private _HideSettingsSidebarTimer As DispatcherTimer
     Private _SidebarAutoHideTime As Integer
     Private _PollingResponsesSaveWorkerStopping As Integer

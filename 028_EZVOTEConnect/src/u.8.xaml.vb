@@ -27,7 +27,7 @@ Partial Public Class AppScreen
     Inherits System.Windows.Window
 
 
-    Private _LogerTest As LoggingLibrary.Logging
+    Private _LogerTest As New LoggingLibrary.Logging("PresenterTest")
 
 
     Private _ActivePollingTemplateSessionKey As String

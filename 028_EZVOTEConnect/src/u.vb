@@ -33,7 +33,7 @@ Partial Public Class AppScreen
         Public PollingId As String
     End Structure
 
-    Private _ParticipantOpQueue As ConcurrentQueue(Of ParticipantBatchOp)
+    Private _ParticipantOpQueue As New ConcurrentQueue(Of ParticipantBatchOp)
     Private _ParticipantBatchTimer As DispatcherTimer
     Private _ParticipantBatchProcessing As Boolean
     Private Sub InitializeParticipantBatchTimer()
@@ -521,11 +521,11 @@ Partial Public Class AppScreen
         Public TimeStamp As String
     End Structure
 
-    Private _ResponseOpQueue As ConcurrentQueue(Of ResponseBatchOp)
+    Private _ResponseOpQueue As New ConcurrentQueue(Of ResponseBatchOp)
     Private _ResponseWorkerStarted As Integer
     Private _ResponseWorkerStopping As Integer
     Private _ResponseBatchInProgress As Integer
-    Private _ResponseQueueSignal As SemaphoreSlim
+    Private _ResponseQueueSignal As New SemaphoreSlim(0, 1)
     Private _ResponseQueueSignaled As Integer
 
 
@@ -723,7 +723,7 @@ Partial Public Class AppScreen
         Return PresentationSource.FromVisual(myControl).CompositionTarget.TransformFromDevice.Transform(_Screenlocation)
     End Function
 
-    Private Sub Window_LocationChanged(sender As Object, e As EventArgs)
+    Private Sub Window_LocationChanged(sender As Object, e As EventArgs) Handles Me.LocationChanged
         If BalloonVisFlag = True Then
             ' Moving the window re-runs the check, which repositions the balloon or hides it if
             ' Caps Lock is now off.

@@ -27,8 +27,8 @@ Partial Public Class AppScreen
     ''' Both maps are keyed by polling participant id and are written from hub event handlers,
     ''' hence the concurrent dictionaries.
     ''' </summary>
-    Private _PollingIdToUniqueIdMap As ConcurrentDictionary(Of Integer, String)
-    Private _PollingIdToSnMap As ConcurrentDictionary(Of Integer, String)
+    Private _PollingIdToUniqueIdMap As New ConcurrentDictionary(Of Integer, String)
+    Private _PollingIdToSnMap As New ConcurrentDictionary(Of Integer, String)
 
     Private WithEvents OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
 
