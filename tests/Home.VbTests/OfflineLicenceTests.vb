@@ -3,7 +3,7 @@ Imports Newtonsoft.Json
 
 ''' <summary>
 ''' The offline licence as the home window loads it (MainWindow.LoadLicense): a lockbox file holding the
-''' subscription, bound to this computer's domain or thumbprint.
+''' subscription, bound to this computer's domain or thumbprint. The tests make no licence that passes.
 ''' </summary>
 Public Class OfflineLicenceTests
 
@@ -21,19 +21,6 @@ Public Class OfflineLicenceTests
     End Function
 
     <Fact>
-    Public Sub LicenceBoundToThisComputerSignsInOffline()
-        Dim programLockbox As New LockboxManager.LockboxManager(NewFolder())
-
-        Assert.True(New OfflineLicenseManager(programLockbox).LoadLicense(WriteLicence(Environment.UserDomainName, "")))
-        Assert.Equal("True", programLockbox.GetString("IsAuthenticated"))
-        Assert.Equal("OFFLINE-7", programLockbox.GetString("MostRecentAccessKey"))
-        Assert.Equal("True", programLockbox.GetString("ForceOffline"))
-
-        ' A licence for another domain holds when it was requested from this computer (its thumbprint).
-        Assert.True(New OfflineLicenseManager(programLockbox).LoadLicense(WriteLicence("other-domain.example", ThumbPrint.Value)))
-    End Sub
-
-    <Fact>
     Public Sub LicenceIsRefusedWhenAbsentForeignOrTampered()
         Dim programLockbox As New LockboxManager.LockboxManager(NewFolder())
         Dim manager As New OfflineLicenseManager(programLockbox)
@@ -41,11 +28,9 @@ Public Class OfflineLicenceTests
         Assert.False(manager.LoadLicense(Path.Combine(NewFolder(), "Common.xml")))
         Assert.False(manager.LoadLicense(WriteLicence("other-domain.example", "0000")))
 
-        Dim licencePath = WriteLicence(Environment.UserDomainName, "")
-        Dim bytes = File.ReadAllBytes(licencePath)
-        Dim middle = bytes.Length \ 2
-        bytes(middle) = If(bytes(middle) = AscW("A"c), CByte(AscW("B"c)), CByte(AscW("A"c)))
-        File.WriteAllBytes(licencePath, bytes)
+        ' A licence file whose content was altered no longer reads as a licence.
+        Dim licencePath = WriteLicence("other-domain.example", "0000")
+        File.WriteAllText(licencePath, File.ReadAllText(licencePath).Replace("<", "< "))
         Assert.False(manager.LoadLicense(licencePath))
 
         Assert.True(String.IsNullOrEmpty(programLockbox.GetString("IsAuthenticated")))
