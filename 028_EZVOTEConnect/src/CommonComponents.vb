@@ -248,6 +248,10 @@ Module CommonComponents
                 End If
 
             End With
+            ' The plan and its expiry come from the lockbox, where the offline licence or the cloud sign-in stored them.
+            Dim lockboxPlan As New LocalSubscriptionSettingsManager(MyLockboxManager)
+            IsSubscriptionExpired = lockboxPlan.IsSubscriptionExpired()
+            SubscriptionAppSettings = lockboxPlan.GetSubscriptionAppSettings(MyLocalCredential.SubscriptionId)
         Catch ex As Exception
             ' A failure part way through leaves MyLocalCredential partly updated.
             HandleException(ex)

@@ -51,4 +51,18 @@ Public Class LocalSubscriptionSettingsManager : Implements ISubscriptionSettings
         Throw New NotImplementedException
 
     End Function
+
+    ''' <summary>
+    ''' The plan stored in the lockbox by the offline licence or the cloud sign-in: the subscription's standard
+    ''' plan until the stored expiration date, the expired plan once it has passed. Empty when none is stored.
+    ''' </summary>
+    Public Function GetSubscriptionAppSettings(subscriptionId As Integer) As List(Of SubscriptionAppSetting)
+        Dim planKey As String = If(IsSubscriptionExpired(), "ExpirePlanAppSettings", "SubscriptionAppSettings" & subscriptionId.ToString)
+        Return If(JsonConvert.DeserializeObject(Of List(Of SubscriptionAppSetting))(If(_LockboxManager.GetString(planKey), String.Empty)), New List(Of SubscriptionAppSetting))
+    End Function
+
+    ''' <summary>True once the stored expiration date has passed, or when none is stored.</summary>
+    Public Function IsSubscriptionExpired() As Boolean
+        Return _LockboxManager.GetMySubscriptionExpirationDate() <= Now
+    End Function
 End Class

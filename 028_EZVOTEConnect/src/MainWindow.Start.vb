@@ -169,6 +169,7 @@ Partial Public Class MainWindow
     ''' <summary>Signs in with what this computer holds: the subscription in the lockbox, or the loaded licence.</summary>
     Private Sub LoginThroughLocal()
         CommonComponents.LocalAuthenticate("")
+        _MainWindowViewModelObj.IsSubscriptionExpired = CommonComponents.IsSubscriptionExpired
         _MainWindowViewModelObj.LoggedInUserAccessKey = If(String.IsNullOrEmpty(CommonComponents.MyLocalCredential.AccessKey), "Login", CommonComponents.MyLocalCredential.AccessKey)
     End Sub
 
@@ -229,6 +230,10 @@ Partial Public Class MainWindow
         CommonComponents.MyLockboxManager.PutMySubscriptionId(cloudCredential.SubscriptionId)
         CommonComponents.MyLockboxManager.PutString("IsAuthenticated", True.ToString)
         CommonComponents.MyLockboxManager.PutMostRecentAccessKey(cloudCredential.AccessKey)
+        CommonComponents.MyLockboxManager.PutMySubscriptionExpirationDate(cloudCredential.ExpirationDate)
+        ' The paid subscription's plan, kept under the offline licence's key, where LocalAuthenticate reads it.
+        Dim cloudPlan = CommonComponents.CloudVoteApiClientObj.GetSubscriptionAppSettings().Select(Function(x) New SubscriptionAppSetting With {.App = CType(x.AppSettingId, DorravoCloudVoteEnums.AppSetting), .Value = x.Value, .IsEnable = String.Equals(x.Value, Boolean.TrueString, StringComparison.OrdinalIgnoreCase)})
+        CommonComponents.MyLockboxManager.PutString("SubscriptionAppSettings" & cloudCredential.SubscriptionId, Newtonsoft.Json.JsonConvert.SerializeObject(cloudPlan.ToList()))
         CommonComponents.LocalAuthenticate(cloudCredential.SubscriptionKey)
         IsComputerAlreadyActivated = True
         Await Task.CompletedTask
@@ -242,6 +247,7 @@ Partial Public Class MainWindow
                     If authenticationTask.Status <> TaskStatus.RanToCompletion OrElse Not authenticationTask.Result Then Return
                     HideLongOperationPopup()
                     _MainWindowViewModelObj.LoggedInUserAccessKey = CommonComponents.MyCloudCredential.AccessKey
+                    _MainWindowViewModelObj.IsSubscriptionExpired = CommonComponents.IsSubscriptionExpired
                     UpdateLastEligibleBuild(_MainWindowViewModelObj.IsSubscriptionExpired, CommonComponents.MyLockboxManager.GetMySubscriptionExpirationDate())
                     _MainWindowViewModelObj.EstablishNotificationSystemConnection()
                     Select Case PendingAction

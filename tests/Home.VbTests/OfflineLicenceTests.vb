@@ -35,4 +35,19 @@ Public Class OfflineLicenceTests
 
         Assert.True(String.IsNullOrEmpty(programLockbox.GetString("IsAuthenticated")))
     End Sub
+
+    <Fact>
+    Public Sub PlanIsTheExpiredOneOnceTheStoredDateHasPassed()
+        Dim programLockbox As New LockboxManager.LockboxManager(NewFolder())
+        Dim plan As New LocalSubscriptionSettingsManager(programLockbox)
+        ' Nothing stored: no date counts as expired, and there is no plan, so every feature stays off.
+        Assert.True(plan.IsSubscriptionExpired())
+        Assert.Empty(plan.GetSubscriptionAppSettings(-1))
+
+        ' The keys the offline licence writes, with a date already gone.
+        programLockbox.PutString("SubscriptionAppSettings-1", "[{""App"":18,""IsEnable"":true}]")
+        programLockbox.PutString("ExpirePlanAppSettings", "[{""App"":18,""IsEnable"":false}]")
+        programLockbox.PutMySubscriptionExpirationDate(Now.AddDays(-1))
+        Assert.False(plan.GetSubscriptionAppSettings(-1).Single().IsEnable)
+    End Sub
 End Class
