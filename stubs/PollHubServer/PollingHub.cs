@@ -62,9 +62,10 @@ namespace PollHubServer
 
         public async Task InitializeSlideshow(JsonElement pollingViewModel)
         {
+            // Starting a slideshow opens its session: the program sends no activation first.
             var joinKey = Str(pollingViewModel, "AccessKey");
-            var s = Running(joinKey);
-            lock (s) { s.Settings = pollingViewModel; s.Running = true; s.SlideNumber = 1; s.PollingOpen = false; s.Responses.Clear(); }
+            var s = _store.GetOrAdd(joinKey);
+            lock (s) { s.Active = true; s.Settings = pollingViewModel; s.Running = true; s.SlideNumber = 1; s.PollingOpen = false; s.Responses.Clear(); }
             await JoinAsOperator(joinKey);
             await Clients.Group(All(joinKey)).SendAsync("StartSlideshow");
         }
