@@ -1,28 +1,35 @@
 Imports System.ComponentModel
 
 ''' <summary>
-''' What a session comparison report compares: polling sessions of one template, each a point.
+''' The titles that every report definition carries.
 ''' </summary>
 <Serializable()>
-Public Class SessionComparisonReportDefinition
-    Public Property TemplateSessionKey As String = String.Empty
-    Public Property IncludeTotalComparisonPoint As Boolean
-    Public Property ComparisonPointDefinitions As New BindingList(Of ComparisonPointDefinition)
+Public MustInherit Class ReportDefinition
     Public Property ReportTitle As String = String.Empty
     Public Property ReportSubtitle As String = String.Empty
     Public Property ReportDescriptor As String = String.Empty
     Public Property ReportNote As String = String.Empty
 End Class
 
+''' <summary>
+''' What a comparison report compares: polling sessions of one template, each a point.
+''' </summary>
 <Serializable()>
-Public Class QuestionComparisonReportDefinition
+Public MustInherit Class TemplateComparisonReportDefinition
+    Inherits ReportDefinition
     Public Property TemplateSessionKey As String = String.Empty
     Public Property IncludeTotalComparisonPoint As Boolean
     Public Property ComparisonPointDefinitions As New BindingList(Of ComparisonPointDefinition)
-    Public Property ReportTitle As String = String.Empty
-    Public Property ReportSubtitle As String = String.Empty
-    Public Property ReportDescriptor As String = String.Empty
-    Public Property ReportNote As String = String.Empty
+End Class
+
+<Serializable()>
+Public Class SessionComparisonReportDefinition
+    Inherits TemplateComparisonReportDefinition
+End Class
+
+<Serializable()>
+Public Class QuestionComparisonReportDefinition
+    Inherits TemplateComparisonReportDefinition
 End Class
 
 ''' <summary>
@@ -40,21 +47,15 @@ End Class
 ''' </summary>
 <Serializable()>
 Public Class MasterQuestionComparisonReportDefinition
+    Inherits ReportDefinition
     Public Property MasterSessionKey As String = String.Empty
     Public Property IncludeTotalComparisonPoint As Boolean
     Public Property PollingSessionsBySubscriptions As New BindingList(Of PollingSessionsBySubscription)
-    Public Property ReportTitle As String = String.Empty
-    Public Property ReportSubtitle As String = String.Empty
-    Public Property ReportDescriptor As String = String.Empty
-    Public Property ReportNote As String = String.Empty
 End Class
 
 <Serializable()>
 Public Class MasterQuestionMergeReportDefinition
+    Inherits ReportDefinition
     Public Property MasterSessionKey As String = String.Empty
     Public Property PollingSessionsBySubscriptions As New BindingList(Of PollingSessionsBySubscription)
-    Public Property ReportTitle As String = String.Empty
-    Public Property ReportSubtitle As String = String.Empty
-    Public Property ReportDescriptor As String = String.Empty
-    Public Property ReportNote As String = String.Empty
 End Class
