@@ -27,8 +27,14 @@ Public Class KeypadPollingTests
     End Function
 
     Private Shared Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 10)
+        ' The condition is read while the base's own threads still fill its lists, so a read that
+        ' fails before the deadline counts as not yet.
         Dim deadline = DateTime.Now.AddSeconds(seconds)
-        While Not condition() AndAlso DateTime.Now < deadline
+        While DateTime.Now < deadline
+            Try
+                If condition() Then Exit While
+            Catch ex As Exception
+            End Try
             Thread.Sleep(50)
         End While
         Assert.True(condition(), "timed out")
