@@ -323,6 +323,23 @@ Partial Public Class MainWindow
         End Try
     End Sub
     ''' <summary>
+    ''' SAVE of the proxy popup: the typed values go into proxySettingsMod, the model SaveAppSettings
+    ''' writes to the lockbox when the window closes.
+    ''' </summary>
+    Private Sub ProxySettingsSaveButton_Click(sender As Object, e As RoutedEventArgs)
+        Try
+            proxySettingsMod.IsAutoProxy = rbtnAutoProxy.IsChecked
+            proxySettingsMod.proxyAddress = txtProxyAddress.Text
+            proxySettingsMod.Proxyport = txtProxyPort.Text
+            proxySettingsMod.Proxyusername = txtProxyUserName.Text
+            proxySettingsMod.Proxypasswd = pbxProxyPassword.Password
+            proxySettingsMod.UseDefaultCreds = cbxUseDefaultCreds.IsChecked
+            HideLongOperationPopup()
+        Catch ex As Exception
+            HandleException("MainWindow.ProxySettingsSaveButton_Click", ex)
+        End Try
+    End Sub
+    ''' <summary>
     ''' Resets the shared popup to one section. It first collapses every body, footer, inner heading
     ''' and 2FA/recovery error message, then makes visible only the pair for OperationType. Any new
     ''' section must also be collapsed here, or it stays visible when a later popup of another type

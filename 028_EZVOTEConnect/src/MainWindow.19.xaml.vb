@@ -181,6 +181,12 @@ Partial Public Class MainWindow
         Return result
     End Function
     Private Sub ShowSubscriptionInfoPopUp(sender As Object, e As System.Windows.RoutedEventArgs)
+        ' The plan of the signed-in subscription, as LocalAuthenticate read it: the apps are its on/off
+        ' settings that are on, the features its settings that carry a value. Hidden settings are left out.
+        Dim plan = CommonComponents.SubscriptionAppSettings.Where(Function(s) s.AppState <> AppSettingState.Hidden).ToList()
+        Dim isSwitch As Func(Of SubscriptionAppSetting, Boolean) = Function(s) String.IsNullOrEmpty(s.Value) OrElse Boolean.TryParse(s.Value, New Boolean)
+        UserApps.ItemsSource = plan.Where(Function(s) isSwitch(s) AndAlso s.IsEnable).Select(Function(s) GetDescription(s.App)).ToList()
+        UserFeatures.ItemsSource = plan.Where(Function(s) Not isSwitch(s)).Select(Function(s) GetDescription(s.App) & ": " & GetFeatureSettingValue(s)).ToList()
         ShowPopup(MainWindowPopupType.SubscriptionInformation)
     End Sub
     Public Function GetDescription(ByVal EnumConstant As [Enum]) As String

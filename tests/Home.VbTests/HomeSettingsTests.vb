@@ -1,0 +1,26 @@
+Imports EZVOTEConnect
+
+''' <summary>
+''' The settings view of the home window works through MainWindowViewModel: its base type buttons
+''' pass "1" to "4" to UpdateBaseTypeCommand, and its keypad range boxes feed UpdateBaseKeypadRangeCommand.
+''' </summary>
+Public Class HomeSettingsTests
+
+    <Fact>
+    Public Sub BaseTypePickedIsTheOneDetectedAndABadKeypadRangeIsRefused()
+        Dim settings As New MainWindowViewModel()
+
+        settings.UpdateBaseTypeCommand.Execute("2")
+        ' CurrentBaseType reads back the type base detection is given (CommonComponents.BaseTypeToDetect).
+        Assert.Equal("2", settings.CurrentBaseType)
+
+        ' From above To, or outside 1..9999: UPDATE BASE stays off.
+        settings.KeyIDMin = "50"
+        settings.KeyIDMax = "10"
+        Assert.False(settings.UpdateBaseKeypadRangeCommand.CanExecute(Nothing))
+        settings.KeyIDMax = "10000"
+        Assert.False(settings.UpdateBaseKeypadRangeCommand.CanExecute(Nothing))
+        settings.KeyIDMax = "100"
+        Assert.True(settings.UpdateBaseKeypadRangeCommand.CanExecute(Nothing))
+    End Sub
+End Class
