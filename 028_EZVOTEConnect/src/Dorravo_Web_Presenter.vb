@@ -402,6 +402,8 @@ Partial Public Class AppScreen
     End Sub
     Private Sub InitializeApp()
         Try
+            ' Storage account and the folders slide images are imported through, before the stores are made.
+            InitializeAppSettings()
             Me.tblAppVersionFooter.Text = "Copyright © 2015-" & Now.Year & " | Dorravo Interactive Solutions | v" & My.Application.Info.Version.ToString
             _AppVersionTag = My.Application.Info.Version.ToString
             Presenter.Title = String.Format("{0} v{1}", My.Application.Info.ProductName, _AppVersionTag)

@@ -154,6 +154,9 @@ Partial Public Class AppScreen
             End Try
 
             _ImportedSlideImageFilesFolderPath = CloudVotePathsLocator.PathsLocator.GetFolderPath(CloudVotePathsLocator.PathsLocator.LocationNames.ImportedPPTXImageFiles)
+            ' Imported slide images go below the sessions folder of the local store, in its "v1" folder.
+            _LocalRootFolder = CloudVotePathsLocator.PathsLocator.GetFolderPath(CloudVotePathsLocator.PathsLocator.LocationNames.LocalSessionsFolder).TrimEnd("\"c)
+            _DatastoreVersion = "v1"
 
             ' The folder is created up front so code that writes imported slide images into it can
             ' assume it exists.

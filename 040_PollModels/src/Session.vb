@@ -68,12 +68,15 @@ Public Class Session
         PendingDelete = Recycled
     End Enum
 
+    ''' <summary>
+    ''' 0 = idle, 1 = open, 2 = closed: the numbers the audience view and the presenter read.
+    ''' </summary>
     Public Enum PollingStateEnumeration
-        Unknown = 0
-        Idle = 1
-        Open = 2
-        Closed = 3
+        Idle = 0
+        Open = 1
+        Closed = 2
         Polling_Is_Paused = 4
+        Unknown = Idle
         NotPolling = Idle
         NotInitiated = Idle
         NotYetActive = Idle

@@ -33,7 +33,6 @@ Public Class Slide
         FourChoice = 21
         NineChoice = 22
         Keypad = 23
-        Clickers = 24
         LiveMobileVote = 25
         LiveSurvey = 26
         MOTION_SLIDE = 27
@@ -42,6 +41,8 @@ Public Class Slide
         IndividualScores = 30
         TeamScores = 31
         FastestResponder = 32
+        ' A timeline slide is a video that keypads click along with.
+        Clickers = Timeline
         QuestionAnswer = SingleVote
         QUESTION_SLIDE = SingleVote
         VotingSlide = SingleVote
@@ -57,23 +58,27 @@ Public Class Slide
         Always = Active
     End Enum
 
+    ''' <summary>
+    ''' The local store reads two collections: AllResponses (each keypad's latest response) and
+    ''' LastOnly (every response). The other names are the ones callers read them under.
+    ''' </summary>
     Public Enum ResponseCollectionTypeEnumeration
-        Standard = 0
+        AllResponses = 0
         Anonymous = 1
-        AllResponses = 2
         MostRecentPressOnly = 3
-        Timeline = 4
-        TRIVIA_COLLECTION = 5
-        LiveSurveyQuestionResponses = 6
-        Committed = 7
-        Uncommitted = 8
-        GENERAL_POLL_COLLECTION = Standard
-        PollingQuestionResponses = Standard
-        Official = Standard
-        Reponse = Standard
-        Results = Standard
-        Selections = Standard
+        Standard = AllResponses
+        TRIVIA_COLLECTION = AllResponses
+        LiveSurveyQuestionResponses = AllResponses
+        Committed = AllResponses
+        Uncommitted = AllResponses
+        GENERAL_POLL_COLLECTION = AllResponses
+        PollingQuestionResponses = AllResponses
+        Official = AllResponses
+        Reponse = AllResponses
+        Results = AllResponses
         RawResponses = AllResponses
+        Selections = MostRecentPressOnly
+        Timeline = MostRecentPressOnly
         LastOnly = MostRecentPressOnly
         Current = MostRecentPressOnly
     End Enum

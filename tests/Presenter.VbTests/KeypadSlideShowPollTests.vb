@@ -46,7 +46,8 @@ Public Class KeypadSlideShowPollTests
         Dim store As New PollService(New LiteDBRepository(New Logging("Litedb")), "", "", GenericDataStore.DataStoreLocationEnumeration.Local, "v1", True)
         Dim credential As New Credential With {.SubscriptionKey = "77", .WebAppID = WebAppIdentifier.WebAppIDEnumeration.EZVotePro_v1}
         Dim template As New Session With {.SessionKey = "200001", .SessionName = "Keypads", .SessionType = Session.SessionTypeEnumeration.TemplateSession}
-        Dim slide As New Slide With {.SlideOrdinal = 1, .ResponseCollectionType = Slide.ResponseCollectionTypeEnumeration.AllResponses}
+        ' The slide keeps the collection type a new slide gets.
+        Dim slide As New Slide With {.SlideOrdinal = 1}
         For ordinal = 1 To 4
             slide.Question.Answers.Add(New Answer With {.AnswerOrdinal = ordinal})
         Next
