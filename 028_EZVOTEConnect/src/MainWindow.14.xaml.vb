@@ -45,6 +45,13 @@ Partial Public Class MainWindow
 
 
 #Region "Reports"
+    ''' <summary>
+    ''' REPORTS on the Active polls tab: the report of the polls selected there.
+    ''' </summary>
+    Private Sub btnReportsActive_Click(sender As Object, e As RoutedEventArgs)
+        OnChooseReport()
+    End Sub
+
 #Region "OnChooseReport"
 
     ''' <summary>

@@ -561,6 +561,27 @@ Partial Public Class MainWindow
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A community template comes as a PowerPoint file: the file chosen becomes a template in the
+    ''' local store and the template lists reload. Cancelling the file dialog imports nothing.
+    ''' </summary>
+    Private Async Sub ImportTemplateButton_Click(sender As Object, e As RoutedEventArgs)
+        Try
+            Dim pptxFilePath As String = PromptUserForPPTXFile()
+            If pptxFilePath = "" Then Return
+            Mouse.OverrideCursor = Cursors.Wait
+            Dim importedTemplate As PollModels.Session = Await CreateDeviceSessionFromPPTX(PollModels.Session.SessionTypeEnumeration.TemplateSession, pptxFilePath)
+            Mouse.OverrideCursor = Nothing
+            If importedTemplate IsNot Nothing Then
+                DisplayTemplateSessionsAsync()
+                ShowToastMessage("Template imported.", "Import Template", 3000)
+            End If
+        Catch ex As Exception
+            Mouse.OverrideCursor = Nothing
+            HandleException("MainWindow.ImportTemplateButton_Click", ex)
+        End Try
+    End Sub
+
     Private Sub ShowArchiveTemplatesConfirmationPopup()
         Try
             ' With no template selected, no prompt is shown and nothing is archived.

@@ -342,6 +342,18 @@ Partial Public Class MainWindow
         End Try
 
     End Sub
+    ''' <summary>
+    ''' The feature lists only name what the plan holds (VotePlusFeatures); a line has nothing to
+    ''' launch, so a picked line is let go at once and none stays marked.
+    ''' </summary>
+    Private Sub FeatureSelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        Try
+            Dim featureList As ListView = TryCast(sender, ListView)
+            If featureList IsNot Nothing AndAlso featureList.SelectedIndex >= 0 Then featureList.SelectedIndex = -1
+        Catch ex As Exception
+            HandleException(MethodBase.GetCurrentMethod().Name, ex)
+        End Try
+    End Sub
 
     Private Sub AuthAppDownloadLinkHandler(sender As TextBlock, e As MouseButtonEventArgs)
         ' The link's URL is carried in the TextBlock's Tag. It opens only when a connection is
