@@ -316,9 +316,9 @@ Partial Public Class ScholarGameAppUserControl
 
         Try
             Dim ActivationButton As Button = sender
-            ' Tag holds the slide index. A Tag that does not convert to Integer throws and is
-            ' handled below.
-            OpenPolling(ActivationButton.Tag)
+            ' Tag holds the tile's polling slide ordinal, which is 1-based: less 1 it is the Slides index
+            ' OpenPolling expects. A Tag that does not convert to Integer throws and is handled below.
+            OpenPolling(ActivationButton.Tag - 1)
         Catch ex As Exception
             HandleException(ex, "InvokePollingQuestionButton_Click", False)
         End Try

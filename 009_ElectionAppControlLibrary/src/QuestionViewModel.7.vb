@@ -59,6 +59,16 @@ Partial Public Class QuestionViewModel
         RaiseEvent UpdateTopicsLocally()
     End Sub
 
+    ' The no-grid layout goes to the no-grid topics only, each topic with its own copy
+    Public Sub ApplyNoGridLayoutToAll(noGridLayout As List(Of String))
+        For Each question As ElectionQuestion In _questionList
+            If question IsNot Nothing AndAlso question.VotingGridType = VotingGridTypeEnum.NoGrid Then
+                question.NoGridLayout = New List(Of String)(noGridLayout)
+            End If
+        Next
+        RaiseEvent UpdateTopicsLocally()
+    End Sub
+
     Public Sub ResetQuestionCount()
         ' A topic that is being polled but has not finished counts as unpolled, so the two counts
         ' always add up to the list size.

@@ -118,7 +118,7 @@ Public Class GameAppViewModel
     ''' The initializer bypasses the setter, so the grid defaults of 4 columns and 5 rows below must
     ''' match _4x4.
     ''' </summary>
-    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
     Public Property GameBoardStyle() As GameBoardStyle.GameBoardStyleEnumeration
         Get
             Return _GameBoardStyle
@@ -131,13 +131,13 @@ Public Class GameAppViewModel
             ' 4/5, 5/6), matching the slide counts in OrderSlidesToGameView. A value outside these
             ' cases leaves both counts as they were.
             Select Case _GameBoardStyle
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     GridColumnCount = 3
                     GridRowCount = 4
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     GridColumnCount = 4
                     GridRowCount = 5
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     GridColumnCount = 5
                     GridRowCount = 6
             End Select
@@ -415,7 +415,7 @@ Public Class GameAppViewModel
             Dim TempSlideTile As SlideTile
             Dim ItemsPerRow As Integer
             Select Case GameBoardStyle
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     ' The minimums 12, 20 and 30 are exactly N * (N + 1) for each style, so the
                     ' indexing below never reads past the list. SlideTiles has already been
                     ' cleared, so a list that is too short leaves the board empty once the
@@ -425,13 +425,13 @@ Public Class GameAppViewModel
                     Else
                         Throw New Exception("There are not enough slides to create 3x3 gameboard.")
                     End If
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     If TargetSlides.Count >= 20 Then
                         ItemsPerRow = 4
                     Else
                         Throw New Exception("There are not enough slides to create 4x4 gameboard.")
                     End If
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     If TargetSlides.Count >= 30 Then
                         ItemsPerRow = 5
                     Else
@@ -487,7 +487,7 @@ Public Class GameAppViewModel
         Try
 
             Select Case GameBoardStyle
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     TotalColumnCount = 3
                     ' TargetSlideID is an Object, so these range tests and subtractions are
                     ' late-bound on its runtime value.
@@ -503,7 +503,7 @@ Public Class GameAppViewModel
                             ColumnLocationIndex = TargetSlideID - 8
 
                     End Select
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     TotalColumnCount = 4
                     Select Case TargetSlideID
                         Case 0 To 4
@@ -519,7 +519,7 @@ Public Class GameAppViewModel
                             RowLocationIndex = 3
                             ColumnLocationIndex = TargetSlideID - 15
                     End Select
-                Case CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     TotalColumnCount = 5
                     Select Case TargetSlideID
                         Case 0 To 5
@@ -568,8 +568,8 @@ Public Class GameAppViewModel
         ' The list is cleared first so a repeated call does not duplicate entries. Entries are
         ' added in the order 3x3, 4x4, 5x5.
         GameBoardStyleList.Clear()
-        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3))
-        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4))
-        GameBoardStyleList.Add(New GameBoardStyle(CategoryGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5))
     End Sub
 End Class

@@ -591,6 +591,7 @@ Partial Public Class AppScreen
     End Sub
 
     Private Sub ApplyNoGridLayoutToAllEvent_Handler(NoGridLayout As List(Of String))
+        MyElectionMainAppUserControl.QuestionViewModel.ApplyNoGridLayoutToAll(NoGridLayout)
     End Sub
 
     Private Sub ClearResponseConfimationUpdatedEvent_Hanlder(confirm As Boolean)

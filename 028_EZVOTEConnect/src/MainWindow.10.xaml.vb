@@ -116,9 +116,8 @@ Partial Public Class MainWindow
 
     Private Sub OnProcessCommandLineParameters()
         Try
-            ' If the slide show type was never set, ToUpper throws and the Catch only logs it, so
-            ' nothing is processed.
-            If CommandLineParameter_SlideShowType.ToUpper = "ONLINE" Then
+            ' A slide show type that was never set (an app started by its FEATUREID alone) is not online.
+            If String.Equals(CommandLineParameter_SlideShowType, "ONLINE", StringComparison.OrdinalIgnoreCase) Then
                 If IsInternetConnectionVerifiedByUser() Then
                     ' IsInternetConnectionVerifiedByUser has already closed the app when
                     ' command-line mode is on and the user declined to retry.
@@ -178,6 +177,18 @@ Partial Public Class MainWindow
                                 ShowToastMessageWithHyperlink()
                             End If
                     End Select
+
+                Case "GLASS", "ELECTION", "GAMETRIVIA", "GAMECATEGORIES", "GAMESCHOLAR", "TIMELINE", "GAMES"
+                    ' These apps need no session made first, but a signed-in user: without one the
+                    ' sign-in runs first and then this again (PendingAction).
+                    If MyCloudCredential.IsAuthenticated Then
+                        _IsSessionCreatedSuccess = True
+                        LaunchAppFromCommandLine()
+                    Else
+                        PendingAction = "ProcessCommandLineParameters"
+                        PendingActionParameter = ""
+                        LoginThroughServer(False)
+                    End If
 
                 ' An empty FeatureID lands here, so nothing happens.
                 Case Else

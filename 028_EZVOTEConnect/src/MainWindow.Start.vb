@@ -498,9 +498,24 @@ Partial Public Class MainWindow
 
 #Region "Apps, links and closing"
 
-    ''' <summary>Opens the presenter window with the feature's start parameters; the home window hides meanwhile.</summary>
+    ''' <summary>
+    ''' Opens the presenter window with the feature's start parameters; the home window hides meanwhile.
+    ''' GLASS, ELECTION (TownVote), GAMETRIVIA, GAMECATEGORIES, GAMESCHOLAR and TIMELINE name the presenter's
+    ''' app type (POLLINGAPPTYPE), put ahead of the parameters unless they name one themselves; the slide
+    ''' show (SlideDeckPolling) is the presenter's default. GAMES (the game suite) opens the Select Game
+    ''' popup instead, whose choices come back here.
+    ''' </summary>
     Private Async Sub LaunchApp(featureId As String, parameters As String)
         Try
+            Select Case featureId.ToUpper
+                Case "GLASS", "ELECTION", "GAMETRIVIA", "GAMECATEGORIES", "GAMESCHOLAR", "TIMELINE"
+                    If (parameters & String.Empty).IndexOf("POLLINGAPPTYPE=", StringComparison.OrdinalIgnoreCase) < 0 Then
+                        parameters = "POLLINGAPPTYPE=" & featureId.ToUpper & If(String.IsNullOrEmpty(parameters), String.Empty, ";" & parameters)
+                    End If
+                Case "GAMES"
+                    ShowLongOperationPopup(DorravoCloudVoteEnums.LongOperationType.GameSelector)
+                    Return
+            End Select
             Hide()
             Await _MainWindowViewModelObj.EnsureTestKeypadsStoppedAsync()
             _Loger.LogInformation("MainWindow.LaunchApp", featureId & ": " & parameters)
@@ -511,6 +526,12 @@ Partial Public Class MainWindow
             HandleException("MainWindow.LaunchApp", ex)
             Show()
         End Try
+    End Sub
+
+    ''' <summary>A game picked in the Select Game popup: its Tag is the game's feature id.</summary>
+    Private Sub GameSelectorButton_Click(sender As Object, e As RoutedEventArgs)
+        HideLongOperationPopup()
+        LaunchApp(CStr(CType(sender, FrameworkElement).Tag), String.Empty)
     End Sub
 
     Private Sub LaunchWebURL(url As String)

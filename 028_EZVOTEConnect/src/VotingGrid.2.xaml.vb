@@ -83,7 +83,13 @@ Public Class VotingGrid
     End Sub
 
     Public Sub InitializeSpeakerQueue(ByVal SpeakerQueueVM As ElectionAppControlLibrary.SpeakerQueueViewModel)
-
+        ' The queue takes the whole screen; its buttons stay on the operator's screen.
+        Me.VotingGridElectionAppUserControl.Visibility = Visibility.Collapsed
+        Me.HoldingScreen.Visibility = Visibility.Collapsed
+        Me.PreVoteProjector.Visibility = Visibility.Collapsed
+        Me.VotingGridSpeakerQueue.DataContext = SpeakerQueueVM
+        Me.VotingGridSpeakerQueue.HideButtonsForSpeakerQueue()
+        Me.VotingGridSpeakerQueue.Visibility = Visibility.Visible
     End Sub
 
     Public Sub HideTimerScreen()
@@ -96,6 +102,7 @@ Public Class VotingGrid
 
     Public Sub ShowTimerScreen(ByVal CurrentPreVoteVM As PreVoteViewModel)
         Me.VotingGridElectionAppUserControl.Visibility = Visibility.Collapsed
+        Me.VotingGridSpeakerQueue.Visibility = Visibility.Collapsed
 
         Me.HoldingScreen.Visibility = Visibility.Collapsed
 
@@ -140,12 +147,14 @@ Public Class VotingGrid
 
     Public Sub HideHoldingScreen()
         Me.HoldingScreen.Visibility = Visibility.Collapsed
+        Me.VotingGridSpeakerQueue.Visibility = Visibility.Collapsed
 
         Me.VotingGridElectionAppUserControl.Visibility = Visibility.Visible
     End Sub
 
     Public Sub ShowHoldingScreen()
         Me.HoldingScreen.Visibility = Visibility.Visible
+        Me.VotingGridSpeakerQueue.Visibility = Visibility.Collapsed
 
         Me.VotingGridElectionAppUserControl.Visibility = Visibility.Collapsed
     End Sub

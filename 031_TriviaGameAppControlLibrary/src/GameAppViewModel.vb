@@ -110,7 +110,7 @@ Public Class GameAppViewModel
     ''' The field initialiser does not run the setter, so GridColumnCount and GridRowCount keep
     ''' their own defaults of 4 and 5 until GameBoardStyle is assigned.
     ''' </summary>
-    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
+    Private _GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration = ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
     Public Property GameBoardStyle As GameBoardStyle.GameBoardStyleEnumeration
         Get
             Return _GameBoardStyle
@@ -123,16 +123,16 @@ Public Class GameAppViewModel
                 ' Each board has one more row than its name says: 3x3 is 3 columns by 4 rows, 12
                 ' tiles. Tile counts are 12, 20 and 30, matching the slide minimums in
                 ' OrderSlidesToGameView.
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     GridColumnCount = 3
                     GridRowCount = 4
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     GridColumnCount = 4
                     GridRowCount = 5
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     GridColumnCount = 5
                     GridRowCount = 6
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
                     ' Linear uses one column and a row count of 0 rather than a fixed height.
                     GridColumnCount = 1
                     GridRowCount = 0
@@ -463,21 +463,21 @@ Public Class GameAppViewModel
             SlideTiles.Clear()
 
             Select Case GameBoardStyle
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     ' These are minimums only. Extra slides still become tiles beyond the grid's
                     ' slots.
                     If TargetSlides.Count < 12 Then
                         Throw New Exception("There are not enough slides to create 3x3 gameboard.")
                     End If
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     If TargetSlides.Count < 20 Then
                         Throw New Exception("There are not enough slides to create 4x4 gameboard.")
                     End If
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     If TargetSlides.Count < 30 Then
                         Throw New Exception("There are not enough slides to create 5x5 gameboard.")
                     End If
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration.Linear
                     Dim NumSlides = TargetSlides.Count
                     'no limit on linear slides
             End Select
@@ -521,7 +521,7 @@ Public Class GameAppViewModel
 
         Try
             Select Case Me.GameBoardStyle
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3
                     GridWidth = 3
                     Select Case TargetSlideID
                         ' These ranges cover the 12, 20 and 30 slots set by the GridRowCount
@@ -537,7 +537,7 @@ Public Class GameAppViewModel
                             tempCol = 2
                             tempRow = TargetSlideID - 8
                     End Select
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4
                     GridWidth = 4
                     Select Case TargetSlideID
                         Case 0 To 4
@@ -553,7 +553,7 @@ Public Class GameAppViewModel
                             tempCol = 3
                             tempRow = TargetSlideID - 15
                     End Select
-                Case TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
+                Case ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5
                     GridWidth = 5
                     Select Case TargetSlideID
                         Case 0 To 5
@@ -612,9 +612,9 @@ Public Class GameAppViewModel
     ''' </summary>
     Private Sub LoadGameBoardStyleList()
         GameBoardStyleList.Clear()
-        GameBoardStyleList.Add(New GameBoardStyle(TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3))
-        GameBoardStyleList.Add(New GameBoardStyle(TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4))
-        GameBoardStyleList.Add(New GameBoardStyle(TriviaGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._3x3))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._4x4))
+        GameBoardStyleList.Add(New GameBoardStyle(ScholarGameAppControlLibrary.GameBoardStyle.GameBoardStyleEnumeration._5x5))
     End Sub
 
 #End Region

@@ -1708,7 +1708,8 @@ Partial Public Class CategoryGameAppUserControl
         ' Get bases from the hardware and prepare for base to broadcast data the GameStation
         Try
             MyGameAppViewModel.ActiveSlideTile.Slide = MyPollingSession.Slides(TargetSlideIndex)
-            MyGameAppViewModel.SlideTiles(MyGameAppViewModel.ConvertSlideIDToItemsListIndex(TargetSlideIndex)).IsPolled = True
+            ' The team slide comes after the board's slides and has no tile.
+            If TargetSlideIndex < MyGameAppViewModel.SlideTiles.Count Then MyGameAppViewModel.SlideTiles(MyGameAppViewModel.ConvertSlideIDToItemsListIndex(TargetSlideIndex)).IsPolled = True
             MyPollingSession = MyARServiceForFileSystem.OpenPolling(MyPollingSession.SessionKey, MyGameAppViewModel.ActiveSlideTile.Slide.SlideOrdinal)
             ' The polled slide is found through the most recent poll's SlideOrdinal, which relies
             ' on slide ordinal N sitting at index N - 1.
