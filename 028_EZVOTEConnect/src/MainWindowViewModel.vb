@@ -173,7 +173,7 @@ Public Class MainWindowViewModel
         End Set
     End Property
 
-    Private _EmployeeTagLabelText As String = "Employee"
+    Private _EmployeeTagLabelText As String = "Tag"
     Public Property EmployeeTagLabelText As String
         Get
             Return _EmployeeTagLabelText

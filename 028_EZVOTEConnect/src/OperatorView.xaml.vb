@@ -374,6 +374,7 @@ Partial Public Class AppScreen
                     _DeletedLateComersId.AddRange((From par In selParticipantModels Select par.ParticipantKey))
                     Dim remainingParticipants = (From lateComers In _ParticipantViewModels Where lateComers.IsChecked = False Select lateComers)
                     _ParticipantViewModels = New ObservableCollection(Of ParticipantViewModel)(remainingParticipants)
+                    _ParticipantValidationManager.Participants = _ParticipantViewModels
                     _NoOfParticipantsValidationErrors = 0
                     SetParticipantsItemsSource()
                     ' _DeletedLateComersId keeps growing across deletions, so keys removed

@@ -25,7 +25,7 @@ Partial Public Class AppScreen
     Private _IsDragging As Boolean
     Private _DragOriginPoint As Point
 
-    Private _ParticipantViewModels As ObservableCollection(Of ParticipantViewModel)
+    Private _ParticipantViewModels As New ObservableCollection(Of ParticipantViewModel)
     Private _NumberOfAnswers As Integer
 
     Private _LateComersViewModels As ObservableCollection(Of ParticipantViewModel)

@@ -32,7 +32,7 @@ Partial Public Class AppScreen
 
     Private WithEvents OperatorPollHubProxy As PollHubProxyForWPF.PollHubProxy
 
-    Private _ReportTypeList As List(Of ReportType)
+    Private _ReportTypeList As New List(Of ReportType)
     Private _SortingOnlineColumn As String
     Private _SortingOfflineColumn As String
     Private _SortOfflineDirection As System.ComponentModel.ListSortDirection

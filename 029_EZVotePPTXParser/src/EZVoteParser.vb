@@ -419,11 +419,12 @@ Public Class EZVoteParser
     End Function
 
     ''' <summary>
-    ''' The chart type of a slide, or of the presentation for an ordinal below 1. "None" when unset.
+    ''' The chart type of a slide, or of the presentation for an ordinal below 1. "None" when unset;
+    ''' the stored "VerticalBars"/"HorizontalBars" are given as "VerticalBar"/"HorizontalBar".
     ''' </summary>
     Public Function Response_GetGraphType(ByVal slideOrdinal As Integer) As String
         Dim graphType As String = GetSetting("chartType", slideOrdinal)
-        Return If(String.IsNullOrEmpty(graphType), "None", graphType.Trim())
+        Return If(String.IsNullOrEmpty(graphType), "None", graphType.Trim().Replace("Bars", "Bar"))
     End Function
 #End Region
 

@@ -134,8 +134,6 @@ Public Class TimelineReport
                 For Each disc As Discriptor In CommonVariableDeclaration.lstDiscriptor
                     'DISPLAY DISCRIPTOR VALUE
 
-                    columnCounter += 1
-
                     Dim targetRecord As Participant = CommonVariableDeclaration.lstParticipant.FirstOrDefault(Function(p) p.KeypadSerialNumber = strKepadSN And p.TargetKeyValuePair.Any(Function(k) k.Key.Equals(disc.Name, StringComparison.CurrentCultureIgnoreCase) = True))
 
                     If Not (targetRecord Is Nothing) Then
@@ -143,6 +141,7 @@ Public Class TimelineReport
                     Else
                         ExcelSheet.Cells(recordCounter, columnCounter) = String.Empty
                     End If
+                    columnCounter += 1
                 Next
 
 
@@ -214,16 +213,15 @@ Public Class TimelineReport
                 'DISPLAY Quesntion Texting Response 
                 For Each tSlide As TextingSlide In CommonVariableDeclaration.lstTextingSlide
 
-
-                    columnCounter = columnCounter + 1
-
+                    ' The texting headers follow every time column of the timeline questions.
                     Dim tResponse = tSlide.LstOFTextingSlideText.FirstOrDefault(Function(tk) tk.KeypadSerialNumber = strKepadSN)
 
                     If Not (tResponse Is Nothing) Then
-                        ExcelSheet.Cells(recordCounter, columnCounter) = tResponse.Text
+                        ExcelSheet.Cells(recordCounter, columnCounter + totalVideoQuestionSeconds) = tResponse.Text
                     Else
-                        ExcelSheet.Cells(recordCounter, columnCounter) = String.Empty
+                        ExcelSheet.Cells(recordCounter, columnCounter + totalVideoQuestionSeconds) = String.Empty
                     End If
+                    columnCounter = columnCounter + 1
                 Next
 
 

@@ -20,7 +20,10 @@ Public Class Participant
     Public Property InvitationEmail As String = String.Empty
     Public Property Tag As String = String.Empty
     Public Property ParticipantTag As String = String.Empty
-    Public Property Weight As Decimal?
+    ''' <summary>
+    ''' 1 unless set, the weight the store also gives a participant saved without one.
+    ''' </summary>
+    Public Property Weight As Decimal? = 1D
     Public Property IsLatecomer As Boolean
     ''' <summary>
     ''' The participant list's other columns (column name, value), as the voting grid keeps them.

@@ -28,13 +28,13 @@ Public Class CSVFile
     End Function
 
     ''' <summary>
-    ''' Writes the header (when there is one and the file is new) and the records. With append the
-    ''' records are added to the end of an existing file.
+    ''' Writes the records in place of any earlier file; with firstLineIsHeader the header goes
+    ''' first, as LoadRecordsFromFile(True) reads it back.
     ''' </summary>
-    Public Sub SaveRecordsAsFile(append As Boolean)
+    Public Sub SaveRecordsAsFile(firstLineIsHeader As Boolean)
         Directory.CreateDirectory(Path)
-        Dim writeHeader = Header <> String.Empty AndAlso Not (append AndAlso File.Exists(FullPathName))
-        Using writer As New StreamWriter(FullPathName, append)
+        Dim writeHeader = firstLineIsHeader AndAlso Header <> String.Empty
+        Using writer As New StreamWriter(FullPathName, False)
             If writeHeader Then writer.WriteLine(Header)
             For Each record In Records
                 writer.WriteLine(record)

@@ -15,7 +15,7 @@ Public Class SharedLibrariesTests
         Dim saved As New CSVFile With {.Path = folder, .FileName = "people.csv", .Header = "Key,Tag"}
         saved.Records.Add("1,Ann")
         saved.Records.Add("2,Bob")
-        saved.SaveRecordsAsFile(False)
+        saved.SaveRecordsAsFile(True)
 
         Dim loaded As New CSVFile With {.Path = folder, .FileName = "people.csv"}
         Assert.Equal({"1,Ann", "2,Bob"}, loaded.LoadRecordsFromFile(True))
@@ -23,16 +23,16 @@ Public Class SharedLibrariesTests
     End Sub
 
     <Fact>
-    Public Sub CsvFileAppendKeepsEarlierRecordsAndOneHeader()
+    Public Sub CsvFileSavedAgainReplacesTheFileAndWritesTheHeaderOnlyWhenAsked()
         Dim folder = NewTempFolder()
         Dim first As New CSVFile With {.Path = folder, .FileName = "r.csv", .Header = "H"}
         first.Records.Add("a")
         first.SaveRecordsAsFile(True)
         Dim second As New CSVFile With {.Path = folder, .FileName = "r.csv", .Header = "H"}
         second.Records.Add("b")
-        second.SaveRecordsAsFile(True)
+        second.SaveRecordsAsFile(False)
 
-        Assert.Equal({"H", "a", "b"}, File.ReadAllLines(Path.Combine(folder, "r.csv")))
+        Assert.Equal({"b"}, File.ReadAllLines(Path.Combine(folder, "r.csv")))
     End Sub
 
     <Fact>

@@ -20,6 +20,6 @@ Public Class PptxParserTests
         Assert.Equal(3, parser.Response_GetResponseCount(1))
         Assert.Equal({"A1", "B2"}, parser.Response_GetKeypadSerialNumbers(1, 1))
         Assert.Equal(0, parser.Response_GetResponseCount(2))
-        Assert.Equal("HorizontalBars", parser.Response_GetGraphType(-1))
+        Assert.Equal("HorizontalBar", parser.Response_GetGraphType(-1))
     End Function
 End Class

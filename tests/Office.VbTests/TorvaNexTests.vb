@@ -37,4 +37,34 @@ Public Class TorvaNexTests
         Assert.Contains(csvLines, Function(line) line = ",25%,1,2) No")
         Assert.Contains(csvLines, Function(line) line.StartsWith("Totals,100%,4,"))
     End Sub
+
+    <Fact>
+    Public Sub TimelineExportWritesEachKeypadsTagAndTextUnderTheirHeaders()
+        TestFiles.NewTempFolder()
+        Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
+        If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+
+        ' The calls 028 makes for a timeline export: a 3-second timeline poll, then a plain poll.
+        Dim exporter As New ExportManager
+        exporter.Initialize(IExportManager.ExportTypeEnumeration.Timeline)
+        exporter.SetExportFileType(IExportManager.ExportFileTypeEnumeration.CSV)
+        exporter.SetPresentationName("Training Video")
+        exporter.SetPollStartedDateTime(New Date(2026, 3, 1, 10, 0, 0))
+        exporter.SetMetaData("")
+        exporter.SetQuestion(1, "Timeline", 3, False, False, "", "", "", "none", False)
+        exporter.SetAnswerText(1, 1, "Answer 1")
+        exporter.SetAnswerKeypadSerialNumbers(1, 1, New List(Of String) From {"K1"}, New List(Of ResponseSpecificDetail) From {New ResponseSpecificDetail With {.KeypadSerialNumber = "K1", .ResponseVideoTime = 2000}})
+        exporter.SetQuestion(2, "Clear?", 0, False, False, "", "", "", "none", False)
+        exporter.SetAnswerText(2, 1, "Yes")
+        exporter.SetAnswerKeypadSerialNumbers(2, 1, New List(Of String) From {"K1"}, New List(Of ResponseSpecificDetail) From {New ResponseSpecificDetail With {.KeypadSerialNumber = "K1"}})
+        exporter.SetTextingSlideTitle(1, "Comments")
+        exporter.SetTextingSlideText(1, "K1", New Date(2026, 3, 1, 10, 5, 0), "Good")
+        exporter.SetParticipant(1, "K1", 1D)
+        exporter.SetParticipantDescriptorValue(1, New KeyValuePair(Of String, String)("Tag", "ANN"))
+        exporter.Export()
+
+        Dim csvLines = File.ReadAllLines(Directory.GetFiles(reportsFolder, "*.csv").Single())
+        Assert.Contains("Keypad Serial Number,Tag,00:00:01,00:00:02,00:00:03,2) Clear?,3) Comments", csvLines)
+        Assert.Contains("K1,ANN,,1,,Yes,Good", csvLines)
+    End Sub
 End Class

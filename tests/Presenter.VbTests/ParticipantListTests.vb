@@ -16,7 +16,12 @@ Public Class ParticipantListTests
     Public Sub ImportedListIsReadAndKeypadIdsAreCheckedAgainstItAndTheExpression()
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
-        File.WriteAllLines(Path.Combine(folder, "participants.csv"), {"KP1001,Ann", "KP1002,Bob", "no tag here"})
+        ' Exported as the election set-up list exports it, a second time to the same file.
+        For export = 1 To 2
+            Dim exported As New CSVFile With {.Path = folder, .FileName = "participants.csv"}
+            exported.Records.AddRange({"KP1001,Ann", "KP1002,Bob", "no tag here"})
+            exported.SaveRecordsAsFile(True)
+        Next
 
         Dim records = New CSVFile With {.Path = folder, .FileName = "participants.csv"}.LoadRecordsFromFile(False)
         ' Only "keypad,tag" rows become participants.
