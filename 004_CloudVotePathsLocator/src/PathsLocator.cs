@@ -140,6 +140,10 @@ namespace CloudVotePathsLocator
                 case LocationNames.LocalCacheRoot:
                 case LocationNames.Sessions:
                 case LocationNames.SessionsCache:
+                // The game service (016) keeps its sessions here, in v1\Account{key}\App{id}, the GamesFolderRoot the
+                // start-up conversion walks; the data store joins its cloud downloads under the same v1 root.
+                case LocationNames.ProgramData:
+                case LocationNames.LocalAppData:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{sessionStr}\";
                     break;
                 case LocationNames.OldSessionFolderRoot:
@@ -225,7 +229,6 @@ namespace CloudVotePathsLocator
                     locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteConnectStr}\{resourcesStr}\";
                     break;
                 case LocationNames.DorravoProgramDataRoot:
-                case LocationNames.ProgramData:
                     locationPath = $@"{programDataFolderPath}\{dorravoStr}\";
                     break;
                 case LocationNames.ConnectAppSettings:
@@ -259,7 +262,6 @@ namespace CloudVotePathsLocator
                     locationPath = $@"{programFilesX86FolderPath}\{dorravoStr}\{ezvoteConnectSuiteStr}\{ezvoteStr}\";
                     break;
                 case LocationNames.UserAppDataFolder:
-                case LocationNames.LocalAppData:
                     locationPath = $@"{localAppDataFolderPath}\";
                     break;
                 case LocationNames.UserRoamingDataFolder:

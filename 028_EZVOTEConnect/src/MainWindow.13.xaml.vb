@@ -138,7 +138,7 @@ Partial Public Class MainWindow
                 Return
             End If
 
-            If CommonComponents.CloudServerUpdateStatus = CloudServerUpdateStatusEnum.Updated Then
+            If CommonComponents.CloudServerUpdateManager.GetServerUpdateStatus() = CloudServerUpdateStatusEnum.Updated Then
                 ' A request made while a sync is running only shows the progress popup again; it
                 ' does not start a second sync.
                 If _StartSyncPollsTask Is Nothing OrElse _StartSyncPollsTask.IsCompleted Then

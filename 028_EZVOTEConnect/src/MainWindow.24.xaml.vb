@@ -106,6 +106,8 @@ Partial Public Class MainWindow
                                 participantKeys.AddRange(responses.Select(Function(response) response.ParticipantKey).Distinct())
                                 MyLocalPollService.RecordResponses(CommonComponents.MyLocalCredential, pollSession.SessionKey, responses, 0)
                                 MyLocalPollService.CommitResponses(CommonComponents.MyLocalCredential, pollSession.SessionKey, False)
+                                ' The commit stored the poll's counts with the session: go on from the stored copy.
+                                pollSession = MyLocalPollService.GetPollingSession(CommonComponents.MyLocalCredential, pollSession.SessionKey)
                                 pollSession.ActivePollSlideOrdinal += 1
                                 ' The session is saved after each poll so the stored active slide
                                 ' moves forward with the imported responses.

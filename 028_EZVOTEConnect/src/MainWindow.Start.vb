@@ -390,7 +390,7 @@ Partial Public Class MainWindow
             If Not CommonComponents.MyLocalCredential.IsAuthenticated Then Return items
             Dim ordinal As Integer = 1
             For Each sessionHeader In MyLocalPollService.GetSessionHeaders(CommonComponents.MyLocalCredential, Session.SessionTypeEnumeration.TemplateSession, state)
-                items.Add(New ListItemViewModel() With {.ID = sessionHeader.SessionKey, .Ordinal = ordinal, .Caption = sessionHeader.GetTrimmedSessionName, .Descriptor = sessionHeader.SessionName, .DisplayDate = sessionHeader.LastModifiedDate, .ImageSourcePath = MyLocalPollService.GetFirstSlideImagePath(CommonComponents.MyLocalCredential, sessionHeader.SessionKey, state), .LastModifiedDate = sessionHeader.LastModifiedDate, .IsSynced = sessionHeader.IsSynced, .Tags = sessionHeader.Tags})
+                items.Add(New ListItemViewModel() With {.ID = sessionHeader.SessionKey, .Ordinal = ordinal, .Caption = sessionHeader.GetTrimmedSessionName, .Descriptor = sessionHeader.SessionName, .DisplayDate = sessionHeader.LastModifiedDate, .ImageSourcePath = MyLocalPollService.GetTemplateSessionResourcesFolderAbsolutePath(CommonComponents.MyLocalCredential, sessionHeader.SessionKey, "\", state) & "\Slide1.jpg", .LastModifiedDate = sessionHeader.LastModifiedDate, .IsSynced = sessionHeader.IsSynced, .Tags = sessionHeader.Tags})
                 ordinal += 1
             Next
         Catch ex As Exception
@@ -557,7 +557,16 @@ Partial Public Class MainWindow
             Dim newSession As New Session(True) With {.SessionName = parser.Presentation_GetPresentationName(), .SessionType = sessionType}
             For slideOrdinal As Integer = 1 To parser.Presentation_GetSlideCount()
                 newSession.Slides.Add(New Slide With {.SlideOrdinal = slideOrdinal, .Question = GetSlideQuestion(parser, slideOrdinal)})
+                ' A slide the keypads voted on is a poll: each keypad serial number the deck holds under an answer is one vote.
+                If parser.Slide_GetSlideType(slideOrdinal) = "EZVoteBasicPolling" AndAlso parser.Response_GetResponseCount(slideOrdinal) > 0 Then
+                    Dim deckPoll As New Poll(newSession.Polls.Count + 1, False) With {.SlideOrdinal = slideOrdinal, .PollDateTime = My.Computer.FileSystem.GetFileInfo(pptxFilePath).LastWriteTime, .StartPollDateTime = Now, .PollAnswerCount = parser.Slide_GetItemsCount(slideOrdinal, 0)}
+                    For answerOrdinal As Integer = 1 To deckPoll.PollAnswerCount
+                        deckPoll.ResponsesPerAnswer(answerOrdinal - 1) = parser.Response_GetKeypadSerialNumbers(slideOrdinal, answerOrdinal).Count
+                    Next
+                    newSession.Polls.Add(deckPoll)
+                End If
             Next
+            newSession.AssignPollOrdinal()
             CreateDeviceSessionSlideImageFilesFromPPTX(CommonComponents.MyLocalCredential, newSession, pptxFilePath)
             If sessionType = Session.SessionTypeEnumeration.PollingSession Then
                 MyLocalPollService.PutPollingSession(CommonComponents.MyLocalCredential, newSession.SessionKey, newSession)

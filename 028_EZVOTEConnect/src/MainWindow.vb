@@ -74,7 +74,7 @@ Partial Public Class MainWindow
                 End If
             Else
 
-                If CommonComponents.CloudServerUpdateStatus = CloudServerUpdateStatusEnum.Updated Then
+                If CommonComponents.CloudServerUpdateManager.GetServerUpdateStatus() = CloudServerUpdateStatusEnum.Updated Then
 
                     ' A new sync starts only when none has run or the last one has finished. While
                     ' one is running, a second call just shows the popup again and still returns

@@ -17,10 +17,12 @@ Public Class Poll
     End Sub
 
     ''' <summary>
-    ''' StampTimes sets the poll's start and end times to now.
+    ''' StampTimes sets the poll's start and end times to now. A new poll counts 0 for each of
+    ''' ten answers, the slots a count per answer is written into.
     ''' </summary>
     Public Sub New(ByVal PollOrdinal As Integer, Optional ByVal StampTimes As Boolean = True)
         Me.PollOrdinal = PollOrdinal
+        Me.ResponsesPerAnswer = New BindingList(Of Integer)(Enumerable.Repeat(0, 10).ToList())
         If StampTimes Then
             Me.PollDateTime = Now
             Me.StartPollDateTime = Me.PollDateTime

@@ -18,7 +18,7 @@ Public Class Session
         TemplateSession = 1
         PollingSession = 2
         MasterSession = 3
-        Device = 4
+        Device = PollingSession
         Slide = 5
         Discussion = 6
         PendingUpload = 7
@@ -65,7 +65,7 @@ Public Class Session
         ClosedArchived = Archived
         Deleted = SoftDeleted
         ClosedDeleted = SoftDeleted
-        PendingDelete = Recycled
+        PendingDelete = Archived
     End Enum
 
     ''' <summary>
@@ -195,6 +195,8 @@ Public Class Session
     Public Sub New(ByVal GenerateKey As Boolean)
         Try
             If GenerateKey Then Me.SessionKey = Common.GenerateNewKey()
+            ' The key the session is stored under again when it stops being the active session "0".
+            Me.OriginalSessionKey = Me.SessionKey
         Catch ex As Exception
             Common.HandleException("New(" & GenerateKey & ")", ex)
         End Try
@@ -214,7 +216,6 @@ Public Class Session
                 Me.IsTemplateSession = False
                 Me.TemplateSessionKey = .SessionKey
                 Me.TemplateName = .SessionName
-                Me.OriginalSessionKey = .SessionKey
                 Me.Slides = New BindingList(Of Slide)(.Slides.ToList())
                 Me.SlideGroups = New BindingList(Of SlideGroup)(.SlideGroups.ToList())
                 Me.MetadataKeyValuePairs = New BindingList(Of MetadataKeyValuePair)(.MetadataKeyValuePairs.ToList())

@@ -102,7 +102,7 @@ Partial Public Class SessionsDataStore
         End Try
     End Sub
     ''' <summary>
-    ''' Tries the states in a fixed order (Active, Recycled, SoftDeleted, Missing) and returns the
+    ''' Tries the states in a fixed order (Active, PendingDelete, Deleted, Missing) and returns the
     ''' first match. Returns Nothing when no state holds the key. It reads the local repository only
     ''' and never downloads from the cloud.
     ''' </summary>
@@ -110,17 +110,17 @@ Partial Public Class SessionsDataStore
         Dim RetVal As Session = Nothing
         If _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active) Then
             RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Active)
-        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled) Then
-            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled)
-        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.SoftDeleted) Then
-            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.SoftDeleted)
+        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete) Then
+            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete)
+        ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Deleted) Then
+            RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Deleted)
         ElseIf _Repo.IsSessionAvailable(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Missing) Then
             RetVal = DeserializeSessionFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Missing)
         End If
         Return RetVal
     End Function
     ''' <summary>
-    ''' Only Active-state sessions count here. A session that is Recycled, SoftDeleted or Missing
+    ''' Only Active-state sessions count here. A session that is PendingDelete, Deleted or Missing
     ''' returns False.
     ''' </summary>
     Public Function IsSessionAvailable(TargetSubscriptionKey As String, TargetAppID As String, TargetSessionKey As String, TargetSessionType As Session.SessionTypeEnumeration)
@@ -289,11 +289,12 @@ Partial Public Class SessionsDataStore
     Public Sub RestoreSoftDeletedSesssion(subscriptionKey As String, webAppID As String, targetSessionKey As String, targetSessionType As Session.SessionTypeEnumeration)
         Try
             If DataStoreLocation = DataStoreLocationEnumeration.Local Then
-                ' Only Local mode changes anything. The state moves from SoftDeleted back to
-                ' Recycled first, so MarkSessionAsModified finds the session under
-                ' Recycled. Restoring does not return the session to Active.
-                UpdateSessionState(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.SoftDeleted, Session.SessionState.Recycled)
-                MarkSessionAsModified(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.Recycled)
+                ' Only Local mode changes anything. The state moves from Deleted back to
+                ' PendingDelete (the archived list the home window deletes from) first, so
+                ' MarkSessionAsModified finds the session under PendingDelete. Restoring does not
+                ' return the session to Active.
+                UpdateSessionState(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.Deleted, Session.SessionState.PendingDelete)
+                MarkSessionAsModified(subscriptionKey, webAppID, targetSessionKey, targetSessionType, Session.SessionState.PendingDelete)
             End If
         Catch ex As Exception
             HandleException("RestoreSoftDeletedSesssion()", ex)
@@ -304,10 +305,10 @@ Partial Public Class SessionsDataStore
         Try
             If DataStoreLocation = DataStoreLocationEnumeration.Local Then
                 ' This is the reverse order of restore. The date is stamped while the session is
-                ' still Recycled, and only then does it move to SoftDeleted. In Cloud mode
+                ' still PendingDelete, and only then does it move to Deleted. In Cloud mode
                 ' nothing happens.
-                MarkSessionAsModified(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled)
-                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.Recycled, Session.SessionState.SoftDeleted)
+                MarkSessionAsModified(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete)
+                UpdateSessionState(TargetSubscriptionKey, TargetAppID, TargetSessionKey, TargetSessionType, Session.SessionState.PendingDelete, Session.SessionState.Deleted)
             End If
         Catch ex As Exception
             HandleException("SoftDeleteSession()", ex)

@@ -34,7 +34,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:5000/")>
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:5090/api/values/latest")>
         Public ReadOnly Property InternetConnectivityTestURL() As String
             Get
                 Return CType(Me("InternetConnectivityTestURL"), String)
