@@ -54,12 +54,12 @@ Partial Public Class AppScreen
                 ' first entry of the list, then the blocked flag, then the active flag (always
                 ' False here), then every entry's Value in list order.
                 Dim participantKeypadData As New List(Of Object) From {p.Select(Function(x) x.PollingParticipantId).FirstOrDefault(), p.Select(Function(x) x.ParticipantUniqueId).FirstOrDefault()}
-                participantKeypadData.Add(ElectionAppUserControl.BlockedParticipants.Contains(CStr(inactiveParticipants.Keys.First)))
+                participantKeypadData.Add(ElectionAppUserControl.BlockedParticipants.Contains(CStr(participantKeypadData(1))))
                 participantKeypadData.Add(False) 'Active
                 participantKeypadData.AddRange(p.Select(Function(x) x.Value))
 
                 Me.Dispatcher.BeginInvoke(Sub()
-
+                                              OperatorPanel?.AddInactiveParticipant(participantKeypadData.ToArray())
                                           End Sub)
             Next
         Catch ex As Exception
@@ -86,6 +86,11 @@ Partial Public Class AppScreen
             IsReconnectingWithHub = False
 
             'Set Template Setting
+            ' A new town vote session reads them as a resumed one does.
+            If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote AndAlso _TownvoteTemplateSettings Is Nothing Then
+                _TownvoteTemplateSettings = CommonComponents.CloudVoteApiClientObj.GetSubscriptionTemplateSettingVM()
+                Me.Dispatcher.BeginInvoke(Sub() SetTownvoteTemplateSettings())
+            End If
             If OperatorPollHubProxy IsNot Nothing AndAlso _TownvoteTemplateSettings IsNot Nothing Then
                 Dim templateSetting As TemplateSettingGetViewModel = _TownvoteTemplateSettings
                 ' A null colour still produces its slot, so the palette always has ten
@@ -173,7 +178,7 @@ Partial Public Class AppScreen
         Try
             ' The active control is told first, then the proxy is handed again to every election
             ' control, before any state is refreshed.
-            Me.MyActiveElectionAppUserControl.HubReconnected()
+            Me.MyActiveElectionAppUserControl?.HubReconnected()
             ReInitializePollHubProxy(OperatorPollHubProxy)
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
                 OperatorPollHubProxy.RefreshSlideshowForTownVote(CommonComponents.MyCloudCredential,
@@ -208,8 +213,7 @@ Partial Public Class AppScreen
                 OperatorPollHubProxy.InitializeSlideshow(CommonComponents.MyCloudCredential, _ActivePollingTemplateSessionKey, CInt(_ActivePollingSessionHeader.ActivePollingDataId), templateSettings.ShowChart)
             End If
 
-            ' The reconnecting prompt is hidden for every app type, but an exception above skips
-            ' this line and leaves it shown.
+            ' The reconnecting prompt is hidden for every app type.
             Me.Dispatcher.BeginInvoke(New ThreadStart(AddressOf tbpGeneric.HideHandlerDialog), DispatcherPriority.Normal)
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "HubReconnected_Handler")
@@ -238,7 +242,7 @@ Partial Public Class AppScreen
 
             ' In hybrid sessions with offline support, moved keypads become offline and their
             ' serial text falls back to the keypad ID.
-            If MyActiveElectionAppUserControl.OfflineSupport AndAlso MyActiveElectionAppUserControl.IsHybrid Then 'If offline support is enabled and the session is a hybrid session
+            If MyActiveElectionAppUserControl IsNot Nothing AndAlso MyActiveElectionAppUserControl.OfflineSupport AndAlso MyActiveElectionAppUserControl.IsHybrid Then 'If offline support is enabled and the session is a hybrid session
                 For Each participant As GridParticipant In MyActiveElectionAppUserControl.MyParticipants.Where(Function(p) p.ActiveState = GridParticipant.ActiveStateEnumeration.Moved) 'If a keypad is moved, make its keypad ID as offline
                     participant.ActiveState = GridParticipant.ActiveStateEnumeration.Offline 'Make it offline
                     participant.KeypadSerialNumberStr = CStr(participant.KeypadID)
@@ -269,7 +273,7 @@ Partial Public Class AppScreen
             If state = Microsoft.AspNetCore.SignalR.Client.HubConnectionState.Connected Then
                 ReInitializePollHubProxy(OperatorPollHubProxy)
             Else
-                Me.MyActiveElectionAppUserControl.HubDisconnect()
+                Me.MyActiveElectionAppUserControl?.HubDisconnect()
             End If
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "OnConnectionStateChanged_Handler")

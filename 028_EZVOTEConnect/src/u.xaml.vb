@@ -303,6 +303,7 @@ Partial Public Class AppScreen
         Try
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
                 Me.Dispatcher.BeginInvoke(New VoidNoArgDelegate(Sub()
+                                                                    OperatorPanel?.AddLateParticipant(vpvm)
                                                                 End Sub))
             End If
         Catch ex As Exception
@@ -313,7 +314,7 @@ Partial Public Class AppScreen
     Public Sub TownVoteLatecomerApproved(hashString As String) Handles OperatorPollHubProxy.NewLatecomerApproved
         Try
             Me.Dispatcher.BeginInvoke(New VoidNoArgDelegate(Sub()
-
+                                                                OperatorPanel?.ApproveLatecomer(hashString)
                                                             End Sub))
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "TownVoteLatecomerApproved")
@@ -411,6 +412,7 @@ Partial Public Class AppScreen
     Public Sub TownVoteParticipantReject(hashString As String) Handles OperatorPollHubProxy.NewParticipantReject
         Try
             Me.Dispatcher.BeginInvoke(New VoidNoArgDelegate(Sub()
+                                                                OperatorPanel?.RemoveLateParticipant(hashString)
                                                             End Sub))
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "TownVoteParticipantReject")

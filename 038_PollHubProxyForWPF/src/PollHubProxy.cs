@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Threading;
 using System.Threading.Tasks;
 using MelreTor.ViewModels.PollingHub;
 using MelreTor.ViewModels.Setting;
@@ -39,13 +40,21 @@ namespace PollHubProxyForWPF
         private Task _lastSend = Task.FromResult(0);
         private readonly object _sendLock = new object();
         private readonly ProjectorHubProxy _projector;
+        private readonly ThreadLocal<bool> _raisingDisconnected = new ThreadLocal<bool>();
 
         public PollHubProxy()
         {
             _projector = new ProjectorHubProxy(Send, () => _joinAccessKey);
         }
 
-        public HubConnectionState HubState => _connection?.State ?? HubConnectionState.Disconnected;
+        /// <summary>
+        /// The connection's state. OnDisconnected's handlers, on the thread that raises it, still
+        /// read Connected, the state the connection was lost in; any other thread (such as the one
+        /// that answers their reconnect prompt) reads Disconnected, so a new InitializeHubConnection
+        /// can be made.
+        /// </summary>
+        public HubConnectionState HubState =>
+            _raisingDisconnected.Value ? HubConnectionState.Connected : _connection?.State ?? HubConnectionState.Disconnected;
 
         /// <summary>The session's settings as last sent with InitializeSlideshow.</summary>
         public PollingViewModel PollingViewModel { get; private set; }
@@ -118,7 +127,9 @@ namespace PollHubProxyForWPF
             {
                 if (ex != null) OnConnectionError?.Invoke(ex);
                 OnConnectionStateChanged?.Invoke((int)HubConnectionState.Disconnected);
-                OnDisconnected?.Invoke();
+                _raisingDisconnected.Value = true;
+                try { OnDisconnected?.Invoke(); }
+                finally { _raisingDisconnected.Value = false; }
                 return Task.FromResult(0);
             };
             try
@@ -181,7 +192,8 @@ namespace PollHubProxyForWPF
             {
                 OnException?.Invoke(ex.Message);
             }
-            if (watch.Elapsed > SlowInvocation) OnConnectionSlow?.Invoke();
+            // Raised beside the queue: the next command is not held while the handlers run.
+            if (watch.Elapsed > SlowInvocation) _ = Task.Run(() => OnConnectionSlow?.Invoke());
         }
 
         private class RetryPolicy : IRetryPolicy

@@ -62,10 +62,17 @@ namespace PollHubServer
 
         public async Task InitializeSlideshow(JsonElement pollingViewModel)
         {
-            // Starting a slideshow opens its session: the program sends no activation first.
+            // Starting a slideshow opens its session: the program sends no activation first. The
+            // slideshow it already runs (the same polling data, sent again after a reconnect) keeps
+            // its slide, polling and responses.
             var joinKey = Str(pollingViewModel, "AccessKey");
             var s = _store.GetOrAdd(joinKey);
-            lock (s) { s.Active = true; s.Settings = pollingViewModel; s.Running = true; s.SlideNumber = 1; s.PollingOpen = false; s.Responses.Clear(); }
+            lock (s)
+            {
+                var running = s.Running && Str(s.Settings, "PollingDataId") == Str(pollingViewModel, "PollingDataId");
+                s.Active = true; s.Settings = pollingViewModel; s.Running = true;
+                if (!running) { s.SlideNumber = 1; s.PollingOpen = false; s.Responses.Clear(); }
+            }
             await JoinAsOperator(joinKey);
             await Clients.Group(All(joinKey)).SendAsync("StartSlideshow");
         }
@@ -223,8 +230,10 @@ namespace PollHubServer
             Participant p;
             lock (s)
             {
-                p = s.Participants.Values.FirstOrDefault(x => x.Pending && x.UniqueId == hash);
+                p = s.Participants.Values.FirstOrDefault(x => x.UniqueId == hash);
                 if (p == null) throw new HubException("No late participant waits under that hash.");
+                // One already admitted (an operator told of the approval approves it again) stays as it is.
+                if (!p.Pending) return;
                 p.Pending = false;
             }
             await Groups.AddToGroupAsync(p.ConnectionId, All(joinKey));

@@ -29,8 +29,13 @@ namespace Hub.CsTests
             var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
             while (dir != null && !Directory.Exists(Path.Combine(dir.FullName, "stubs", "PollHubServer", "bin"))) dir = dir.Parent;
             if (dir == null) throw new FileNotFoundException("stubs/PollHubServer is not built.");
-            return new DirectoryInfo(Path.Combine(dir.FullName, "stubs", "PollHubServer", "bin"))
-                .GetFiles("PollHubServer.dll", SearchOption.AllDirectories).OrderByDescending(f => f.LastWriteTimeUtc).First().FullName;
+            var bin = Path.Combine(dir.FullName, "stubs", "PollHubServer", "bin");
+            // The build of the tests' own BUILD_SLOT (bin/<slot>/Debug beside bin/<slot>/Debug of the tests), else the newest.
+            var testsBin = Path.Combine(dir.FullName, "tests", "Hub.CsTests", "bin") + Path.DirectorySeparatorChar;
+            var baseDir = AppDomain.CurrentDomain.BaseDirectory;
+            var own = baseDir.StartsWith(testsBin) ? Path.Combine(bin, baseDir.Substring(testsBin.Length), "PollHubServer.dll") : null;
+            if (own != null && File.Exists(own)) return own;
+            return new DirectoryInfo(bin).GetFiles("PollHubServer.dll", SearchOption.AllDirectories).OrderByDescending(f => f.LastWriteTimeUtc).First().FullName;
         }
 
         public void Start()

@@ -89,9 +89,9 @@ namespace Hub.CsTests
             return tcs.Task;
         }
 
-        private static T Wait<T>(Task<T> task)
+        private static T Wait<T>(Task<T> task, int seconds = 30)
         {
-            Assert.True(task.Wait(TimeSpan.FromSeconds(30)), "The hub did not answer in time.");
+            Assert.True(task.Wait(TimeSpan.FromSeconds(seconds)), "The hub did not answer in time.");
             return task.Result;
         }
 
@@ -179,6 +179,87 @@ namespace Hub.CsTests
             proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Stopped, false, new Dictionary<int, double> { { 3, 2 } }, _joinKey);
 
             Assert.Equal(new Dictionary<int, int> { { 1, 2 }, { 2, 1 }, { 3, 2 } }, Wait(closed));
+        }
+
+        /// <summary>
+        /// The hub stays away until the proxy's retries give up: OnDisconnected's handler reads the
+        /// proxy as the presenter's does (Connected with _Retry, so it offers to reconnect); the
+        /// operator's Reconnect finds it Disconnected, connects anew and starts the slideshow again,
+        /// which the hub takes as the one it runs.
+        /// </summary>
+        [Fact]
+        public void LostHubIsOfferedForReconnectAndTheSlideshowGoesOn()
+        {
+            using (var server = new HubServer())
+            {
+                var proxy = Connect(server);
+                var started = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+                proxy.InitializeSlideshow(Credential, "17", 42, true);
+                Wait(started);
+                var next = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
+                proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
+                Assert.EndsWith("/slides/2", Wait(next));
+                var lost = Expect<Tuple<HubConnectionState, bool>>(h => proxy.OnDisconnected += () => h(Tuple.Create(proxy.HubState, proxy._Retry)));
+
+                server.Stop();
+                Assert.Equal(Tuple.Create(HubConnectionState.Connected, true), Wait(lost, 180));
+                Assert.Equal(HubConnectionState.Disconnected, proxy.HubState);
+
+                server.Start();
+                proxy.InitializeHubConnection();
+                Assert.Equal(HubConnectionState.Connected, proxy.HubState);
+                var restarted = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+                proxy.InitializeSlideshow(Credential, "17", 42, true);
+                Wait(restarted);
+                var again = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
+                proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
+                Assert.EndsWith("/slides/2", Wait(again));
+            }
+        }
+
+        /// <summary>
+        /// What the presenter builds the operator panel's rows from: an inactive participant's row
+        /// (polling id and unique id from its data, blocked by unique id) and a latecomer's row,
+        /// whose hash the hub names again when it is approved.
+        /// </summary>
+        [Fact]
+        public void OperatorPanelRowsComeFromTheSessionsParticipants()
+        {
+            var proxy = StartSession();
+            var joined = Expect<int>(h => proxy.NewParticipantJoined += (id, data, finished, joinData) => h(id));
+            var left = Expect<int>(h => proxy.ParticipantLeft += h);
+            var leaving = Participant(_server);
+            var leavingId = Join(leaving, "P-1");
+            Wait(joined);
+            leaving.StopAsync().Wait();
+            Assert.Equal(leavingId, Wait(left));
+
+            var inactive = Expect<Dictionary<int, List<GetPLJoinSessionDataVM>>>(h => proxy.AddInactiveParticipant += h);
+            var blocked = Expect<List<string>>(h => proxy.BlockedParticipantsFetched += h);
+            proxy.UpdateBlockedParticipants(new List<string> { "P-1" }, _joinKey);
+            proxy.GetSessionState(_joinKey);
+            var row = Assert.Single(Wait(inactive)[leavingId]);
+            Assert.Equal(Tuple.Create(leavingId, "P-1", "Name of P-1"), Tuple.Create(row.PollingParticipantId, row.ParticipantUniqueId, row.Value));
+            Assert.Contains(row.ParticipantUniqueId, Wait(blocked));
+
+            var request = Expect<ValidateParticipantViewModel>(h => proxy.LateParticipantApprovalRequest += h);
+            var pollStarted = Expect<bool>(h => proxy.OnPollStart += v => h(true));
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, "");
+            Wait(pollStarted);
+            Join(Participant(_server), "P-2");
+            var late = Wait(request);
+            Assert.Equal("Name of P-2", Assert.Single(late.ParticipantData).Value);
+            var approved = Expect<string>(h => proxy.NewLatecomerApproved += h);
+            var errors = new List<string>();
+            proxy.OnException += errors.Add;
+            proxy.ApproveParticipant(late);
+            Assert.Equal(late.HashString, Wait(approved));
+            // The panel's ApproveLatecomer approves it once more.
+            var header = Expect<SessionHeader>(h => proxy.OnPollingSessionHeaderChanged += h);
+            proxy.ApproveParticipant(late);
+            proxy.GetSlideShowState(Credential);
+            Wait(header);
+            Assert.Empty(errors);
         }
 
         [Fact]
