@@ -5,7 +5,8 @@ Public Enum CloudServerUpdateStatusEnum
     None
     Updated
     Outdated
-    UpdateRequired = Outdated
+    ''' <summary>Not yet known to be updated: the server is asked again.</summary>
+    UpdateRequired = None
 End Enum
 Public Enum BuildVersion
     None

@@ -6,8 +6,7 @@ Public Class CloudServerStatusManager
 
     Public Function GetServerUpdateStatus() As CloudServerUpdateStatusEnum
         Try
-            ' Until the cloud has said it is updated, each call asks it again.
-            If CommonComponents.CloudServerUpdateStatus <> CloudServerUpdateStatusEnum.Updated Then
+            If CommonComponents.CloudServerUpdateStatus = CloudServerUpdateStatusEnum.UpdateRequired Then
                 If CommonComponents.CloudVoteApiClientObj.IsServerUpdated() Then
                     CommonComponents.CloudServerUpdateStatus = CloudServerUpdateStatusEnum.Updated
                 End If
