@@ -86,11 +86,6 @@ Partial Public Class AppScreen
             IsReconnectingWithHub = False
 
             'Set Template Setting
-            ' A new town vote session reads them as a resumed one does.
-            If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote AndAlso _TownvoteTemplateSettings Is Nothing Then
-                _TownvoteTemplateSettings = CommonComponents.CloudVoteApiClientObj.GetSubscriptionTemplateSettingVM()
-                Me.Dispatcher.BeginInvoke(Sub() SetTownvoteTemplateSettings())
-            End If
             If OperatorPollHubProxy IsNot Nothing AndAlso _TownvoteTemplateSettings IsNot Nothing Then
                 Dim templateSetting As TemplateSettingGetViewModel = _TownvoteTemplateSettings
                 ' A null colour still produces its slot, so the palette always has ten

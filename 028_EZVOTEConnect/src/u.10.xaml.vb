@@ -86,6 +86,10 @@ Partial Public Class AppScreen
             If IsConnectedToInternet() Then
                 ShowLongOperationPopup("CreatePoll")
                 CreatePollStatusTextBlock.Text = "Creating template for poll..."
+                ' As a resumed session: template settings, then the hub connection the session is created on.
+                _TownvoteTemplateSettings = CommonComponents.CloudVoteApiClientObj.GetSubscriptionTemplateSettingVM()
+                SetTownvoteTemplateSettings()
+                InitializeOperatorHubProxy()
                 Await Task.Run(Async Sub()
                                    Await CreateQuestionTypeSlide(SlideShowTypeEnum.Question, msimv, IsWebProjectorAllowed, ParticipantListNames.ActiveParticipantListId) 'questions are added to active list
                                End Sub)

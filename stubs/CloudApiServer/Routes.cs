@@ -4,6 +4,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
+using System.Net.Http;
+using System.Text;
 using System.Text.Json.Nodes;
 using System.Text.RegularExpressions;
 using System.Threading.Tasks;
@@ -15,6 +17,7 @@ namespace CloudApiServer
     public static class Routes
     {
         private const string TwoFactorCookie = "Identity.TwoFactorUserId";
+        private static readonly HttpClient HubClient = new HttpClient();
 
         private static IResult Envelope(string status, string message, JsonNode data, string error, int code)
         {
@@ -449,7 +452,24 @@ namespace CloudApiServer
                 return string.IsNullOrEmpty(key) ? a.UserId.Replace("-", "").Substring(0, 8).ToUpperInvariant() : key;
             }
 
-            JsonObject StartPolling(Account a, JsonObject template, int participantListId)
+            // The live polling hub (the --hub start option; none given, none is told) learns a polling's
+            // slides as it starts, the ones the presenter steps through: visible, by slide ordinal.
+            string hub = app.Configuration["hub"];
+            int AnswerCount(JsonObject slide) => J.Arr(slide["Questions"]).OfType<JsonObject>().FirstOrDefault() is JsonObject q ? J.Arr(q["Answers"]).Count : 0;
+            async Task TellHub(JsonObject polling, JsonObject template)
+            {
+                var shown = J.Arr(template["Slides"]).OfType<JsonObject>().Where(x => x["IsVisible"] == null || J.Bool(x["IsVisible"])).OrderBy(x => J.Int(x["SlideOrdinal"]));
+                var detail = new JsonObject { ["AccessKey"] = J.Clone(polling["AccessKey"]), ["PollingDataId"] = J.Clone(polling["PollingDataId"]),
+                    ["PolledSlides"] = J.Array(shown.Select((x, i) => (JsonNode)new JsonObject { ["PollOrdinal"] = i + 1, ["PollAnswerCount"] = AnswerCount(x) })) };
+                try
+                {
+                    using var content = new StringContent(detail.ToJsonString(), Encoding.UTF8, "application/json");
+                    (await HubClient.PostAsync(new Uri(new Uri(hub), "pollinghub/SaveRunningPollingSessionDetail"), content)).EnsureSuccessStatusCode();
+                }
+                catch (Exception ex) { Console.Error.WriteLine("The polling hub was not told of polling " + J.Str(polling["PollingDataId"]) + ": " + ex.Message); }
+            }
+
+            async Task<JsonObject> StartPolling(Account a, JsonObject template, int participantListId)
             {
                 foreach (var open in s.Pollings.Where(p => J.Str(p["UserId"]) == a.UserId && J.Bool(p["IsOpen"]))) open["IsOpen"] = false;
                 var slides = J.Array(J.Arr(template["Slides"]).OfType<JsonObject>().Select((x, i) => (JsonNode)new JsonObject
@@ -457,7 +477,7 @@ namespace CloudApiServer
                     ["SlideId"] = J.Int(x["SlideId"]),
                     ["SlideOrdinal"] = J.Int(x["SlideOrdinal"]),
                     ["PollOrdinal"] = i + 1,
-                    ["PollAnswerCount"] = J.Arr(x["Questions"]).OfType<JsonObject>().FirstOrDefault() is JsonObject q ? J.Arr(q["Answers"]).Count : 0,
+                    ["PollAnswerCount"] = AnswerCount(x),
                     ["StartDate"] = J.Now(),
                     ["EndDate"] = J.Now(),
                     ["ImageURL"] = J.Clone(x["URL"]),
@@ -482,6 +502,7 @@ namespace CloudApiServer
                     ["Participants"] = new JsonArray()
                 };
                 s.Pollings.Add(polling);
+                if (!string.IsNullOrEmpty(hub)) await TellHub(polling, template);
                 return J.Pick(polling, "AccessKey", "PollingDataId", "TemplateId");
             }
 
@@ -490,7 +511,7 @@ namespace CloudApiServer
                 var a = Caller(c);
                 if (a == null) return Unauthorized();
                 var t = Template(a, J.Int(await Body(c.Request)));
-                return t == null ? Fail("Template not found.", 404) : Ok(StartPolling(a, t, 0));
+                return t == null ? Fail("Template not found.", 404) : Ok(await StartPolling(a, t, 0));
             });
 
             app.MapPost("api/polling/with/pl/start", async (HttpContext c) =>
@@ -501,7 +522,7 @@ namespace CloudApiServer
                 var t = Template(a, J.Int(b?["templateId"]));
                 int listId = J.Int(b?["participantListId"]);
                 if (t == null || !a.Groups.Any(g => J.Int(g["ParticipantListId"]) == listId)) return Fail("Template or participant list not found.", 404);
-                return Ok(StartPolling(a, t, listId));
+                return Ok(await StartPolling(a, t, listId));
             });
 
             app.MapGet("api/polling/open/details/by/accesskey/{key}", (HttpContext c) =>

@@ -41,6 +41,17 @@ namespace PollHubServer
             return null;
         }
 
+        /// <summary>
+        /// The current slide's answer count, from the slides the cloud API posted for the running
+        /// polling (the nth slide shown is poll ordinal n); 0 when it posted none.
+        /// </summary>
+        private static int AnswerCount(PollingSession s)
+        {
+            if (s.Detail.ValueKind != JsonValueKind.Object || Str(s.Detail, "PollingDataId") != Str(s.Settings, "PollingDataId")) return 0;
+            return s.Detail.GetProperty("PolledSlides").EnumerateArray()
+                .Where(x => x.GetProperty("PollOrdinal").GetInt32() == s.SlideNumber).Select(x => x.GetProperty("PollAnswerCount").GetInt32()).FirstOrDefault();
+        }
+
         // ---- Operator ---------------------------------------------------------------------------
 
         public async Task ActivatePollingSession(string joinKey, string pollingSessionKey)
@@ -71,7 +82,8 @@ namespace PollHubServer
             {
                 var running = s.Running && Str(s.Settings, "PollingDataId") == Str(pollingViewModel, "PollingDataId");
                 s.Active = true; s.Settings = pollingViewModel; s.Running = true;
-                if (!running) { s.SlideNumber = 1; s.PollingOpen = false; s.Responses.Clear(); }
+                // A new slideshow stands before its first slide, as the presenter's slide ordinal 0 does.
+                if (!running) { s.SlideNumber = 0; s.PollingOpen = false; s.Responses.Clear(); }
             }
             await JoinAsOperator(joinKey);
             await Clients.Group(All(joinKey)).SendAsync("StartSlideshow");
@@ -148,7 +160,7 @@ namespace PollHubServer
                         s.PollingOpen = true;
                         s.Responses.Clear();
                         action = "PollStart";
-                        arg = s.SlideVote.ValueKind == JsonValueKind.Object ? s.SlideVote : new { AnswerOptions = 0 };
+                        arg = s.SlideVote.ValueKind == JsonValueKind.Object ? s.SlideVote : new { AnswerOptions = AnswerCount(s) };
                         break;
                     case "ClosePolling":
                         s.PollingOpen = false;

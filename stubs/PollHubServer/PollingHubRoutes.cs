@@ -1,6 +1,8 @@
 // A stand-in for the cloud poll hub's REST routes (not the real service): the "pollinghub/..." routes
-// that PollHubProxyForWPF.PollingHubService calls, answered from the live sessions in SessionStore.
+// that PollHubProxyForWPF.PollingHubService calls, answered from the live sessions in SessionStore,
+// and the one the cloud API stand-in tells a starting polling's slides to.
 using System.Linq;
+using System.Text.Json;
 using Microsoft.AspNetCore.Builder;
 using Microsoft.AspNetCore.Http;
 
@@ -11,6 +13,14 @@ namespace PollHubServer
         public static void Map(WebApplication app)
         {
             var store = app.Services.GetService(typeof(SessionStore)) as SessionStore;
+
+            // The cloud API tells the hub of a polling's slides as the polling starts.
+            app.MapPost("/pollinghub/SaveRunningPollingSessionDetail", (JsonElement detail) =>
+            {
+                var s = store.GetOrAdd(detail.GetProperty("AccessKey").GetString());
+                lock (s) s.Detail = detail.Clone();
+                return Results.Ok();
+            });
 
             app.MapGet("/pollinghub/IsPollingSessionRunning", (string accessKey) =>
             {

@@ -43,6 +43,8 @@ namespace PollHubServer
         public int SlideShowState;
         public bool PollingOpen;
         public JsonElement SlideVote;
+        /// <summary>The running polling's slides (PolledSlides: PollOrdinal, PollAnswerCount) as the cloud API posted them at its start.</summary>
+        public JsonElement Detail;
         public int NextParticipantId = 1;
         public Dictionary<int, Participant> Participants = new Dictionary<int, Participant>();
         public List<string> Blocked = new List<string>();

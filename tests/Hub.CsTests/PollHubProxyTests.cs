@@ -1,9 +1,11 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Threading.Tasks;
 using MelreTor.ViewModels.Setting;
 using MelreTor.ViewModels.Subscription;
+using Template = MelreTor.ViewModels.Template;
 using Microsoft.AspNetCore.SignalR.Client;
 using Microsoft.Extensions.DependencyInjection;
 using PollHubProxyForWPF;
@@ -152,9 +154,50 @@ namespace Hub.CsTests
             var prev = Expect<string>(h => proxy.OnPrevSlide += (ref string url) => h(url));
 
             proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
-            Assert.EndsWith("/slides/2", Wait(next));
+            Assert.EndsWith("/slides/1", Wait(next));
+            var second = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
+            proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
+            Assert.EndsWith("/slides/2", Wait(second));
             proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, false, null, "");
             Assert.EndsWith("/slides/1", Wait(prev));
+        }
+
+        /// <summary>
+        /// A mobile polling start as the presenter makes it: the cloud API starts the polling of a
+        /// template (the stand-in, told where the hub is, passes its slides on), the slideshow starts
+        /// on the hub, the first slide is shown and polled; keypads open with that slide's answers.
+        /// </summary>
+        [Fact]
+        public void PollStartCarriesTheSlidesAnswerCount()
+        {
+            using (var api = new HubServer("CloudApiServer", port => $"--urls http://127.0.0.1:{port} --test-hooks --hub {_server.Url}"))
+            {
+                new ObjectSerializer().SerializeToFile(new SubscriptionSettingsGetViewModel { Settings = new List<SettingGetViewModel> {
+                    new SettingGetViewModel { Key = "MelreTorBaseURL", Value = api.Url } } }, AppDomain.CurrentDomain.BaseDirectory + "appConfig.xml");
+                using (var http = new System.Net.Http.HttpClient())
+                    http.PostAsync(api.Url + "test-hooks/account", new System.Net.Http.StringContent("{\"AccessKey\":\"hub@example.org\",\"Password\":\"pw\",\"Subscription\":" +
+                        "{\"SubscriptionKey\":\"S\",\"ExpirationDate\":\"2030-01-31T00:00:00\",\"AccessKeyNew\":\"" + _joinKey + "\"}}", System.Text.Encoding.UTF8, "application/json")).Result.EnsureSuccessStatusCode();
+                var client = new CloudVoteAPIClientLibrary.CloudVoteAPIClient();
+                var credential = new Credential { JoinAccessKey = client.AuthenticateSessionAdminUsingAccessKey("hub@example.org", "pw").JoinAccessKey };
+                Template.SlideViewModel Slide(int ordinal, params string[] answers) => new Template.SlideViewModel { SlideOrdinal = ordinal, Questions = new List<Template.QuestionViewModel> {
+                    new Template.QuestionViewModel { Answers = answers.Select((a, i) => new Template.AnswerViewModel { AnswerOrdinal = i + 1, AnswerText = a }).ToList() } } };
+                var template = new Template.TemplateUploadViewModel { TemplateName = "Deck", Slides = new List<Template.SlideViewModel> { Slide(1, "A", "B", "C"), Slide(2, "Yes", "No") } };
+                var templateId = client.UploadTemplate(ref template);
+                var accessKey = credential.JoinAccessKey;
+                var polling = client.StartPolling(ref templateId, ref accessKey);
+
+                var proxy = Connect(_server);
+                var started = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+                var shown = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
+                var pollStarted = Expect<MelreTor.ViewModels.PollingHub.SlideVoteViewModel>(h => proxy.OnPollStart += h);
+                var settings = client.GetTemplateSettings(templateId);
+                proxy.InitializeSlideshowForTownVote(credential, templateId.ToString(), polling.PollingDataId, settings.ShowChart, settings, null, false);
+                Wait(started);
+                proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, credential.JoinAccessKey);
+                Wait(shown);
+                proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, credential.JoinAccessKey);
+                Assert.Equal(3, Wait(pollStarted).AnswerOptions);
+            }
         }
 
         [Fact]
@@ -198,7 +241,7 @@ namespace Hub.CsTests
                 Wait(started);
                 var next = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
                 proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
-                Assert.EndsWith("/slides/2", Wait(next));
+                Assert.EndsWith("/slides/1", Wait(next));
                 var lost = Expect<Tuple<HubConnectionState, bool>>(h => proxy.OnDisconnected += () => h(Tuple.Create(proxy.HubState, proxy._Retry)));
 
                 server.Stop();
@@ -213,7 +256,7 @@ namespace Hub.CsTests
                 Wait(restarted);
                 var again = Expect<string>(h => proxy.OnNextSlide += (ref string url) => h(url));
                 proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, "");
-                Assert.EndsWith("/slides/2", Wait(again));
+                Assert.EndsWith("/slides/1", Wait(again));
             }
         }
 
