@@ -53,7 +53,8 @@ Public Class ParticipantExportTests
         Next
         exporter.Export()
 
-        Dim reportsFolder = Path.Combine(AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
+        ' Where the report goes: the paths locator reads the data folder once, when the first test class uses it.
+        Dim reportsFolder = CloudVotePathsLocator.PathsLocator.GetFolderPath(CloudVotePathsLocator.PathsLocator.LocationNames.ExcelHTMLReportsDirectory).Replace("\"c, Path.DirectorySeparatorChar)
         Dim csvLines = File.ReadAllLines(Directory.GetFiles(reportsFolder, "*.csv").Single())
         Assert.Contains("Keypad Serial Number,First Name,Last Name,Tag,Weighted Response,1) Lunch at noon?", csvLines)
         Assert.Contains("000101,,,ANN,1,Yes", csvLines)
