@@ -5,10 +5,6 @@ Imports CloudVotePathsLocator
 Imports MelreTor.ViewModels.Template
 Imports PollModels
 
-' The test classes of this project share the process's local application data folder, which the
-' paths locator reads once: they run one after another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The home window's template, poll and report lists, filled the way the program fills them:
 ''' through the local PollService, the game service's files and the cloud API stand-in.
@@ -16,9 +12,9 @@ Imports PollModels
 Partial Public Class PollServiceTests
 
     ''' <summary>A one-slide, three-answer template with its slide image, as the template list shows it.</summary>
-    Private Function NewListedTemplate(key As String) As Session
+    Private Function NewListedTemplate(key As String, Optional slideType As Slide.SlideTypeEnumeration = Slide.SlideTypeEnumeration.SingleVote) As Session
         Dim template As New Session With {.SessionKey = key, .SessionName = "Template " & key, .SessionType = Session.SessionTypeEnumeration.TemplateSession}
-        template.Slides.Add(New Slide With {.SlideOrdinal = 1})
+        template.Slides.Add(New Slide With {.SlideOrdinal = 1, .SlideType = slideType})
         For ordinal = 1 To 3
             template.Slides(0).Question.Answers.Add(New Answer With {.AnswerOrdinal = ordinal})
         Next

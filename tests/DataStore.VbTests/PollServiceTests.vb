@@ -112,8 +112,7 @@ Public Class PollServiceTests
         Dim blob = Directory.GetFiles(container, "Session100002.xml", SearchOption.AllDirectories).Single()
         Assert.Contains("SessionName=Uploaded", File.ReadAllLines(blob & ".metadata"))
         ' Reading the session through the cloud store brings its file down again.
-        ' The local root is the one the paths locator read first; another test class may have set it.
-        Dim localCopy = Directory.GetFiles(CloudVotePathsLocator.PathsLocator.GetFolderPath(CloudVotePathsLocator.PathsLocator.LocationNames.DorravoRoot), "Session100002.xml", SearchOption.AllDirectories).Single()
+        Dim localCopy = Directory.GetFiles(Path.Combine(TempRoot, "local"), "Session100002.xml", SearchOption.AllDirectories).Single()
         File.Delete(localCopy)
         cloudService.GetTemplateSession(Credential, template.SessionKey)
         Assert.True(File.Exists(localCopy))
