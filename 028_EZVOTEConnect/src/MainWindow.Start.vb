@@ -559,11 +559,7 @@ Partial Public Class MainWindow
                 newSession.Slides.Add(New Slide With {.SlideOrdinal = slideOrdinal, .Question = GetSlideQuestion(parser, slideOrdinal)})
                 ' A slide the keypads voted on is a poll: each keypad serial number the deck holds under an answer is one vote.
                 If parser.Slide_GetSlideType(slideOrdinal) = "EZVoteBasicPolling" AndAlso parser.Response_GetResponseCount(slideOrdinal) > 0 Then
-                    Dim deckPoll As New Poll(newSession.Polls.Count + 1, False) With {.SlideOrdinal = slideOrdinal, .PollDateTime = My.Computer.FileSystem.GetFileInfo(pptxFilePath).LastWriteTime, .StartPollDateTime = Now, .PollAnswerCount = parser.Slide_GetItemsCount(slideOrdinal, 0)}
-                    For answerOrdinal As Integer = 1 To deckPoll.PollAnswerCount
-                        deckPoll.ResponsesPerAnswer(answerOrdinal - 1) = parser.Response_GetKeypadSerialNumbers(slideOrdinal, answerOrdinal).Count
-                    Next
-                    newSession.Polls.Add(deckPoll)
+                    newSession.Polls.Add(MelvoZa.AppScreen.DeckSlidePoll(parser, slideOrdinal, newSession.Polls.Count + 1, My.Computer.FileSystem.GetFileInfo(pptxFilePath).LastWriteTime))
                 End If
             Next
             newSession.AssignPollOrdinal()

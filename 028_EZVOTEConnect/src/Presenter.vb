@@ -135,21 +135,7 @@ Partial Public Class AppScreen
                     ' Polls are numbered 1, 2, 3… in slide order and exist only for slides with
                     ' recorded responses. Responses on slides 2 and 5 give poll 1 with
                     ' SlideOrdinal 2 and poll 2 with SlideOrdinal 5.
-                    Dim newPoll As New Poll(targetPollSession.Polls.Count + 1, False)
-                    newPoll.SlideOrdinal = slideIndex1
-                    ' Every poll from this file shares the file's last write time, while
-                    ' StartPollDateTime is the moment of import.
-                    newPoll.PollDateTime = newPollDatetime
-                    newPoll.StartPollDateTime = Now()
-                    newPoll.PollAnswerCount = targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
-                    For ordinal As Integer = 1 To targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
-                        Dim serials As List(Of String) = targetPPTXParser.Response_GetKeypadSerialNumbers(slideIndex1, ordinal)
-                        ' ResponsesPerAnswer is zero-based while answer ordinals start at 1, so
-                        ' answer 1 goes into slot 0; each keypad serial number counts as one vote.
-                        newPoll.ResponsesPerAnswer(ordinal - 1) = serials.Count
-                    Next
-
-                    targetPollSession.Polls.Add(newPoll)
+                    targetPollSession.Polls.Add(DeckSlidePoll(targetPPTXParser, slideIndex1, targetPollSession.Polls.Count + 1, newPollDatetime))
 
                 End If
 
@@ -177,6 +163,26 @@ Partial Public Class AppScreen
 
         Return targetPollSession
 
+    End Function
+
+    ''' <summary>
+    ''' The poll of a deck slide the keypads voted on, numbered pollOrdinal.
+    ''' </summary>
+    Friend Shared Function DeckSlidePoll(targetPPTXParser As EZVotePPTXParser.EZVoteParser, slideIndex1 As Integer, pollOrdinal As Integer, newPollDatetime As Date) As Poll
+        Dim newPoll As New Poll(pollOrdinal, False)
+        newPoll.SlideOrdinal = slideIndex1
+        ' Every poll from this file shares the file's last write time, while
+        ' StartPollDateTime is the moment of import.
+        newPoll.PollDateTime = newPollDatetime
+        newPoll.StartPollDateTime = Now()
+        newPoll.PollAnswerCount = targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
+        For ordinal As Integer = 1 To targetPPTXParser.Slide_GetItemsCount(slideIndex1, 0)
+            Dim serials As List(Of String) = targetPPTXParser.Response_GetKeypadSerialNumbers(slideIndex1, ordinal)
+            ' ResponsesPerAnswer is zero-based while answer ordinals start at 1, so
+            ' answer 1 goes into slot 0; each keypad serial number counts as one vote.
+            newPoll.ResponsesPerAnswer(ordinal - 1) = serials.Count
+        Next
+        Return newPoll
     End Function
 #End Region
 #End Region
