@@ -7,7 +7,8 @@
 // account has none, so subscription and build-eligibility answers are unpaid, unless the server
 // was started with --test-hooks and a test sets one through POST test-hooks/account.
 // It listens on loopback only: --urls http://127.0.0.1:<port> (default http://127.0.0.1:5090, the address appConfig.xml gives).
-// --hub http://127.0.0.1:<port> names the polling hub stand-in, which it tells of each polling's slides as it starts.
+// --hub http://127.0.0.1:<port> names the polling hub stand-in, which it tells of each polling's slides as it starts
+// and of each ad hoc slide added to an open polling's template.
 using System;
 using System.Collections.Generic;
 using System.IO;

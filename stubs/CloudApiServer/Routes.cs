@@ -51,6 +51,9 @@ namespace CloudApiServer
             PendingLogin Pending(HttpContext c) =>
                 c.Request.Cookies.TryGetValue(TwoFactorCookie, out var id) && s.PendingLogins.TryGetValue(id, out var p) ? p : null;
 
+            // The live polling hub stand-in (the --hub start option), told of pollings and ad hoc slides.
+            string hub = app.Configuration["hub"];
+
             // ---------------------------------------------------------------- sign-in, two-factor
             app.MapPost("api/authentication/authenticate", async (HttpContext c) =>
             {
@@ -382,6 +385,14 @@ namespace CloudApiServer
                 if (J.Int(slide["SlideOrdinal"]) == 0) slide["SlideOrdinal"] = slides.Count + 1;
                 slides.Add(slide);
                 t["LastModifiedDate"] = J.Now();
+                // The hub tells the operator and the participants of a slide added to an open polling's template.
+                var polling = s.Pollings.LastOrDefault(p => J.Bool(p["IsOpen"]) && J.Int(p["TemplateId"]) == J.Int(t["TemplateId"]) && J.Str(p["UserId"]) == a.UserId);
+                if (!string.IsNullOrEmpty(hub) && polling != null)
+                {
+                    var told = (JsonObject)J.Clone(slide);
+                    told["AnswerOptions"] = AnswerCount(slide);
+                    await PostToHub("AddAdhocSlide", new JsonObject { ["AccessKey"] = J.Clone(polling["AccessKey"]), ["Slide"] = told }, polling);
+                }
                 return Ok(J.Clone(slide));
             });
 
@@ -454,17 +465,20 @@ namespace CloudApiServer
 
             // The live polling hub (the --hub start option; none given, none is told) learns a polling's
             // slides as it starts, the ones the presenter steps through: visible, by slide ordinal.
-            string hub = app.Configuration["hub"];
             int AnswerCount(JsonObject slide) => J.Arr(slide["Questions"]).OfType<JsonObject>().FirstOrDefault() is JsonObject q ? J.Arr(q["Answers"]).Count : 0;
             async Task TellHub(JsonObject polling, JsonObject template)
             {
                 var shown = J.Arr(template["Slides"]).OfType<JsonObject>().Where(x => x["IsVisible"] == null || J.Bool(x["IsVisible"])).OrderBy(x => J.Int(x["SlideOrdinal"]));
                 var detail = new JsonObject { ["AccessKey"] = J.Clone(polling["AccessKey"]), ["PollingDataId"] = J.Clone(polling["PollingDataId"]),
                     ["PolledSlides"] = J.Array(shown.Select((x, i) => (JsonNode)new JsonObject { ["PollOrdinal"] = i + 1, ["PollAnswerCount"] = AnswerCount(x) })) };
+                await PostToHub("SaveRunningPollingSessionDetail", detail, polling);
+            }
+            async Task PostToHub(string route, JsonObject body, JsonObject polling)
+            {
                 try
                 {
-                    using var content = new StringContent(detail.ToJsonString(), Encoding.UTF8, "application/json");
-                    (await HubClient.PostAsync(new Uri(new Uri(hub), "pollinghub/SaveRunningPollingSessionDetail"), content)).EnsureSuccessStatusCode();
+                    using var content = new StringContent(body.ToJsonString(), Encoding.UTF8, "application/json");
+                    (await HubClient.PostAsync(new Uri(new Uri(hub), "pollinghub/" + route), content)).EnsureSuccessStatusCode();
                 }
                 catch (Exception ex) { Console.Error.WriteLine("The polling hub was not told of polling " + J.Str(polling["PollingDataId"]) + ": " + ex.Message); }
             }

@@ -83,7 +83,7 @@ namespace PollHubServer
                 var running = s.Running && Str(s.Settings, "PollingDataId") == Str(pollingViewModel, "PollingDataId");
                 s.Active = true; s.Settings = pollingViewModel; s.Running = true;
                 // A new slideshow stands before its first slide, as the presenter's slide ordinal 0 does.
-                if (!running) { s.SlideNumber = 0; s.PollingOpen = false; s.Responses.Clear(); }
+                if (!running) { s.SlideNumber = 0; s.PollingOpen = false; s.Responses.Clear(); s.SlideVote = default; }
             }
             await JoinAsOperator(joinKey);
             await Clients.Group(All(joinKey)).SendAsync("StartSlideshow");
@@ -350,11 +350,16 @@ namespace PollHubServer
         }
 
         /// <summary>A web presenter adds an ad hoc slide; its vote settings serve the next poll start.</summary>
-        public Task AddAdhocSlide(string joinKey, JsonElement templateSlide)
+        public Task AddAdhocSlide(string joinKey, JsonElement templateSlide) => AdhocSlideAdded(Clients, Running(joinKey), templateSlide);
+
+        /// <summary>
+        /// An ad hoc slide (a web presenter's, or one the cloud API tells of): the operator and the
+        /// participants learn of it, and its vote settings (AnswerOptions) serve the next poll start.
+        /// </summary>
+        internal static Task AdhocSlideAdded(IHubClients<IClientProxy> clients, PollingSession s, JsonElement templateSlide)
         {
-            var s = Running(joinKey);
             lock (s) s.SlideVote = templateSlide;
-            return Clients.Group(All(joinKey)).SendAsync("AdhocSlideAdded", templateSlide);
+            return clients.Group(All(s.JoinKey)).SendAsync("AdhocSlideAdded", templateSlide);
         }
 
         public override async Task OnDisconnectedAsync(Exception exception)

@@ -162,6 +162,22 @@ namespace Hub.CsTests
             Assert.EndsWith("/slides/1", Wait(prev));
         }
 
+        /// <summary>The cloud API stand-in, told where the hub is.</summary>
+        private HubServer CloudApi() => new HubServer("CloudApiServer", port => $"--urls http://127.0.0.1:{port} --test-hooks --hub {_server.Url}");
+
+        /// <summary>A client of the cloud API signed in to a subscription whose join access key is the test's.</summary>
+        private CloudVoteAPIClientLibrary.CloudVoteAPIClient SignIn(HubServer api, out Credential credential)
+        {
+            new ObjectSerializer().SerializeToFile(new SubscriptionSettingsGetViewModel { Settings = new List<SettingGetViewModel> {
+                new SettingGetViewModel { Key = "MelreTorBaseURL", Value = api.Url } } }, AppDomain.CurrentDomain.BaseDirectory + "appConfig.xml");
+            using (var http = new System.Net.Http.HttpClient())
+                http.PostAsync(api.Url + "test-hooks/account", new System.Net.Http.StringContent("{\"AccessKey\":\"hub@example.org\",\"Password\":\"pw\",\"Subscription\":" +
+                    "{\"SubscriptionKey\":\"S\",\"ExpirationDate\":\"2030-01-31T00:00:00\",\"AccessKeyNew\":\"" + _joinKey + "\"}}", System.Text.Encoding.UTF8, "application/json")).Result.EnsureSuccessStatusCode();
+            var client = new CloudVoteAPIClientLibrary.CloudVoteAPIClient();
+            credential = new Credential { JoinAccessKey = client.AuthenticateSessionAdminUsingAccessKey("hub@example.org", "pw").JoinAccessKey };
+            return client;
+        }
+
         /// <summary>
         /// A mobile polling start as the presenter makes it: the cloud API starts the polling of a
         /// template (the stand-in, told where the hub is, passes its slides on), the slideshow starts
@@ -170,15 +186,9 @@ namespace Hub.CsTests
         [Fact]
         public void PollStartCarriesTheSlidesAnswerCount()
         {
-            using (var api = new HubServer("CloudApiServer", port => $"--urls http://127.0.0.1:{port} --test-hooks --hub {_server.Url}"))
+            using (var api = CloudApi())
             {
-                new ObjectSerializer().SerializeToFile(new SubscriptionSettingsGetViewModel { Settings = new List<SettingGetViewModel> {
-                    new SettingGetViewModel { Key = "MelreTorBaseURL", Value = api.Url } } }, AppDomain.CurrentDomain.BaseDirectory + "appConfig.xml");
-                using (var http = new System.Net.Http.HttpClient())
-                    http.PostAsync(api.Url + "test-hooks/account", new System.Net.Http.StringContent("{\"AccessKey\":\"hub@example.org\",\"Password\":\"pw\",\"Subscription\":" +
-                        "{\"SubscriptionKey\":\"S\",\"ExpirationDate\":\"2030-01-31T00:00:00\",\"AccessKeyNew\":\"" + _joinKey + "\"}}", System.Text.Encoding.UTF8, "application/json")).Result.EnsureSuccessStatusCode();
-                var client = new CloudVoteAPIClientLibrary.CloudVoteAPIClient();
-                var credential = new Credential { JoinAccessKey = client.AuthenticateSessionAdminUsingAccessKey("hub@example.org", "pw").JoinAccessKey };
+                var client = SignIn(api, out var credential);
                 Template.SlideViewModel Slide(int ordinal, params string[] answers) => new Template.SlideViewModel { SlideOrdinal = ordinal, Questions = new List<Template.QuestionViewModel> {
                     new Template.QuestionViewModel { Answers = answers.Select((a, i) => new Template.AnswerViewModel { AnswerOrdinal = i + 1, AnswerText = a }).ToList() } } };
                 var template = new Template.TemplateUploadViewModel { TemplateName = "Deck", Slides = new List<Template.SlideViewModel> { Slide(1, "A", "B", "C"), Slide(2, "Yes", "No") } };
@@ -197,6 +207,40 @@ namespace Hub.CsTests
                 Wait(shown);
                 proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, credential.JoinAccessKey);
                 Assert.Equal(3, Wait(pollStarted).AnswerOptions);
+            }
+        }
+
+        /// <summary>
+        /// An online TownVote poll as the presenter opens it: the session's empty template is polled,
+        /// each topic is added as an ad hoc slide, then the hub is moved to it (Play) and polling
+        /// opens. The cloud API stand-in tells the hub of the slide, and the hub the operator.
+        /// </summary>
+        [Fact]
+        public void AdhocTownVoteSlideIsAnnouncedAndPolledWithItsAnswerCount()
+        {
+            using (var api = CloudApi())
+            {
+                var client = SignIn(api, out var credential);
+                var template = new Template.TemplateUploadViewModel { TemplateName = "Question", Slides = new List<Template.SlideViewModel>() };
+                var templateId = client.UploadTemplate(ref template);
+                var accessKey = credential.JoinAccessKey;
+                var polling = client.StartPolling(ref templateId, ref accessKey);
+                var proxy = Connect(_server);
+                var started = Expect<bool>(h => proxy.OnStartSlideshow += () => h(true));
+                proxy.InitializeSlideshowForTownVote(credential, templateId.ToString(), polling.PollingDataId, true, client.GetSubscriptionTemplateSettings(), null, false);
+                Wait(started);
+
+                foreach (var answers in new[] { new[] { "For", "Against", "Abstain" }, new[] { "Yes", "No" } })
+                {
+                    var added = Expect<MelreTor.ViewModels.PollingHub.TemplateSlideViewModel>(h => proxy.AdhocSlideAddedEvent += h);
+                    var pollStarted = Expect<MelreTor.ViewModels.PollingHub.SlideVoteViewModel>(h => proxy.OnPollStart += h);
+                    client.AdhocSlide(new Template.SlideViewModel { TemplateId = templateId, SlideType = "Question", Questions = new List<Template.QuestionViewModel> {
+                        new Template.QuestionViewModel { Text = "Topic", Answers = answers.Select((a, i) => new Template.AnswerViewModel { AnswerOrdinal = i + 1, AnswerText = a }).ToList() } } });
+                    proxy.SetSlideShowState(Session.SlideShowStateEnumeration.Play, true, null, credential.JoinAccessKey);
+                    proxy.SetSlideShowState(Session.SlideShowStateEnumeration.OpenPolling, true, null, credential.JoinAccessKey);
+                    Assert.Equal(answers.Length, Wait(added).Questions.Single().Answers.Count);
+                    Assert.Equal(answers.Length, Wait(pollStarted).AnswerOptions);
+                }
             }
         }
 
