@@ -38,7 +38,7 @@ namespace AzureMediaServicesLibrary
         {
             // The job name is the asset name plus a suffix; for an asset named "Clip" it is
             // "ClipEncodeForHTML5Playback".
-            IJob myJob = MyCloudMediaContext.Jobs.CreateWithSingleTask("Azure Media Encoder", "WMA High Quality Audio", TargetAsset, TargetAsset.Name + "EncodeForHTML5Playback" , TargetAssetCreationOptions);
+            IJob myJob = MyCloudMediaContext.Jobs.CreateWithSingleTask("Azure Media Encoder", "H264 Broadband 720p", TargetAsset, TargetAsset.Name + "EncodeForHTML5Playback" , TargetAssetCreationOptions);
 
             myJob.Submit();
 
