@@ -197,6 +197,9 @@ namespace CloudVotePathsLocator
                 case LocationNames.LogFolder:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteConnectStr}\{logsStr}\";
                     break;
+                case LocationNames.EzvoteLogging:
+                    locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezvoteStr}\{logsStr}\";
+                    break;
                 case LocationNames.EZPresenterFeedLogging:
                     locationPath = $@"{localAppDataFolderPath}\{dorravoStr}\{ezPresenterFeedStr}\{logsStr}\";
                     break;
