@@ -306,10 +306,23 @@ namespace TorteNix
         }
 
         /// <summary>
-        /// Only suppresses finalization; removing the handlers is what unadvises the sinks.
+        /// Unadvises every remaining sink, releases the connection point and suppresses finalization.
         /// </summary>
         public void Dispose()
         {
+            lock (this)
+            {
+                if (m_ConnectionPoint != null)
+                {
+                    foreach (IScoreEvents_SinkHelper tmp_sinkHelper in m_aEventSinkHelpers)
+                    {
+                        m_ConnectionPoint.Unadvise(tmp_sinkHelper.m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
             GC.SuppressFinalize(this);
         }
     }
