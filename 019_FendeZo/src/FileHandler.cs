@@ -88,6 +88,7 @@ namespace FendeZo
 
         internal void UpdateFile()
         {
+            bool saved = false;
             try
             {
                 if (IsLockBoxExists())
@@ -99,6 +100,7 @@ namespace FendeZo
                         _FileObfuscator.DeObfuscateLockBox(ref xmlDoc);
                         _FileObfuscator.EncryptLockBox(ref xmlDoc);
                         xmlDoc.Save(_LockBoxFolderPath + FILENAME);
+                        saved = true;
                         File.Delete(_LockBoxFolderPath + _LockBoxFileName);
                         _LockBoxFileName = FILENAME;
                     }
@@ -106,7 +108,7 @@ namespace FendeZo
             }
             catch (Exception ex)
             {
-                if (!_LockBoxFileName.Equals(FILENAME, StringComparison.CurrentCultureIgnoreCase))
+                if (saved && !_LockBoxFileName.Equals(FILENAME, StringComparison.CurrentCultureIgnoreCase))
                 {
                     try
                     {

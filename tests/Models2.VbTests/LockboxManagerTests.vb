@@ -28,4 +28,16 @@ Public Class LockboxManagerTests
         Assert.Equal(synced, lockbox.GetTemplatesLastSyncDate(42))
         Assert.Equal(Date.MinValue, lockbox.GetTemplatesLastSyncDate(43))
     End Sub
+
+    <Fact>
+    Public Sub AStartKeepsTheValuesOfALockboxStoredUnderAnotherName()
+        Dim folder = NewLockboxFolder()
+        Dim json = "{""MaxParticipants"":250}"
+        Assert.True(New LockboxManager.LockboxManager(folder).PutSubscriptionSettings(7, json))
+        File.Move(Path.Combine(folder, "LockBox.xml"), Path.Combine(folder, "LockBox1.xml"))
+
+        Dim lockbox As New LockboxManager.LockboxManager(folder)
+        lockbox.UpdateLockboxFile()
+        Assert.Equal(json, lockbox.GetSubscriptionSettings(7))
+    End Sub
 End Class
