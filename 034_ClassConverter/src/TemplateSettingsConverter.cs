@@ -43,7 +43,11 @@ namespace ClassConverter
                     ShowChart = templateSettings.ShowChart,
                     TemplateId = templateSettings.TemplateId,
                     TemplateName = templateSettings.TemplateName,
-                    TemplateSettingId = templateSettings.TemplateSettingId
+                    TemplateSettingId = templateSettings.TemplateSettingId,
+                    RemoveVote = templateSettings.RemoveVote,
+                    KeepAlive = templateSettings.KeepAlive,
+                    KeepAliveTimeoutDays = templateSettings.KeepAliveTimeoutDays,
+                    MessageText = templateSettings.PleaseVoteNowMessage
                 };
 
             return newTemplateSettings;

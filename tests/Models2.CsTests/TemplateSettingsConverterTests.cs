@@ -19,6 +19,8 @@ namespace Models2.CsTests
                 ChartLabelType = "Numeric",
                 MessagePosition = "Bottom",
                 MessageText = null,
+                KeepAlive = true,
+                KeepAliveTimeoutDays = 3,
                 ChartOption10Color = "#FF0000"
             };
 
@@ -36,6 +38,11 @@ namespace Models2.CsTests
             Assert.Equal("Bottom", update.MessagePosition);
             Assert.Equal("Numeric", update.ChartLabelType);
             Assert.Equal(12, update.TemplateId);
+
+            TemplateSettingGetViewModel read = converter.ConvertPollModelsTemplateSettings(local);
+            Assert.Equal("Please Vote Now", read.MessageText);
+            Assert.True(read.KeepAlive);
+            Assert.Equal(3, read.KeepAliveTimeoutDays);
         }
     }
 }
