@@ -91,10 +91,9 @@ namespace rf21x_api_csharp
                 rf21x_api_Base choiceBase = new rf21x_api_Base();
                 if (this.StartMode == Enums.StartMode.StartAfresh)
                 {
-                    // Records QT_Number as the quiz type even when QT_Single is sent below, so a
-                    // later resume replays QT_Number with the stored 9 or Options value rather
-                    // than the start that was sent.
-                    rf21x_api_Base.quizType = Enums.RF21xQuizType.QT_Number;
+                    // Records the quiz type and parameters that are sent below, so a later resume
+                    // replays the same start.
+                    rf21x_api_Base.quizType = this.OptionalN == 1 ? Enums.RF21xQuizType.QT_Single : Enums.RF21xQuizType.QT_Number;
                     rf21x_api_Base.questionType = Enums.QuestionType.Choices;
 
                     // A fresh copy holds the settings, so later changes to this instance do not
@@ -113,7 +112,7 @@ namespace rf21x_api_csharp
                         numberTmp = this.Options;
                     }
 
-                    rf21x_api_Base.lastQuizParam1 = numberTmp;
+                    rf21x_api_Base.lastQuizParam1 = this.OptionalN == 1 ? numberTmp : 0;
                     rf21x_api_Base.lastQuizParam2 = 0;
 
                     rf21x_api_Base.startMode = this.StartMode;
@@ -134,11 +133,10 @@ namespace rf21x_api_csharp
                     if (rf21x_api_Base.quizType == Enums.RF21xQuizType.QT_Unknow || rf21x_api_Base.questionType == Enums.QuestionType.None)
                     {
                         // No stored quiz to resume: start afresh once, then restore the caller's
-                        // mode. The recursive call's result is discarded, so this path returns
-                        // false.
+                        // mode. The recursive call's result is returned.
                         Enums.StartMode tmp = this.StartMode;
                         this.StartMode = Enums.StartMode.StartAfresh;
-                        this.Start();
+                        result = this.Start();
                         this.StartMode = tmp;
                         rf21x_api_Base.startMode = this.StartMode;
                     }
