@@ -57,9 +57,9 @@ namespace rf21x_api_csharp
                 rf21x_api_Base gradeBase = new rf21x_api_Base();
                 if (this.StartMode == Enums.StartMode.StartAfresh)
                 {
-                    // Stored as QT_Number with params 0,0 while QT_Single with NumericalGrade is
-                    // what gets sent, so a resume replays QT_Number 0,0, not the grade scale.
-                    rf21x_api_Base.quizType = Enums.RF21xQuizType.QT_Number;
+                    // Stored as QT_Single with NumericalGrade, matching what gets sent, so a
+                    // resume replays the grade scale.
+                    rf21x_api_Base.quizType = Enums.RF21xQuizType.QT_Single;
                     rf21x_api_Base.questionType = Enums.QuestionType.Grade;
 
                     rf21x_api_Base.grade = new Grade();
@@ -69,7 +69,7 @@ namespace rf21x_api_csharp
                     rf21x_api_Base.grade.SecracyMode = this.SecracyMode;
                     rf21x_api_Base.grade.NumericalGrade = this.NumericalGrade;
 
-                    rf21x_api_Base.lastQuizParam1 = 0;
+                    rf21x_api_Base.lastQuizParam1 = this.NumericalGrade;
                     rf21x_api_Base.lastQuizParam2 = 0;
 
                     rf21x_api_Base.startMode = this.StartMode;
@@ -83,10 +83,10 @@ namespace rf21x_api_csharp
                     if (rf21x_api_Base.quizType == Enums.RF21xQuizType.QT_Unknow || rf21x_api_Base.questionType == Enums.QuestionType.None)
                     {
                         // With nothing stored, start afresh first and put the caller's mode back;
-                        // the result of the inner call is dropped, so false is returned.
+                        // the result of the inner call is returned.
                         Enums.StartMode tmp = this.StartMode;
                         this.StartMode = Enums.StartMode.StartAfresh;
-                        this.Start();
+                        result = this.Start();
                         this.StartMode = tmp;
                         rf21x_api_Base.startMode = this.StartMode;
                     }

@@ -1394,9 +1394,9 @@ namespace rf21x_api_csharp
                             case Enums.QuestionType.Grade:
                                 {
                                     // Grade answers are accepted only while the static quizType is
-                                    // QT_Number. Note that StartQuiz takes a string and does not
-                                    // set this field.
-                                    if (quizType != Enums.RF21xQuizType.QT_Number)
+                                    // QT_Single, as Grade.Start stores it. Note that StartQuiz takes a
+                                    // string and does not set this field.
+                                    if (quizType != Enums.RF21xQuizType.QT_Single)
                                     {
                                         break;
                                     }
