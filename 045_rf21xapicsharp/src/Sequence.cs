@@ -80,9 +80,9 @@ namespace rf21x_api_csharp
                 rf21x_api_Base sequenceBase = new rf21x_api_Base();
                 if (this.StartMode == Enums.StartMode.StartAfresh)
                 {
-                    // Stored as QT_Single but sent as QT_Number, so a resume replays QT_Single
-                    // with the same two parameters instead of the ordering quiz.
-                    rf21x_api_Base.quizType = Enums.RF21xQuizType.QT_Single;
+                    // Stored as QT_Number, as sent, so a resume replays the same quiz
+                    // with the same two parameters.
+                    rf21x_api_Base.quizType = Enums.RF21xQuizType.QT_Number;
                     rf21x_api_Base.questionType = Enums.QuestionType.Sequence;
 
                     rf21x_api_Base.sequence = new Sequence();
@@ -112,10 +112,10 @@ namespace rf21x_api_csharp
                     if (rf21x_api_Base.quizType == Enums.RF21xQuizType.QT_Unknow || rf21x_api_Base.questionType == Enums.QuestionType.None)
                     {
                         // Nothing stored: start afresh, restore the mode; the inner result is
-                        // ignored and false returned.
+                        // returned.
                         Enums.StartMode tmp = this.StartMode;
                         this.StartMode = Enums.StartMode.StartAfresh;
-                        this.Start();
+                        result = this.Start();
                         this.StartMode = tmp;
                         rf21x_api_Base.startMode = this.StartMode;
                     }
