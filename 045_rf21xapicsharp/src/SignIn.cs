@@ -56,10 +56,10 @@ namespace rf21x_api_csharp
                     if (rf21x_api_Base.quizType == Enums.RF21xQuizType.QT_Unknow || rf21x_api_Base.questionType == Enums.QuestionType.None)
                     {
                         // Nothing stored: start afresh, then put the mode back. The inner result
-                        // is ignored, so false comes back.
+                        // is returned.
                         Enums.StartMode tmp = this.StartMode;
                         this.StartMode = Enums.StartMode.StartAfresh;
-                        this.Start();
+                        result = this.Start();
                         this.StartMode = tmp;
                         rf21x_api_Base.startMode = this.StartMode;
                     }
