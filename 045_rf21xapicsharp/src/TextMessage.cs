@@ -54,10 +54,10 @@ namespace rf21x_api_csharp
                     if (rf21x_api_Base.quizType == Enums.RF21xQuizType.QT_Unknow || rf21x_api_Base.questionType == Enums.QuestionType.None)
                     {
                         // Nothing stored: start afresh and restore the mode. The inner result is
-                        // discarded, so false is returned.
+                        // returned.
                         Enums.StartMode tmp = this.StartMode;
                         this.StartMode = Enums.StartMode.StartAfresh;
-                        this.Start();
+                        result = this.Start();
                         this.StartMode = tmp;
                         rf21x_api_Base.startMode = this.StartMode;
                     }
