@@ -45,9 +45,10 @@ namespace rf21x_api_csharp
 
         /// <summary>
         /// This holds the last accepted answer from each keypad, so it can be raised again when
-        /// startMode is Resubmit. It is null until the first polling thread starts in another mode.
+        /// startMode is Resubmit. It starts empty and is replaced when a polling thread starts in another mode.
         /// </summary>
-        private static List<EnjoyMessageEventArgs> lstReSubmitMessages = null;
+        private static List<EnjoyMessageEventArgs> lstReSubmitMessages = new List<EnjoyMessageEventArgs>();
+        private static readonly object reSubmitLock = new object();
         public static Enums.StartMode startMode = Enums.StartMode.StartAfresh;
 
         // For Response Key Time Calculattion
@@ -145,15 +146,20 @@ namespace rf21x_api_csharp
         [STAThread]
         protected virtual void EnjoyConnectedEventListner(EnjoyEventArgs e)
         {
-            // This throws NullReferenceException when no handler is subscribed, unlike the key
-            // status event below.
-            EnjoyConnectedEvent.Invoke(this, e);
+            // Like the key status event below, nothing is raised when no handler is subscribed.
+            if (EnjoyConnectedEvent != null)
+            {
+                EnjoyConnectedEvent.Invoke(this, e);
+            }
         }
 
         [STAThread]
         protected virtual void EnjoyDisconnectedEventListener(EnjoyEventArgs e)
         {
-            EnjoyDisconnectEvent.Invoke(this, e);
+            if (EnjoyDisconnectEvent != null)
+            {
+                EnjoyDisconnectEvent.Invoke(this, e);
+            }
         }
 
         protected virtual void EnjoyKeyStatusEventLitner(EnjoyMessageEventArgs e)
@@ -185,14 +191,11 @@ namespace rf21x_api_csharp
                     query.WithinInterval = new TimeSpan(0, 0, 1);
                     query.Condition = @"TargetInstance ISA 'Win32_USBControllerdevice'";
 
-                    // The using block disposes the watcher as soon as it has started. The static
-                    // field still holds the disposed object, so later calls never create a new
-                    // watcher.
-                    using (removeUSBEventWatcher = new ManagementEventWatcher(scope, query))
-                    {
-                        removeUSBEventWatcher.EventArrived += new EventArrivedEventHandler(this.USBRemoved);
-                        removeUSBEventWatcher.Start();
-                    }
+                    // The watcher is kept in the static field and left running, so later calls
+                    // do not create a second watcher.
+                    removeUSBEventWatcher = new ManagementEventWatcher(scope, query);
+                    removeUSBEventWatcher.EventArrived += new EventArrivedEventHandler(this.USBRemoved);
+                    removeUSBEventWatcher.Start();
                 }
             }
             catch (Exception e)
@@ -222,11 +225,9 @@ namespace rf21x_api_csharp
                     query.WithinInterval = new TimeSpan(0, 0, 1);
                     query.Condition = @"TargetInstance ISA 'Win32_USBControllerdevice'";
 
-                    using (addUSBEventWatcher = new ManagementEventWatcher(scope, query))
-                    {
-                        addUSBEventWatcher.EventArrived += new EventArrivedEventHandler(this.USBAdded);
-                        addUSBEventWatcher.Start();
-                    }
+                    addUSBEventWatcher = new ManagementEventWatcher(scope, query);
+                    addUSBEventWatcher.EventArrived += new EventArrivedEventHandler(this.USBAdded);
+                    addUSBEventWatcher.Start();
                 }
 
             }
@@ -1051,6 +1052,7 @@ namespace rf21x_api_csharp
                         {
 
                             apiObj.rf21x_DestoryMessageBuffer(dHandler.message);
+                            dHandler.message = IntPtr.Zero;
 
                         }
                     }
@@ -1138,16 +1140,19 @@ namespace rf21x_api_csharp
                 // polling thread does this, so with several bases every stored answer is raised
                 // once per base. In any other mode the list is replaced with an empty one, which
                 // clears answers from the previous quiz.
-                if (startMode == Enums.StartMode.Resubmit)
+                lock (reSubmitLock)
                 {
-                    foreach (EnjoyMessageEventArgs msg in lstReSubmitMessages)
+                    if (startMode == Enums.StartMode.Resubmit)
                     {
-                        EnjoyKeyStatusEventLitner(msg);
+                        foreach (EnjoyMessageEventArgs msg in lstReSubmitMessages)
+                        {
+                            EnjoyKeyStatusEventLitner(msg);
+                        }
                     }
-                }
-                else
-                {
-                    lstReSubmitMessages = new List<EnjoyMessageEventArgs>();
+                    else
+                    {
+                        lstReSubmitMessages = new List<EnjoyMessageEventArgs>();
+                    }
                 }
                 #endregion
 
@@ -1270,54 +1275,165 @@ namespace rf21x_api_csharp
                     }
                     else
                     {
-                        switch (questionType)
+                        lock (reSubmitLock)
                         {
-                            case Enums.QuestionType.Choices:
-                                {
-                                    // Fewer choices are allowed
-                                    if (choices.LessEnabled == Enums.LessEnabled.Allowed)
+                            switch (questionType)
+                            {
+                                case Enums.QuestionType.Choices:
                                     {
-                                        // Length of message should not exceed Options
-                                        if (objEvMessage.Data.Length > choices.OptionalN)
+                                        // Fewer choices are allowed
+                                        if (choices.LessEnabled == Enums.LessEnabled.Allowed)
+                                        {
+                                            // Length of message should not exceed Options
+                                            if (objEvMessage.Data.Length > choices.OptionalN)
+                                            {
+                                                break;
+                                            }
+
+                                            int selectedChoice = -1;
+
+                                            // If TryParse fails it sets selectedChoice to 0, not -1,
+                                            // so the letter branch below only runs when the data
+                                            // parses as -1. A letter answer such as "B" reaches the
+                                            // digit checks as 0.
+                                            int.TryParse(objEvMessage.Data, out selectedChoice);
+                                            if (selectedChoice == -1)
+                                            {
+                                                // The letter is mapped to its position in the
+                                                // alphabet. For example, 'A' gives 1 and 'C' gives 3.
+                                                // Only the first character is used.
+                                                objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
+                                                selectedChoice = Convert.ToInt32(objEvMessage.Data);
+                                            }
+
+                                            // Every decimal digit must be no greater than Options and
+                                            // must not repeat. For example, with Options 4, 132 passes
+                                            // but 122 and 152 fail.
+                                            if (!CheckNumberDigitsWithNoRepeating(selectedChoice, choices.Options))
+                                            {
+                                                break;
+                                            }
+
+                                            if (!CheckNumberDigits(selectedChoice, choices.Options))
+                                            {
+                                                break;
+                                            }
+
+                                            // Modifications are allowed
+                                            if (choices.ModifyMode == Enums.ModifyMode.Modifiable)
+                                            {
+                                                // Only the latest answer is kept for each keypad, so a
+                                                // changed answer replaces the earlier one rather than
+                                                // adding to it.
+                                                lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                                lstReSubmitMessages.Add(objEvMessage);
+                                                EnjoyKeyStatusEventLitner(objEvMessage);
+                                                break;
+                                            }
+
+                                            // Modifications are not allowed
+                                            if (selectedDevice.isModified == true)
+                                            {
+                                                break;
+                                            }
+                                            else
+                                            {
+                                                selectedDevice.isModified = true;
+                                                lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                                lstReSubmitMessages.Add(objEvMessage);
+                                                EnjoyKeyStatusEventLitner(objEvMessage);
+                                            }
+                                        }
+                                        else
+                                        {
+                                            // Length of message and Options should be same
+                                            if (objEvMessage.Data.Length != choices.OptionalN)
+                                            {
+                                                break;
+                                            }
+
+                                            int selectedChoice = -1;
+
+                                            int.TryParse(objEvMessage.Data, out selectedChoice);
+                                            if (selectedChoice == -1)
+                                            {
+                                                objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
+                                                selectedChoice = Convert.ToInt32(objEvMessage.Data);
+                                            }
+
+                                            if (!CheckNumberDigitsWithNoRepeating(selectedChoice, choices.Options))
+                                            {
+                                                break;
+                                            }
+
+                                            if (!CheckNumberDigits(selectedChoice, choices.Options))
+                                            {
+                                                break;
+                                            }
+
+
+                                            // Modifications are allowed
+                                            if (choices.ModifyMode == Enums.ModifyMode.Modifiable)
+                                            {
+                                                lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                                lstReSubmitMessages.Add(objEvMessage);
+                                                EnjoyKeyStatusEventLitner(objEvMessage);
+                                                break;
+                                            }
+
+                                            // Modifications are not allowed
+                                            if (selectedDevice.isModified == true)
+                                            {
+                                                break;
+                                            }
+                                            else
+                                            {
+                                                selectedDevice.isModified = true;
+                                                lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                                lstReSubmitMessages.Add(objEvMessage);
+                                                EnjoyKeyStatusEventLitner(objEvMessage);
+                                            }
+                                        }
+
+                                        break;
+                                    }
+
+                                case Enums.QuestionType.Grade:
+                                    {
+                                        // Grade answers are accepted only while the static quizType is
+                                        // QT_Single, as Grade.Start stores it. Note that StartQuiz takes a
+                                        // string and does not set this field.
+                                        if (quizType != Enums.RF21xQuizType.QT_Single)
                                         {
                                             break;
                                         }
 
-                                        int selectedChoice = -1;
-
-                                        // If TryParse fails it sets selectedChoice to 0, not -1,
-                                        // so the letter branch below only runs when the data
-                                        // parses as -1. A letter answer such as "B" reaches the
-                                        // digit checks as 0.
-                                        int.TryParse(objEvMessage.Data, out selectedChoice);
-                                        if (selectedChoice == -1)
+                                        if (!IsNumeric(objEvMessage.Data, NumberStyles.Integer))
                                         {
-                                            // The letter is mapped to its position in the
-                                            // alphabet. For example, 'A' gives 1 and 'C' gives 3.
-                                            // Only the first character is used.
+                                            // A non-numeric answer becomes its alphabet position, so
+                                            // "A" becomes 1. Convert.ToInt32 below throws on any other
+                                            // non-numeric result; the catch logs it and drops the
+                                            // message.
                                             objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
-                                            selectedChoice = Convert.ToInt32(objEvMessage.Data);
                                         }
 
-                                        // Every decimal digit must be no greater than Options and
-                                        // must not repeat. For example, with Options 4, 132 passes
-                                        // but 122 and 152 fail.
-                                        if (!CheckNumberDigitsWithNoRepeating(selectedChoice, choices.Options))
+                                        int gradeValue = Convert.ToInt32(objEvMessage.Data);
+
+                                        // A key value of 0 counts as 10. For example, with
+                                        // NumericalGrade 10, sending "0" records a grade of 10.
+                                        if (gradeValue == 0)
                                         {
-                                            break;
+                                            gradeValue = 10;
                                         }
 
-                                        if (!CheckNumberDigits(selectedChoice, choices.Options))
+                                        if (gradeValue < 0 || gradeValue > grade.NumericalGrade)
                                         {
                                             break;
                                         }
 
                                         // Modifications are allowed
-                                        if (choices.ModifyMode == Enums.ModifyMode.Modifiable)
+                                        if (grade.ModifyMode == Enums.ModifyMode.Modifiable)
                                         {
-                                            // Only the latest answer is kept for each keypad, so a
-                                            // changed answer replaces the earlier one rather than
-                                            // adding to it.
                                             lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
                                             lstReSubmitMessages.Add(objEvMessage);
                                             EnjoyKeyStatusEventLitner(objEvMessage);
@@ -1336,37 +1452,19 @@ namespace rf21x_api_csharp
                                             lstReSubmitMessages.Add(objEvMessage);
                                             EnjoyKeyStatusEventLitner(objEvMessage);
                                         }
+
+                                        break;
                                     }
-                                    else
+
+                                case Enums.QuestionType.Sequence:
                                     {
-                                        // Length of message and Options should be same
-                                        if (objEvMessage.Data.Length != choices.OptionalN)
+                                        if (!isValidSequenceMessage(objEvMessage.Data))
                                         {
                                             break;
                                         }
-
-                                        int selectedChoice = -1;
-
-                                        int.TryParse(objEvMessage.Data, out selectedChoice);
-                                        if (selectedChoice == -1)
-                                        {
-                                            objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
-                                            selectedChoice = Convert.ToInt32(objEvMessage.Data);
-                                        }
-
-                                        if (!CheckNumberDigitsWithNoRepeating(selectedChoice, choices.Options))
-                                        {
-                                            break;
-                                        }
-
-                                        if (!CheckNumberDigits(selectedChoice, choices.Options))
-                                        {
-                                            break;
-                                        }
-
 
                                         // Modifications are allowed
-                                        if (choices.ModifyMode == Enums.ModifyMode.Modifiable)
+                                        if (sequence.ModifyMode == Enums.ModifyMode.Modifiable)
                                         {
                                             lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
                                             lstReSubmitMessages.Add(objEvMessage);
@@ -1386,244 +1484,154 @@ namespace rf21x_api_csharp
                                             lstReSubmitMessages.Add(objEvMessage);
                                             EnjoyKeyStatusEventLitner(objEvMessage);
                                         }
-                                    }
 
-                                    break;
-                                }
-
-                            case Enums.QuestionType.Grade:
-                                {
-                                    // Grade answers are accepted only while the static quizType is
-                                    // QT_Single, as Grade.Start stores it. Note that StartQuiz takes a
-                                    // string and does not set this field.
-                                    if (quizType != Enums.RF21xQuizType.QT_Single)
-                                    {
                                         break;
                                     }
 
-                                    if (!IsNumeric(objEvMessage.Data, NumberStyles.Integer))
+                                case Enums.QuestionType.Number:
                                     {
-                                        // A non-numeric answer becomes its alphabet position, so
-                                        // "A" becomes 1. Convert.ToInt32 below throws on any other
-                                        // non-numeric result; the catch logs it and drops the
-                                        // message.
-                                        objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
-                                    }
-
-                                    int gradeValue = Convert.ToInt32(objEvMessage.Data);
-
-                                    // A key value of 0 counts as 10. For example, with
-                                    // NumericalGrade 10, sending "0" records a grade of 10.
-                                    if (gradeValue == 0)
-                                    {
-                                        gradeValue = 10;
-                                    }
-
-                                    if (gradeValue < 0 || gradeValue > grade.NumericalGrade)
-                                    {
-                                        break;
-                                    }
-
-                                    // Modifications are allowed
-                                    if (grade.ModifyMode == Enums.ModifyMode.Modifiable)
-                                    {
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                        break;
-                                    }
-
-                                    // Modifications are not allowed
-                                    if (selectedDevice.isModified == true)
-                                    {
-                                        break;
-                                    }
-                                    else
-                                    {
-                                        selectedDevice.isModified = true;
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                    }
-
-                                    break;
-                                }
-
-                            case Enums.QuestionType.Sequence:
-                                {
-                                    if (!isValidSequenceMessage(objEvMessage.Data))
-                                    {
-                                        break;
-                                    }
-
-                                    // Modifications are allowed
-                                    if (sequence.ModifyMode == Enums.ModifyMode.Modifiable)
-                                    {
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                        break;
-                                    }
-
-                                    // Modifications are not allowed
-                                    if (selectedDevice.isModified == true)
-                                    {
-                                        break;
-                                    }
-                                    else
-                                    {
-                                        selectedDevice.isModified = true;
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                    }
-
-                                    break;
-                                }
-
-                            case Enums.QuestionType.Number:
-                                {
-                                    if (quizType != Enums.RF21xQuizType.QT_Number)
-                                    {
-                                        break;
-                                    }
-
-                                    if (!IsNumeric(objEvMessage.Data, NumberStyles.Integer))
-                                    {
-                                        objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
-                                    }
-
-                                    // Min and Max are both inclusive. Letters are first mapped as
-                                    // 'A' to 1.
-                                    if (Convert.ToInt32(objEvMessage.Data) < number.Min || Convert.ToInt32(objEvMessage.Data) > number.Max)
-                                    {
-                                        break;
-                                    }
-
-                                    // Modifications are allowed
-                                    if (number.ModifyMode == Enums.ModifyMode.Modifiable)
-                                    {
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                        break;
-                                    }
-
-                                    // Modifications are not allowed
-                                    if (selectedDevice.isModified == true)
-                                    {
-                                        break;
-                                    }
-                                    else
-                                    {
-                                        selectedDevice.isModified = true;
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                    }
-
-                                    break;
-                                }
-
-                            case Enums.QuestionType.RushAnswer:
-                                {
-                                    // Modifications are not allowed
-                                    if (selectedDevice.isModified == true)
-                                    {
-                                        break;
-                                    }
-                                    else
-                                    {
-                                        selectedDevice.isModified = true;
-                                        // Rush answers are stored as "A" whatever the key sent, so
-                                        // only the first one per base, and its KeypadId, matters.
-                                        objEvMessage.Data = "A";
-                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                        lstReSubmitMessages.Add(objEvMessage);
-                                        EnjoyKeyStatusEventLitner(objEvMessage);
-                                    }
-
-                                    break;
-                                }
-
-                            case Enums.QuestionType.SignIn:
-                                {
-                                    // Sign-in accepts only a single 'A' or 'a', which is recorded
-                                    // as "1". No modify check applies, so the same keypad may sign
-                                    // in again and replace its earlier entry.
-                                    if (objEvMessage.Data.Length == 1)
-                                    {
-                                        if (objEvMessage.Data.ToUpper() == "A")
+                                        if (quizType != Enums.RF21xQuizType.QT_Number)
                                         {
-                                            objEvMessage.Data = "1";
+                                            break;
+                                        }
+
+                                        if (!IsNumeric(objEvMessage.Data, NumberStyles.Integer))
+                                        {
+                                            objEvMessage.Data = (objEvMessage.Data[0] - 'A' + 1).ToString();
+                                        }
+
+                                        // Min and Max are both inclusive. Letters are first mapped as
+                                        // 'A' to 1.
+                                        if (Convert.ToInt32(objEvMessage.Data) < number.Min || Convert.ToInt32(objEvMessage.Data) > number.Max)
+                                        {
+                                            break;
+                                        }
+
+                                        // Modifications are allowed
+                                        if (number.ModifyMode == Enums.ModifyMode.Modifiable)
+                                        {
+                                            lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                            lstReSubmitMessages.Add(objEvMessage);
+                                            EnjoyKeyStatusEventLitner(objEvMessage);
+                                            break;
+                                        }
+
+                                        // Modifications are not allowed
+                                        if (selectedDevice.isModified == true)
+                                        {
+                                            break;
+                                        }
+                                        else
+                                        {
+                                            selectedDevice.isModified = true;
+                                            lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                            lstReSubmitMessages.Add(objEvMessage);
+                                            EnjoyKeyStatusEventLitner(objEvMessage);
+                                        }
+
+                                        break;
+                                    }
+
+                                case Enums.QuestionType.RushAnswer:
+                                    {
+                                        // Modifications are not allowed
+                                        if (selectedDevice.isModified == true)
+                                        {
+                                            break;
+                                        }
+                                        else
+                                        {
+                                            selectedDevice.isModified = true;
+                                            // Rush answers are stored as "A" whatever the key sent, so
+                                            // only the first one per base, and its KeypadId, matters.
+                                            objEvMessage.Data = "A";
+                                            lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                            lstReSubmitMessages.Add(objEvMessage);
+                                            EnjoyKeyStatusEventLitner(objEvMessage);
+                                        }
+
+                                        break;
+                                    }
+
+                                case Enums.QuestionType.SignIn:
+                                    {
+                                        // Sign-in accepts only a single 'A' or 'a', which is recorded
+                                        // as "1". No modify check applies, so the same keypad may sign
+                                        // in again and replace its earlier entry.
+                                        if (objEvMessage.Data.Length == 1)
+                                        {
+                                            if (objEvMessage.Data.ToUpper() == "A")
+                                            {
+                                                objEvMessage.Data = "1";
+                                            }
+                                            else
+                                            {
+                                                break;
+                                            }
                                         }
                                         else
                                         {
                                             break;
                                         }
-                                    }
-                                    else
-                                    {
-                                        break;
-                                    }
 
-                                    lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                    lstReSubmitMessages.Add(objEvMessage);
-                                    EnjoyKeyStatusEventLitner(objEvMessage);
-                                    break;
-                                }
-
-                            case Enums.QuestionType.TrueFalse:
-                                {
-                                    // Modifications are allowed
-                                    if (trueFalse.ModifyMode == Enums.ModifyMode.Modifiable)
-                                    {
                                         lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
                                         lstReSubmitMessages.Add(objEvMessage);
                                         EnjoyKeyStatusEventLitner(objEvMessage);
                                         break;
                                     }
 
-                                    // Modifications are not allowed
-                                    if (selectedDevice.isModified == true)
+                                case Enums.QuestionType.TrueFalse:
                                     {
+                                        // Modifications are allowed
+                                        if (trueFalse.ModifyMode == Enums.ModifyMode.Modifiable)
+                                        {
+                                            lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                            lstReSubmitMessages.Add(objEvMessage);
+                                            EnjoyKeyStatusEventLitner(objEvMessage);
+                                            break;
+                                        }
+
+                                        // Modifications are not allowed
+                                        if (selectedDevice.isModified == true)
+                                        {
+                                            break;
+                                        }
+                                        else
+                                        {
+                                            selectedDevice.isModified = true;
+                                            lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                            lstReSubmitMessages.Add(objEvMessage);
+                                            EnjoyKeyStatusEventLitner(objEvMessage);
+                                        }
+
                                         break;
                                     }
-                                    else
+
+                                case Enums.QuestionType.Message:
                                     {
-                                        selectedDevice.isModified = true;
+                                        // Text messages are accepted as they arrive, with only empty
+                                        // or null data rejected.
+                                        if (string.IsNullOrEmpty(objEvMessage.Data))
+                                        {
+                                            break;
+                                        }
+
                                         lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
                                         lstReSubmitMessages.Add(objEvMessage);
                                         EnjoyKeyStatusEventLitner(objEvMessage);
-                                    }
-
-                                    break;
-                                }
-
-                            case Enums.QuestionType.Message:
-                                {
-                                    // Text messages are accepted as they arrive, with only empty
-                                    // or null data rejected.
-                                    if (string.IsNullOrEmpty(objEvMessage.Data))
-                                    {
                                         break;
                                     }
 
-                                    lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                    lstReSubmitMessages.Add(objEvMessage);
-                                    EnjoyKeyStatusEventLitner(objEvMessage);
-                                    break;
-                                }
-
-                            // Question types with no rules of their own, including None, forward
-                            // every message.
-                            default:
-                                {
-                                    lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
-                                    lstReSubmitMessages.Add(objEvMessage);
-                                    EnjoyKeyStatusEventLitner(objEvMessage);
-                                    break;
-                                }
+                                // Question types with no rules of their own, including None, forward
+                                // every message.
+                                default:
+                                    {
+                                        lstReSubmitMessages.RemoveAll(x => x.KeypadId == objEvMessage.KeypadId);
+                                        lstReSubmitMessages.Add(objEvMessage);
+                                        EnjoyKeyStatusEventLitner(objEvMessage);
+                                        break;
+                                    }
+                            }
                         }
                     }
                 }
