@@ -54,9 +54,10 @@ namespace WPFControls
 
         private void KeypadGrid_Load(object sender, RoutedEventArgs e)
         {
-            // Loaded can fire more than once, and each time it rebuilds the grid and resets
-            // statuses.
-            UpdateGrid(RowCount, ColumnCount);
+            // Loaded can fire more than once, so the grid is only built when its size does not
+            // match, which keeps statuses already set.
+            if (KeypadIdList.Count != RowCount * ColumnCount)
+                UpdateGrid(RowCount, ColumnCount);
         }
 
         public void UpdateGrid(int rows, int cols)
