@@ -442,11 +442,23 @@ namespace TorteNix
         }
 
         /// <summary>
-        /// Only suppresses finalization. Sinks stay advised until their handlers are removed, and
-        /// removing the last one is what releases the connection point.
+        /// Unadvises every remaining sink, releases the connection point and suppresses finalization.
         /// </summary>
         public void Dispose()
         {
+            lock (this)
+            {
+                if (m_ConnectionPoint != null)
+                {
+                    foreach (IKeypadManageEvents_SinkHelper tmp_sinkHelper in m_aEventSinkHelpers)
+                    {
+                        m_ConnectionPoint.Unadvise(tmp_sinkHelper.m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
             GC.SuppressFinalize(this);
         }
     }
