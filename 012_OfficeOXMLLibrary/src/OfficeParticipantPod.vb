@@ -68,7 +68,7 @@ Public Class OfficeParticipantPod : Implements INotifyPropertyChanged 'implement
             Dim ExcelWorkbookPart As WorkbookPart = SpreadSheetDoc.WorkbookPart
 
             ' Find the desired sheet and connect it to A worksheet part
-            Dim SheetToImport As DocumentFormat.OpenXml.Spreadsheet.Sheet = (From s In ExcelWorkbookPart.Workbook.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Sheet)() Where CType(s, DocumentFormat.OpenXml.Spreadsheet.Sheet).Name = WorkSheetName).FirstOrDefault
+            Dim SheetToImport As DocumentFormat.OpenXml.Spreadsheet.Sheet = (From s In ExcelWorkbookPart.Workbook.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Sheet)() Where s.Name = WorkSheetName).FirstOrDefault
             ' Takes the first sheet whose name equals WorkSheetName. With no match it throws
             ' before anything is read.
             If SheetToImport Is Nothing Then Throw New ArgumentException("WorkSheetName")

@@ -41,7 +41,7 @@ Public Class PowerPointHelper
     ''' </summary>
     Public Function GetSectionsInfoFromPowerPointFile(ByVal TargetPresentationDocument As PresentationDocument) As BindingList(Of SectionInfo)
 
-        Dim ZeroIndexedSlides As Integer
+        Dim SectionOrdinal As Integer
 
         Dim SourceSectionInfoList As BindingList(Of SectionInfo) = New BindingList(Of SectionInfo)
 
@@ -66,8 +66,8 @@ Public Class PowerPointHelper
 
                                 ' Numbering runs across every extension and section list and is
                                 ' never reset, so the first section gets 1, the next 2, and so on.
-                                ZeroIndexedSlides += 1
-                                SectionInfo.Ordinal = ZeroIndexedSlides
+                                SectionOrdinal += 1
+                                SectionInfo.Ordinal = SectionOrdinal
                                 ' The section holds the slide id list element from the opened
                                 ' document.
                                 SectionInfo.SectionSlideIDList = CurrentSection.SectionSlideIdList
@@ -75,9 +75,9 @@ Public Class PowerPointHelper
                                 If True Then
                                     Dim SlidePart As SlidePart
                                     Dim SlideInfo As SlideInfo
-                                    Dim ZeroIndexedSlides2 As Integer
+                                    Dim SlideOrdinal As Integer
                                     ' Slide numbering restarts at 1 for every section.
-                                    ZeroIndexedSlides2 = 0
+                                    SlideOrdinal = 0
                                     For Each CurrentSectionSlideIDListEntry As OpenXmlElement In CurrentSection.SectionSlideIDList
                                         ' Every child of the section's slide list must be a
                                         ' SectionSlideIdListEntry, because any other element type
@@ -89,8 +89,8 @@ Public Class PowerPointHelper
                                         If IsNothing(SlidePart) = False Then
                                             SlideInfo = New SlideInfo
                                             SlideInfo.Descriptor = Me.GetSlideTitle(SlidePart)
-                                            ZeroIndexedSlides2 += 1
-                                            SlideInfo.Ordinal = ZeroIndexedSlides2
+                                            SlideOrdinal += 1
+                                            SlideInfo.Ordinal = SlideOrdinal
                                             SlideInfo.SlidePart = SlidePart
                                             SectionInfo.SlidesInfo.Add(SlideInfo)
                                         End If
@@ -160,7 +160,7 @@ Public Class PowerPointHelper
     ''' </summary>
     Public Function GetSlidesInfoFromPowerPointFile(ByVal TargetPresentationDocument As PresentationDocument) As BindingList(Of SectionInfo)
 
-        Dim ZeroIndexedSlides As Integer
+        Dim SlideOrdinal As Integer
 
         Dim SourceSectionInfoList As BindingList(Of SectionInfo) = New BindingList(Of SectionInfo)
 
@@ -180,14 +180,14 @@ Public Class PowerPointHelper
                     Dim SectionInfo As SectionInfo
                     SectionInfo = New SectionInfo
                     SectionInfo.Name = "(no sections)"
-                    ZeroIndexedSlides = 0
+                    SlideOrdinal = 0
                     For Each SlideId As pres.SlideId In CurrentPresentation.SlideIdList.Elements(Of pres.SlideId)()
                         Dim SPart As SlidePart = TryCast(CurrentPresentationPart.GetPartById(SlideId.RelationshipId), SlidePart)
                         SlideInfo = New SlideInfo
                         SlideInfo.Descriptor = Me.GetSlideTitle(SPart)
                         ' Ordinals are 1-based positions in the slide list.
-                        ZeroIndexedSlides += 1
-                        SlideInfo.Ordinal = ZeroIndexedSlides
+                        SlideOrdinal += 1
+                        SlideInfo.Ordinal = SlideOrdinal
                         SectionInfo.SlidesInfo.Add(SlideInfo)
                     Next
                     SourceSectionInfoList.Add(SectionInfo)

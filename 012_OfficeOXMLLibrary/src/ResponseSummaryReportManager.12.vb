@@ -98,8 +98,7 @@ Partial Public Class ResponseSummaryReportManager
                     sCaptionText = "Polling Slide " & ResponseSummary.QuestionOrdinal & ": "
                 End If
 
-                Dim responseSummaryTitlePara As Paragraph = ResponseSummaryTitleParagraph(sCaptionText)
-                MainDocumentPartBody.Append(responseSummaryTitlePara)
+                MainDocumentPartBody.Append(ResponseSummaryTitleParagraph(sCaptionText))
 
                 ' Add question Text paragraph
                 Dim questionTextPara As Paragraph
@@ -114,8 +113,7 @@ Partial Public Class ResponseSummaryReportManager
                 MainDocumentPartBody.Append(questionTextPara)
 
                 ' Add image and chart paragraph for question
-                Dim questionImagePara As Paragraph = ResponseSummaryImageAndChartParagraph(imagePartRelationShipID, charRelationshipID, ResponseSummary)
-                MainDocumentPartBody.Append(questionImagePara)
+                MainDocumentPartBody.Append(ResponseSummaryImageAndChartParagraph(imagePartRelationShipID, charRelationshipID, ResponseSummary))
 
                 ' This runs after the embedded workbook part has been generated and the chart
                 ' paragraph appended, so the workbook already exists when its data is updated.
@@ -128,8 +126,7 @@ Partial Public Class ResponseSummaryReportManager
                 MainDocumentPartBody.Append(New Paragraph())
 
                 ' Add RSBA table
-                Dim responseSummaryByAnswerTable As Table = CreateResponseSummaryByAnswerTable(ResponseSummary, ShowRating)
-                MainDocumentPartBody.Append(responseSummaryByAnswerTable)
+                MainDocumentPartBody.Append(CreateResponseSummaryByAnswerTable(ResponseSummary, ShowRating))
 
                 ' Add paragraph spacing before SSBT table
                 MainDocumentPartBody.Append(New Paragraph())
@@ -141,8 +138,7 @@ Partial Public Class ResponseSummaryReportManager
                 ' question without team scores therefore still ends with two empty paragraphs.
                 If ResponseSummary.TeamScoreSummaries.Count > 0 Then
                     ' Add SSBT table
-                    Dim scoreSummaryByTeamTable As Table = CreateScoreSummaryByTeamTable(ResponseSummary)
-                    MainDocumentPartBody.Append(scoreSummaryByTeamTable)
+                    MainDocumentPartBody.Append(CreateScoreSummaryByTeamTable(ResponseSummary))
                 End If
 
                 ' Add a pagebreak if not last question
@@ -177,14 +173,12 @@ Partial Public Class ResponseSummaryReportManager
             GenerateFooterPartContent(mainDocumentPartFooter)
 
             ' This paragraph goes in before the section properties, which must stay last.
-            Dim headerFooterParagraphX = HeaderFooterParagraph()
-            MainDocumentPartBody.Append(headerFooterParagraphX)
+            MainDocumentPartBody.Append(HeaderFooterParagraph())
             ' Section properties must be the last child of the body. That is why they are
             ' appended after all questions, text messages and the header/footer paragraph. The
             ' header and footer IDs passed here must be the ones their parts were added under
             ' just above.
-            Dim sectionProperties = DocumentSectionProperties(mainDocumentPartHeaderRelationshipID, mainDocumentPartFooterRelationshipID)
-            MainDocumentPartBody.Append(sectionProperties)
+            MainDocumentPartBody.Append(DocumentSectionProperties(mainDocumentPartHeaderRelationshipID, mainDocumentPartFooterRelationshipID))
 
             ' Add miscellaneous parts to mainDocumentPart
             Dim footnotesPartRelationshipID As String = NextAvailableMainDocumentPartRelationshipID()

@@ -30,9 +30,7 @@ Partial Public Class ResponseSummaryReportManager
     ''' </summary>
     Private Function GetBinaryDataStream(ByVal base64String As String) As Stream
 
-        Dim tempStream As Stream = New MemoryStream(Convert.FromBase64String(base64String))
-
-        Return tempStream
+        Return New MemoryStream(Convert.FromBase64String(base64String))
 
     End Function
 
@@ -177,7 +175,7 @@ Partial Public Class ResponseSummaryReportManager
     ''' </summary>
     Private Function CreateResponseSummaryByAnswerTable(ByVal TargetQuestionResposneSummary As QuestionResponseSummary, ByVal IncludeRating As Boolean) As Wordprocessing.Table
 
-        Dim ColumnWidthCounter As Boolean
+        Dim RowIsShaded As Boolean
         Dim TargetAnswerResponseSummary As AnswerResponseSummary
 
         Dim TargetTable As New Wordprocessing.Table
@@ -197,7 +195,7 @@ Partial Public Class ResponseSummaryReportManager
             Dim jc As New TableJustification() With {
                 .Val = TableRowAlignmentValues.Center
             }
-            ColumnWidthCounter = False
+            RowIsShaded = False
             Dim tblBorders As New TableBorders()
             Dim tblBorderTop1 As New Wordprocessing.TopBorder() With {
                 .Val = BorderValues.None,
@@ -290,10 +288,10 @@ Partial Public Class ResponseSummaryReportManager
 
                 ' Toggles once per body row and is passed as IsShaded, so the first body row is
                 ' shaded and later rows alternate.
-                If ColumnWidthCounter Then
-                    ColumnWidthCounter = False
+                If RowIsShaded Then
+                    RowIsShaded = False
                 Else
-                    ColumnWidthCounter = True
+                    RowIsShaded = True
                 End If
 
                 Dim AnswerResponsePercent As String = String.Empty
@@ -322,7 +320,7 @@ Partial Public Class ResponseSummaryReportManager
                     RowType = AnswerResponseSummaryRowTypeEnumeration.BodyHighlighted
                 End If
 
-                TargetTable.Append(CreateAnswerResponseSummaryRow(RowType, TargetAnswerResponseSummary.AnswerLabel, CStr(TargetAnswerResponseSummary.ResponseCount), AnswerResponsePercent, AnswerText, False, ColumnWidthCounter))
+                TargetTable.Append(CreateAnswerResponseSummaryRow(RowType, TargetAnswerResponseSummary.AnswerLabel, CStr(TargetAnswerResponseSummary.ResponseCount), AnswerResponsePercent, AnswerText, False, RowIsShaded))
 
             Next
 

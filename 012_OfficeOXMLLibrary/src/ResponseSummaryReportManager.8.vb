@@ -39,7 +39,7 @@ Partial Public Class ResponseSummaryReportManager : Implements INotifyPropertyCh
 
 
             'Create table borders
-            Dim ShadingColor As Boolean = False
+            Dim RowIsShaded As Boolean = False
             ' Every border is set to None, and these table borders take precedence over the
             ' borders of the TableGrid style, so no lines are drawn.
             Dim TargetTableBorders As DocumentFormat.OpenXml.Wordprocessing.TableBorders = New DocumentFormat.OpenXml.Wordprocessing.TableBorders
@@ -129,14 +129,14 @@ Partial Public Class ResponseSummaryReportManager : Implements INotifyPropertyCh
             For Each TargetTeamScoreSummary As TeamScoreSummary In TargetQuestionResposneSummary.TeamScoreSummaries
                 ' The flag flips before each row is added, so the first team row is shaded, the
                 ' second is not, and so on.
-                If ShadingColor = True Then
-                    ShadingColor = False
+                If RowIsShaded = True Then
+                    RowIsShaded = False
                 Else
-                    ShadingColor = True
+                    RowIsShaded = True
                 End If
                 ' Body rows are never bold. The ordinal is converted to text, and the scores are
                 ' passed as the display strings already held by the summary.
-                TargetScoreSummaryByTeamTable.Append(CreateTeamScoreSummaryRow(TeamScoreSummaryRowTypeEnumeration.BodyNormal, CStr(TargetTeamScoreSummary.TeamOrdinal), TargetTeamScoreSummary.TeamSlideScoreToDisplay, TargetTeamScoreSummary.TeamTotalScoreToDisplay, TargetTeamScoreSummary.TeamName, False, ShadingColor))
+                TargetScoreSummaryByTeamTable.Append(CreateTeamScoreSummaryRow(TeamScoreSummaryRowTypeEnumeration.BodyNormal, CStr(TargetTeamScoreSummary.TeamOrdinal), TargetTeamScoreSummary.TeamSlideScoreToDisplay, TargetTeamScoreSummary.TeamTotalScoreToDisplay, TargetTeamScoreSummary.TeamName, False, RowIsShaded))
             Next
 
             'Add footer row to table
