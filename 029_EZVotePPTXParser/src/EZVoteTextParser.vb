@@ -493,8 +493,8 @@ Friend Class EZVoteTextParser
             If Not (contentString Is Nothing) AndAlso contentString.Length > 6 AndAlso contentString.Substring(0, 6).Contains("<?xml") Then
 
                 oXMLDoc.InnerXml = contentString
-                Dim xmlRenponceNodes As XmlNodeList = oXMLDoc.SelectNodes("/Settings")
-                For Each xmlNode As XmlNode In xmlRenponceNodes
+                Dim xmlSettingsNodes As XmlNodeList = oXMLDoc.SelectNodes("/Settings")
+                For Each xmlNode As XmlNode In xmlSettingsNodes
                     ' Each child element of Settings becomes one setting named after the
                     ' element. Only chartType values go through MapGraphTypeText.
                     For Each objxmlNode As XmlNode In xmlNode.ChildNodes
@@ -524,8 +524,8 @@ Friend Class EZVoteTextParser
             If Not (contentString Is Nothing) AndAlso contentString.Length > 6 AndAlso contentString.Substring(0, 6).Contains("<?xml") Then
 
                 oXMLDoc.InnerXml = contentString
-                Dim xmlRenponceNodes As XmlNodeList = oXMLDoc.SelectNodes("/Settings")
-                For Each xmlNode As XmlNode In xmlRenponceNodes
+                Dim xmlSettingsNodes As XmlNodeList = oXMLDoc.SelectNodes("/Settings")
+                For Each xmlNode As XmlNode In xmlSettingsNodes
                     ' Each child holds slide id, setting name and value as its first three
                     ' children, read by position; fewer than three throws.
                     For Each objxmlNode As XmlNode In xmlNode.ChildNodes
@@ -592,8 +592,8 @@ Friend Class EZVoteTextParser
                 Return
             End If
 
-            Dim xmlSlidesNodes As XmlNode = oXMLDoc.DocumentElement
-            For Each item As XmlNode In xmlSlidesNodes.ChildNodes
+            Dim xmlPropertiesNode As XmlNode = oXMLDoc.DocumentElement
+            For Each item As XmlNode In xmlPropertiesNode.ChildNodes
                 If item.Name.Equals("PresentationFormat", StringComparison.InvariantCultureIgnoreCase) Then
                     ' Only the first PresentationFormat child is used; slideSize stays
                     ' unchanged when there is none.
