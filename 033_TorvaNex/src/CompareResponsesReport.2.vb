@@ -92,22 +92,22 @@ Partial Public Class CompareResponsesReport
                     QuestionRespCount += 1
 
                     Dim strDeviser As String = String.Empty
-                    Dim strPath As String = String.Empty
-                    Dim XmlPath As String = String.Empty
+                    Dim strCurrentQuestionText As String = String.Empty
+                    Dim OrdinalPrefix As String = String.Empty
                     Dim objCurrQ As Question = GetQuestion(objQuestion.QuestionOrdinal)
                     Dim objReportCells As Range
 
                     ' Keeps only the text before the first ".". For example, ordinal 3.1 gives
                     ' "3.) ".
-                    XmlPath = objCurrQ.QuestionOrdinal.ToString.Split(".")(0) & ".) "
-                    strPath = objCurrQ.QuestionText
+                    OrdinalPrefix = objCurrQ.QuestionOrdinal.ToString.Split(".")(0) & ".) "
+                    strCurrentQuestionText = objCurrQ.QuestionText
 
 
                     objReportCells = ExcelSheet.Range("A" & intRow & ":" & "D" & intRow)
 
                     objReportCells.Merge()
                     objReportCells.Font.Bold = True
-                    objReportCells.Value = XmlPath & strPath    ' the index of 0 pick up the "1.)" part of the xml path.
+                    objReportCells.Value = OrdinalPrefix & strCurrentQuestionText    ' the index of 0 pick up the "1.)" part of the ordinal.
                     objReportCells.EntireColumn.AutoFit()
 
                     intRow += 1
@@ -231,7 +231,7 @@ Partial Public Class CompareResponsesReport
 
                         ' A 0/0 division gives NaN. If its formatted text reaches the cell as
                         ' "NaN%", it is shown as 0% instead.
-                        If ExcelSheet.Range("B" & intRow).Value.Equals("NaN%".ToString) Then
+                        If ExcelSheet.Range("B" & intRow).Value.Equals("NaN%") Then
                             ExcelSheet.Range("B" & intRow).Value = "0%"
                             ExcelSheet.Range("B" & intRow).EntireColumn.AutoFit()
                         End If

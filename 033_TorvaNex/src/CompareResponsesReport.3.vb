@@ -197,7 +197,7 @@ Partial Public Class CompareResponsesReport
                 excelSheet.Range("B" & rowIndexInteger).HorizontalAlignment = XlHAlign.xlHAlignRight
                 excelSheet.Range("B" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
                 ' 0/0 with no responses formats as "NaN%"; show 0% instead.
-                If excelSheet.Range("B" & rowIndexInteger).Value.Equals("NaN%".ToString) Then
+                If excelSheet.Range("B" & rowIndexInteger).Value.Equals("NaN%") Then
                     excelSheet.Range("B" & rowIndexInteger).Value = "0%"
                     excelSheet.Range("B" & rowIndexInteger).EntireColumn.AutoFit()
                 End If

@@ -265,8 +265,7 @@ Public Class CustomReport
     End Function
 
     Private Function GetResponsePerAnswer(quesOrdinal As Integer, ansOrdinal As Integer) As Integer
-        Dim result As Integer = CommonVariableDeclaration.lstResponseSlide.Where(Function(r) r.QuestionOrdinal = quesOrdinal AndAlso r.AnswerOrdinal = ansOrdinal).Sum(Function(s) s.FilterKeypadSerialNumber.Count)
-        Return result
+        Return CommonVariableDeclaration.lstResponseSlide.Where(Function(r) r.QuestionOrdinal = quesOrdinal AndAlso r.AnswerOrdinal = ansOrdinal).Sum(Function(s) s.FilterKeypadSerialNumber.Count)
     End Function
 
     Private Function GetWeightedResponsePerAnswer(quesOrdinal As Integer, ansOrdinal As Integer) As Decimal
@@ -345,7 +344,6 @@ Public Class CustomReport
     End Function
 
     Private Function GetAnswers(questionOrdinal As Integer) As List(Of Answer)
-        Dim result As List(Of Answer) = CommonVariableDeclaration.lstAnswers.Where(Function(x) x.QuestionOrdinal = CommonVariableDeclaration.lstQuestions.Select(Function(y) y.QuestionOrdinal).Min()).ToList()
-        Return result
+        Return CommonVariableDeclaration.lstAnswers.Where(Function(x) x.QuestionOrdinal = CommonVariableDeclaration.lstQuestions.Select(Function(y) y.QuestionOrdinal).Min()).ToList()
     End Function
 End Class

@@ -64,16 +64,16 @@ Public Class ExportManager
     End Sub
 
     Public Sub SetQuestion(QuestionOrdinal As Integer, QuestionText As String, Optional ByVal videoLengthInSeconds As UInt32 = 0, Optional ByVal isVotingTopic As Boolean = False, Optional ByVal isAnonymous As Boolean = False, Optional ByVal motion As String = "", Optional ByVal second As String = "", Optional ByVal notes As String = "", Optional ByVal result_status As String = "none", Optional ByVal Count3rdAnswerVote As Boolean = False) Implements IExportManager.SetQuestion
-        Dim _lstQuestion As New Question
-        _lstQuestion = lstQuestions.FirstOrDefault(Function(q) q.QuestionOrdinal = QuestionOrdinal)
+        Dim _Question As New Question
+        _Question = lstQuestions.FirstOrDefault(Function(q) q.QuestionOrdinal = QuestionOrdinal)
         ' For an existing ordinal only text, video length, voting topic and anonymity are updated.
         ' Motion, second, notes, result status and Count3rdAnswerVote keep the values from the
         ' first call.
-        If _lstQuestion IsNot Nothing Then
-            _lstQuestion.QuestionText = QuestionText
-            _lstQuestion.VideoLengthInSeconds = videoLengthInSeconds
-            _lstQuestion.IsVotingTopic = isVotingTopic
-            _lstQuestion.IsAnonymous = isAnonymous
+        If _Question IsNot Nothing Then
+            _Question.QuestionText = QuestionText
+            _Question.VideoLengthInSeconds = videoLengthInSeconds
+            _Question.IsVotingTopic = isVotingTopic
+            _Question.IsAnonymous = isAnonymous
         Else
             lstQuestions.Add(New Question With {.QuestionText = QuestionText,
                                                 .QuestionOrdinal = QuestionOrdinal,
@@ -95,11 +95,11 @@ Public Class ExportManager
         ' depend on it, in that order.
         If lstQuestions.Exists(Function(q) q.QuestionOrdinal = QuestionOrdinal) Then
 
-            Dim _lstAnswers As New Answer
-            _lstAnswers = lstAnswers.FirstOrDefault(Function(a) a.QuestionOrdinal = QuestionOrdinal And a.AnswerOrdinal = AnswerOrdinal)
+            Dim _Answer As New Answer
+            _Answer = lstAnswers.FirstOrDefault(Function(a) a.QuestionOrdinal = QuestionOrdinal And a.AnswerOrdinal = AnswerOrdinal)
 
-            If _lstAnswers IsNot Nothing Then
-                _lstAnswers.AnswerText = AnswerText
+            If _Answer IsNot Nothing Then
+                _Answer.AnswerText = AnswerText
             Else
                 lstAnswers.Add(New Answer With {.QuestionOrdinal = QuestionOrdinal, .AnswerOrdinal = AnswerOrdinal, .AnswerText = AnswerText})
             End If
@@ -348,9 +348,9 @@ Public Class ExportManager
                 _Descriptor.Values.Add(KeyVal)
             End If
         Else
-            Dim _lsitValue As New List(Of String)
-            _lsitValue.Add(KeyVal)
-            lstDiscriptor.Add(New Discriptor With {.Name = KeyName, .Values = _lsitValue})
+            Dim _ValueList As New List(Of String)
+            _ValueList.Add(KeyVal)
+            lstDiscriptor.Add(New Discriptor With {.Name = KeyName, .Values = _ValueList})
         End If
     End Sub
 

@@ -275,7 +275,7 @@ Public Class QuestionReport
     Private Function GetTotalForResultCalculation(votingRule As VotingRule, topicResult As List(Of Decimal)) As Decimal
         Dim ignoreNonVoters As Boolean = If(Not votingRule Is Nothing, votingRule.IgnoreNonVoters, False)
         If ignoreNonVoters Then
-            Return CType(topicResult.Sum(), Decimal)
+            Return topicResult.Sum()
         Else
             Return lstParticipant.Count
         End If
