@@ -224,7 +224,7 @@ Partial Public Class AppScreen
 
         If _ParticipantGridSortTimer Is Nothing Then
             _ParticipantGridSortTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _ParticipantGridSortTimer.Interval = TimeSpan.FromMilliseconds(500)
+            _ParticipantGridSortTimer.Interval = TimeSpan.FromMilliseconds(ParticipantGridSortDebounceMs)
             AddHandler _ParticipantGridSortTimer.Tick,
                        AddressOf ParticipantGridSortTimer_Tick
         End If

@@ -123,10 +123,10 @@ Partial Public Class AppScreen
             ' Status, and Winner is taken from WinText in both branches.
             If question.VotingGridType = VotingGridTypeEnum.AnswersGrid Then
                 If ElectionAppUserControl.IsPollPassed Then
-                    question.Winner = CStr(ElectionAppUserControl.WinText)
+                    question.Winner = ElectionAppUserControl.WinText
                     question.Status = VotingStatus.Passed
                 Else
-                    question.Winner = CStr(ElectionAppUserControl.WinText)
+                    question.Winner = ElectionAppUserControl.WinText
                     question.Status = VotingStatus.Failed
                 End If
             End If

@@ -579,7 +579,7 @@ Partial Public Class MainWindow
                     ' Unlike ResultsByQuestion, this always reads polling question responses,
                     ' whatever the slide type.
                     MyResponses = MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, TargetPollingSession.SessionKey,
-                                                                                   CInt(MyPoll.PollOrdinal), Slide.ResponseCollectionTypeEnumeration.PollingQuestionResponses, Nothing)
+                                                                                   MyPoll.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.PollingQuestionResponses, Nothing)
 
                     For Each MyResponse As Response In MyResponses
                         If MyResponse.SelectedAnswerOrdinal <= AnswerCount Then

@@ -174,7 +174,7 @@ Partial Public Class AppScreen
                                     ' stamped at time zero is neither saved nor shown on the
                                     ' timeline.
                                     _OfflineKeypadResponseManager.SaveResponseToLocalDatastore(pollResponse, _ActivePollingSession.SessionKey, GetActiveSlidePollOrdinal())
-                                    _Loger.LogInformation("responseReceived", "keypadSN: " & CType(pollResponse.ParticipantKey, String) & " answer: " & pollResponse.SelectedAnswerOrdinal & " tick: " & CType(pollResponse.VideoTime, String))
+                                    _Loger.LogInformation("responseReceived", "keypadSN: " & pollResponse.ParticipantKey & " answer: " & pollResponse.SelectedAnswerOrdinal & " tick: " & CType(pollResponse.VideoTime, String))
 
                                     ' update from hardware radio response to the slideactivitytimeline
                                     UpdateTimelineOverlayWithResponse(pollResponse)

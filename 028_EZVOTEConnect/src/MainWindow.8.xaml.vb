@@ -29,12 +29,12 @@ Partial Public Class AppScreen
                     ' The session is deactivated only when discarding returns False. The key
                     ' that deactivation returns is recorded once, and blank keys are skipped.
                     If Not _MyLocalPollService.DiscardEmptySessionData(MyLocalCredential, _ActivePollingSession.SessionKey) Then
-                        Dim discardSever = _MyLocalPollService.DeactivatePollingSession(MyLocalCredential, _ActivePollingSession.SessionKey)
-                        If Not String.IsNullOrWhiteSpace(discardSever) Then
+                        Dim deactivatedSessionKey = _MyLocalPollService.DeactivatePollingSession(MyLocalCredential, _ActivePollingSession.SessionKey)
+                        If Not String.IsNullOrWhiteSpace(deactivatedSessionKey) Then
                             ' Duplicate keys would repeat the sibling entries and the
                             ' participant saves below.
-                            If Not _LstPolledSessionsKey.Exists(Function(s) s = discardSever) Then
-                                _LstPolledSessionsKey.Add(discardSever)
+                            If Not _LstPolledSessionsKey.Exists(Function(s) s = deactivatedSessionKey) Then
+                                _LstPolledSessionsKey.Add(deactivatedSessionKey)
                             End If
                         End If
                     End If

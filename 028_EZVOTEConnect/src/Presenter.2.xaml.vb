@@ -51,7 +51,7 @@ Partial Public Class AppScreen
     Private _SlideDeckSource_ImportPptxFullPathName As String
     Private _SlideDeckSource_TemplateSessionKey As String
 
-    Private _OffflinePollingTimerIntervalInSeconds As Double
+    Private _OfflinePollingTimerIntervalInSeconds As Double
     Private _StartupParameters As String
     Private _PlaylistUnsavedSessionFlag As Boolean
     ''' <summary>
@@ -509,7 +509,7 @@ Partial Public Class AppScreen
             ' CInt rounds half to even and drops the rest of the fraction: 2.5 gives a 2 s
             ' interval and 3.5 gives 4 s. The Interval setter throws on a negative value, which
             ' leaves the timer unstarted.
-            OfflinePollingTimer.Interval = New TimeSpan(0, 0, CInt(_OffflinePollingTimerIntervalInSeconds))
+            OfflinePollingTimer.Interval = New TimeSpan(0, 0, CInt(_OfflinePollingTimerIntervalInSeconds))
             OfflinePollingTimer.Start()
         Catch ex As Exception
             HandleException(ex, "InitializeOfflinePollingTimer")

@@ -445,7 +445,7 @@ Partial Public Class AppScreen
                 End If
 
                 Thread.Sleep(25)
-            Loop While perfTimer.ElapsedMilliseconds < 5000
+            Loop While perfTimer.ElapsedMilliseconds < PollingResponsesSaveFlushTimeoutMs
 
             ' Only a save still running counts as a timeout here.
             If Interlocked.CompareExchange(_PollingResponsesSaveInProgress, 0, 0) <> 0 Then

@@ -33,7 +33,7 @@ Partial Public Class AppScreen
                 Await Task.Delay(25)
                 ' The wait is capped at 5 seconds so a stalled upload cannot hold up the caller
                 ' indefinitely.
-                If sw.ElapsedMilliseconds >= 5000 Then
+                If sw.ElapsedMilliseconds >= ResponseQueueDrainTimeoutMs Then
                     Exit While
                 End If
             End While

@@ -223,7 +223,7 @@ Partial Public Class AppScreen
         Try
             ' For Ethernet bases the stored IP setting is a comma-separated list. For other
             ' base types there is no list and BaseIp ends up empty.
-            Dim listyoIpAddrrresses = If(CommonComponents.BaseTypeToDetect = HardwarePollingManager.HardwarePollingManager.BaseType.Ethernet, CommonComponents.MyLockboxManager.GetString(LockboxKey_SaveEthernetIp).Split(","c), Nothing)
+            Dim ethernetBaseIps = If(CommonComponents.BaseTypeToDetect = HardwarePollingManager.HardwarePollingManager.BaseType.Ethernet, CommonComponents.MyLockboxManager.GetString(LockboxKey_SaveEthernetIp).Split(","c), Nothing)
 
             ' The old row for this base id is replaced, so repeated config reports keep one
             ' row per base.
@@ -236,7 +236,7 @@ Partial Public Class AppScreen
             ' With two stored IPs, the third base gets "". A base that is reported again takes
             ' the index equal to the row count after its old row is removed. The keypad range
             ' reads like "1 - 100" for KeyIDMin 1 and KeyIDMax 100.
-            Dim baseDetails As BaseDetails = New BaseDetails With {.BaseId = BaseID, .Channel = BaseChannel, .KeypadRange = String.Format("{0} - {1}", KeyIDMin, KeyIDMax), .BaseIp = If(CommonComponents.BaseTypeToDetect = HardwarePollingManager.HardwarePollingManager.BaseType.Ethernet AndAlso listyoIpAddrrresses IsNot Nothing AndAlso MyElectionAppUserControl.BaseList.Count < listyoIpAddrrresses.Length, listyoIpAddrrresses(MyElectionAppUserControl.BaseList.Count), "")}
+            Dim baseDetails As BaseDetails = New BaseDetails With {.BaseId = BaseID, .Channel = BaseChannel, .KeypadRange = String.Format("{0} - {1}", KeyIDMin, KeyIDMax), .BaseIp = If(CommonComponents.BaseTypeToDetect = HardwarePollingManager.HardwarePollingManager.BaseType.Ethernet AndAlso ethernetBaseIps IsNot Nothing AndAlso MyElectionAppUserControl.BaseList.Count < ethernetBaseIps.Length, ethernetBaseIps(MyElectionAppUserControl.BaseList.Count), "")}
             MyElectionAppUserControl.BaseList.Add(baseDetails)
         Catch ex As Exception
             HandleException(ex, "OnMyVoteBaseConfigReceived()")

@@ -127,8 +127,7 @@ Partial Public Class AppScreen
             ' An empty list means the template now playing is the last one, because
             ' StartPollNextTemplate removes each id before starting it. An exception returns
             ' False, which ApplyEndOfSessionBl reads as more templates remaining.
-            Dim lastTemplate As Boolean = _LstTemplateIdsOfActivePlaylist.Count < 1
-            Return lastTemplate
+            Return _LstTemplateIdsOfActivePlaylist.Count < 1
         Catch ex As Exception
             HandleException(ex, System.Reflection.MethodBase.GetCurrentMethod().Name)
         End Try

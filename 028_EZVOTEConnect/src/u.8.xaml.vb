@@ -205,17 +205,13 @@ Partial Public Class AppScreen
 
     Function GetPolledQuestionsCount() As Integer
         Dim questions As List(Of ElectionQuestion) = _ElectionAppStateManager.GetQuestionList()
-        Dim polledQuestionCount As Integer
-        polledQuestionCount = questions.Where(Function(question) question.HasPolled).Count
-
-        Return polledQuestionCount
+        Return questions.Where(Function(question) question.HasPolled).Count
 
     End Function
 
     Function GetNonPolledQuestions() As List(Of ElectionQuestion)
         Dim questions As List(Of ElectionQuestion) = _ElectionAppStateManager.GetQuestionList()
-        Dim NonPolledQuestions As List(Of ElectionQuestion) = questions.Where(Function(question) question.HasPolled = False).ToList
-        Return NonPolledQuestions
+        Return questions.Where(Function(question) question.HasPolled = False).ToList
 
     End Function
 

@@ -39,7 +39,7 @@ Partial Public Class AppScreen
     Private Sub InitializeParticipantBatchTimer()
         If _ParticipantBatchTimer Is Nothing Then
             _ParticipantBatchTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _ParticipantBatchTimer.Interval = TimeSpan.FromMilliseconds(250)
+            _ParticipantBatchTimer.Interval = TimeSpan.FromMilliseconds(ParticipantBatchIntervalMs)
             AddHandler _ParticipantBatchTimer.Tick, AddressOf OnParticipantBatchTick
             _ParticipantBatchTimer.Start()
         End If
@@ -374,7 +374,7 @@ Partial Public Class AppScreen
             Dim participantOp As ParticipantBatchOp = Nothing
             ' At most 100 operations are applied per tick. Anything left waits for the next 250 ms
             ' tick or for another flush call.
-            For i As Integer = 0 To 99
+            For i As Integer = 0 To MaxParticipantOpsPerTick - 1
                 If _ParticipantOpQueue.TryDequeue(participantOp) Then
                     If participantOp.Type = "JOIN" Then
                         joinOps.Add(New ValueTuple(Of List(Of GetPLJoinSessionDataViewModel), Boolean, Boolean)(
@@ -480,7 +480,7 @@ Partial Public Class AppScreen
 
         If _TownVoteSettingsTransferTimer Is Nothing Then
             _TownVoteSettingsTransferTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _TownVoteSettingsTransferTimer.Interval = TimeSpan.FromMilliseconds(500)
+            _TownVoteSettingsTransferTimer.Interval = TimeSpan.FromMilliseconds(TownVoteSettingsTransferDebounceMs)
             AddHandler _TownVoteSettingsTransferTimer.Tick, AddressOf TownVoteSettingsTransferTimer_Tick
         End If
 
@@ -599,7 +599,7 @@ Partial Public Class AppScreen
 
             ' A batch takes at most 500 operations or 100 ms of dequeuing, whichever comes first.
             ' Processing time is measured separately.
-            While responseOpsBatch.Count < 500 AndAlso batchStopwatch.ElapsedMilliseconds < 100 AndAlso
+            While responseOpsBatch.Count < MaxResponseOpsPerBatch AndAlso batchStopwatch.ElapsedMilliseconds < ResponseBatchTimeBudgetMs AndAlso
                   _ResponseOpQueue.TryDequeue(responseOp)
                 responseOpsBatch.Add(responseOp)
             End While
