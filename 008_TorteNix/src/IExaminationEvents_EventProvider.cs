@@ -32,7 +32,7 @@ internal sealed partial class IExaminationEvents_EventProvider: IExaminationEven
         System.Guid tmp0;
         tmp0 = new System.Guid(new byte[]{(byte)95, (byte)155, (byte)135, (byte)227, (byte)129, (byte)69, (byte)106, (byte)65,  (byte)150, (byte)179, (byte)104, (byte)86, (byte)173, (byte)215, (byte)66, (byte)202});
         m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out pCP);
-        m_ConnectionPoint = (IConnectionPoint)pCP;
+        m_ConnectionPoint = pCP;
         m_aEventSinkHelpers = new ArrayList();
     }
 

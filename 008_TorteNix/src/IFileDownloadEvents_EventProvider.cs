@@ -24,7 +24,7 @@ namespace TorteNix {
             Guid tmp_guid = new Guid(new byte[] {
                 0x1, 0xf5, 0x6b, 0x2d, 0xe5, 0xd, 0x73, 0x41, 0xa5, 0x66, 0x1a, 0x57, 0x44, 0xf9, 0xe2, 0xa9});
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pConnectionPoint);
-            m_ConnectionPoint = (IConnectionPoint) pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
 

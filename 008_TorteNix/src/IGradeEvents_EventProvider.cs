@@ -27,7 +27,7 @@ internal sealed partial class IGradeEvents_EventProvider: IGradeEvents_Event, ID
         // If the source lacks this connection point the call throws, the add fails, and both
         // fields stay null.
         m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out pCP);
-        m_ConnectionPoint = (IConnectionPoint)pCP;
+        m_ConnectionPoint = pCP;
         m_aEventSinkHelpers = new ArrayList();
     }
 

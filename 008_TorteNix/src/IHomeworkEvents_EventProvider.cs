@@ -25,7 +25,7 @@ internal sealed partial class IHomeworkEvents_EventProvider: IHomeworkEvents_Eve
         System.Guid tmp0;
         tmp0 = new System.Guid(new byte[]{(byte)27, (byte)151, (byte)246, (byte)37, (byte)71, (byte)182, (byte)89, (byte)78,  (byte)167, (byte)42, (byte)236, (byte)178, (byte)109, (byte)220, (byte)216, (byte)46});
         m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out pCP);
-        m_ConnectionPoint = (IConnectionPoint)pCP;
+        m_ConnectionPoint = pCP;
         m_aEventSinkHelpers = new ArrayList();
     }
 

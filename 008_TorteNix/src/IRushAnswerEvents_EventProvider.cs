@@ -26,7 +26,7 @@ namespace TorteNix
             // must receive exactly this value.
             Guid iid = new Guid(new byte[] { 60, 100, 0x86, 0xe4, 6, 0xc7, 0xc7, 0x42, 0xa9, 0xd2, 0x23, 200, 0xc4, 0xb5, 0x6c, 0x16 });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iid, out connectionPoint);
-            this.m_ConnectionPoint = (IConnectionPoint) connectionPoint;
+            this.m_ConnectionPoint = connectionPoint;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 

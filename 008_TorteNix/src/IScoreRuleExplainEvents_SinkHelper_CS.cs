@@ -56,7 +56,7 @@ namespace TorteNix
 
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pCP);
 
-            m_ConnectionPoint = (IConnectionPoint)pCP;
+            m_ConnectionPoint = pCP;
 
             m_aEventSinkHelpers = new ArrayList();
             return;

@@ -27,7 +27,7 @@ internal sealed partial class ISequenceEvents_EventProvider: ISequenceEvents_Eve
         // Throws if the source has no such connection point, leaving both fields null so a later
         // add tries again.
         m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out pCP);
-        m_ConnectionPoint = (IConnectionPoint)pCP;
+        m_ConnectionPoint = pCP;
         m_aEventSinkHelpers = new ArrayList();
     }
 

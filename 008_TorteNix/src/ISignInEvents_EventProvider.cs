@@ -35,7 +35,7 @@ namespace TorteNix {
             Guid tmp_guid = new Guid(new byte[] {
                 0x22, 0x4d, 0xbc, 0x9c, 0x54, 0x50, 0x94, 0x43, 0x80, 0x6f, 0x6e, 0xce, 0x13, 0x3c, 0x9, 0xff});
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pConnectionPoint);
-            m_ConnectionPoint = (IConnectionPoint) pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
 

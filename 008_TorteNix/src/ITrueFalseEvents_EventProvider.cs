@@ -24,7 +24,7 @@ namespace TorteNix {
             Guid tmp_guid = new Guid(new byte[] {
                 0x9, 0x58, 0xe7, 0x55, 0x2e, 0xee, 0x3e, 0x44, 0xbc, 0x60, 0x77, 0x29, 0x99, 0xd6, 0x64, 0x9});
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp_guid, out pConnectionPoint);
-            m_ConnectionPoint = (IConnectionPoint) pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
 

@@ -30,7 +30,7 @@ namespace TorteNix
             // connection point throws here. m_ConnectionPoint then stays null and the next add
             // retries.
             m_ConnectionPointContainer.FindConnectionPoint(ref m_uuid, out pConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             // The list is created only once a connection point exists, so it is null exactly while
             // m_ConnectionPoint is null.
             m_aEventSinkHelpers = new ArrayList();
@@ -244,7 +244,7 @@ namespace TorteNix
             // which IChoicesEvents_SinkHelper implements.
             Guid m_uuid = new Guid(new byte[] { 0xf6, 0xfb, 0xa6, 0x85, 0xa9, 0xb7, 0x29, 0x47, 0x93, 0x70, 0x9b, 0x00, 0x76, 0xf1, 0xca, 0xe2 });
             m_ConnectionPointContainer.FindConnectionPoint(ref m_uuid, out pConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             // Both KeyStatus and KeyStatusSN sinks share this one list and connection point.
             m_aEventSinkHelpers = new ArrayList();
         }
@@ -449,7 +449,7 @@ namespace TorteNix
             // IDeskBrandEvents, which IDeskBrandEvents_SinkHelper implements.
             Guid m_uuid = new Guid(new byte[] { 0xa6, 0x79, 0x7f, 5, 0xfc, 0x9a, 0xf3, 66, 0x99, 0xcc, 0x35, 0xd2, 0xa2, 0x30, 14, 0x9b });
             m_ConnectionPointContainer.FindConnectionPoint(ref m_uuid, out pConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
         public void add_LampSwitchStatus(IDeskBrandEvents_LampSwitchStatusEventHandler newEvent)
@@ -729,7 +729,7 @@ namespace TorteNix
             // ISelfExerciseEvents, which ISelfExerciseEvents_SinkHelper implements.
             Guid m_uuid = new Guid(new byte[] { 0x54, 0xa3, 0x25, 0x51, 0xca, 0x48, 0x51, 0x49, 0x9c, 0xc0, 0x87, 0xe6, 0x34, 15, 0xd9, 0x9d });
             m_ConnectionPointContainer.FindConnectionPoint(ref m_uuid, out pConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
         public void add_DataDownload(ISelfExerciseEvents_DataDownloadEventHandler newEvent)
@@ -856,7 +856,7 @@ namespace TorteNix
             // which IMessageEvents_SinkHelper implements.
             Guid m_uuid = new Guid(new byte[] { 200, 0x6c, 0x17, 0xe1, 7, 0xfc, 0x9e, 0x40, 0x84, 0x16, 0x38, 0xf7, 0x16, 0x40, 8, 9 });
             m_ConnectionPointContainer.FindConnectionPoint(ref m_uuid, out pConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             m_aEventSinkHelpers = new ArrayList();
         }
         public void add_KeyStatus(IMessageEvents_KeyStatusEventHandler newEvent)

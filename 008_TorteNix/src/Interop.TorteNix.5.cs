@@ -101,7 +101,7 @@ namespace TorteNix {
             // A failing FindConnectionPoint surfaces as a COMException. In that case add fails
             // before any sink is created, and the finally block still releases the lock.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out tmp);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp));
+            this.m_ConnectionPoint = tmp;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
         
@@ -376,7 +376,7 @@ namespace TorteNix {
             // A missing connection point surfaces as a COMException, and add then fails without
             // creating a sink.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out tmp);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp));
+            this.m_ConnectionPoint = tmp;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
         
@@ -711,7 +711,7 @@ namespace TorteNix {
                         3});
             // A failure here surfaces as a COMException, so no sink is created.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp0, out tmp);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp));
+            this.m_ConnectionPoint = tmp;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
         

@@ -90,7 +90,7 @@ namespace TorteNix
 			// failing HRESULT from FindConnectionPoint as an exception. m_ConnectionPoint then
 			// stays null, so the next add retries Init.
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+			m_ConnectionPoint = pCP;
 			// The list and the connection point are set together here and cleared together in
 			// remove. So the list is non-null exactly while a connection point is held. Remove
 			// tests the list and add tests the connection point.
@@ -385,7 +385,7 @@ namespace TorteNix
 					  77, 134, 218, 233 }
 				);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+			m_ConnectionPoint = pCP;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -598,7 +598,7 @@ namespace TorteNix
 					  204, 146, 16, 146 }
 				);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+			m_ConnectionPoint = pCP;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -816,7 +816,7 @@ namespace TorteNix
 					  193, 35, 114, 112 }
 				);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+			m_ConnectionPoint = pCP;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 

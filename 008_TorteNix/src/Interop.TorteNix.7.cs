@@ -101,7 +101,7 @@ namespace TorteNix
 			IConnectionPoint tmpConnectionPoint = null;
 			Guid tmpIID = new Guid(0x0264C334u, 0xF3AD, 0x4C02, 0xB9, 9, 0x4A, 0x10, 0xE2, 0x76, 0x75, 15);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -384,7 +384,7 @@ namespace TorteNix
 			// Must equal the IID of the outgoing interface this provider sinks.
 			Guid tmpIID = new Guid(0x01E8A536u, 0xB162, 0x414F, 0xAE, 15, 0xDE, 0x1A, 130, 0x69, 0x24, 7);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -533,7 +533,7 @@ namespace TorteNix
 			// Must equal the IID of the outgoing interface this provider sinks.
 			Guid tmpIID = new Guid(0x7456D74Eu, 0xDD77, 0x4FAE, 170, 0xEF, 0x70, 0x5B, 0x6C, 0x71, 248, 248);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -632,7 +632,7 @@ namespace TorteNix
 			// Must equal the IID of the outgoing interface this provider sinks.
 			Guid tmpIID = new Guid(0xBDBEA09Fu, 0xAF5D, 0x4848, 0xBF, 0x42, 0xCB, 0xDA, 0x67, 0x34, 0xEF, 1);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -731,7 +731,7 @@ namespace TorteNix
 			// Must equal the IID of the outgoing interface this provider sinks.
 			Guid tmpIID = new Guid(0xB7F9D266u, 0xAC76, 0x4D47, 0xBC, 0xCB, 130, 0x49, 0x7F, 80, 0x9A, 0x9D);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -977,7 +977,7 @@ namespace TorteNix
 			// Must equal the IID of the outgoing interface this provider sinks.
 			Guid tmpIID = new Guid(0x58D2925Cu, 0x342F, 0x4BB7, 0xA8, 5, 0x24, 0xDA, 0x6A, 166, 0x8F, 0x91);
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpIID, out tmpConnectionPoint);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+			m_ConnectionPoint = tmpConnectionPoint;
 			m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 

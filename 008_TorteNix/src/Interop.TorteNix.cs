@@ -72,7 +72,7 @@ namespace TorteNix {
               67,
               223});
       m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-      m_ConnectionPoint = ((IConnectionPoint)(tmp));
+      m_ConnectionPoint = tmp;
       m_aEventSinkHelpers = new System.Collections.ArrayList();
     }
     
@@ -233,7 +233,7 @@ namespace TorteNix {
               127,
               160});
       m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-      m_ConnectionPoint = ((IConnectionPoint)(tmp));
+      m_ConnectionPoint = tmp;
       m_aEventSinkHelpers = new System.Collections.ArrayList();
     }
     
@@ -428,7 +428,7 @@ namespace TorteNix {
               63,
               255});
       m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-      m_ConnectionPoint = ((IConnectionPoint)(tmp));
+      m_ConnectionPoint = tmp;
       m_aEventSinkHelpers = new System.Collections.ArrayList();
     }
     
@@ -582,7 +582,7 @@ namespace TorteNix {
               0,
               17});
       m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-      m_ConnectionPoint = ((IConnectionPoint)(tmp));
+      m_ConnectionPoint = tmp;
       m_aEventSinkHelpers = new System.Collections.ArrayList();
     }
     
@@ -737,7 +737,7 @@ namespace TorteNix {
               132,
               0});
       m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-      m_ConnectionPoint = ((IConnectionPoint)(tmp));
+      m_ConnectionPoint = tmp;
       m_aEventSinkHelpers = new System.Collections.ArrayList();
     }
     

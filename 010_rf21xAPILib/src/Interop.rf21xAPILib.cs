@@ -17,7 +17,7 @@ namespace rf21xAPILib
             // A failing HRESULT here, such as no connection point for this interface, surfaces as
             // a COMException.
             m_ConnectionPointContainer.FindConnectionPoint(ref tempGuid, out tempConnectionPoint);
-            m_ConnectionPoint = (IConnectionPoint)tempConnectionPoint;
+            m_ConnectionPoint = tempConnectionPoint;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
