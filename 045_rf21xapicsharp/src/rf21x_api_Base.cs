@@ -116,7 +116,7 @@ namespace rf21x_api_csharp
 
                 if (!File.Exists(mHandlerLogFile))
                 {
-                    logStatement = System.DateTime.Now.ToShortDateString().ToString() + " " + System.DateTime.Now.ToLongTimeString().ToString() + " ==> " + message;
+                    logStatement = System.DateTime.Now.ToShortDateString() + " " + System.DateTime.Now.ToLongTimeString() + " ==> " + message;
                     Console.WriteLine(logStatement);
                     StreamWriter sw = new StreamWriter(mHandlerLogFile, true);
                     sw.Write(logStatement + Environment.NewLine);
@@ -125,7 +125,7 @@ namespace rf21x_api_csharp
                 }
                 else
                 {
-                    logStatement = System.DateTime.Now.ToShortDateString().ToString() + " " + System.DateTime.Now.ToLongTimeString().ToString() + " ==> " + message;
+                    logStatement = System.DateTime.Now.ToShortDateString() + " " + System.DateTime.Now.ToLongTimeString() + " ==> " + message;
                     Console.WriteLine(logStatement);
                     StreamWriter sw = File.AppendText(mHandlerLogFile);
                     sw.Write(logStatement + Environment.NewLine);
@@ -299,7 +299,7 @@ namespace rf21x_api_csharp
                     var physical = new ManagementObjectSearcher(String.Format(@"Select MediaType, PNPDeviceID, SerialNumber From Win32_DiskDrive Where DeviceID='{0}'", disk_partition["DeviceID"]).Replace(@"\", @"\\"));
                     foreach (ManagementObject physical_disk in physical.Get())
                     {
-                        serial = ((ManagementObject)(physical_disk))["SerialNumber"].ToString(); // Get the serial number
+                        serial = physical_disk["SerialNumber"].ToString(); // Get the serial number
                     }
                 }
             }
@@ -332,7 +332,7 @@ namespace rf21x_api_csharp
                             args.DevicePID = strdeviceString.Substring(pid_Index + 4, 4);
                             args.DeviceVID = strdeviceString.Substring(vid_Index + 4, 4);
 
-                            args.DeviceInstanceID = "hid://" + strdeviceString.ToString().Substring(pid_Index + 9).Replace("\\", "");
+                            args.DeviceInstanceID = "hid://" + strdeviceString.Substring(pid_Index + 9).Replace("\\", "");
                             args.DeviceInstancePath = strdeviceString;
 
                             if (!args.DeviceInstanceID.Trim().Equals("hid://", StringComparison.CurrentCultureIgnoreCase))
@@ -453,15 +453,15 @@ namespace rf21x_api_csharp
 
                 if (typeName.Equals("rf217"))
                 {
-                    deviceType = 1;
+                    deviceType = (int)RF21xDeviceType.DT_RF217;
                 }
                 else if (typeName.Equals("rf218"))
                 {
-                    deviceType = 2;
+                    deviceType = (int)RF21xDeviceType.DT_RF218;
                 }
                 else if (typeName.Equals("rf219"))
                 {
-                    deviceType = 3;
+                    deviceType = (int)RF21xDeviceType.DT_RF219;
                 }
 
                 // Cretes an object of interface for createdevie definition
@@ -1826,7 +1826,7 @@ namespace rf21x_api_csharp
             {
                 // The bound allows paramNum + 1 letters. For example, with paramNum 2, 'A' through
                 // 'C' pass and 'D' fails.
-                if (Convert.ToChar(val[i]) > ('A' + paramNum))
+                if (val[i] > ('A' + paramNum))
                 {
                     return false;
                 }
@@ -1840,7 +1840,7 @@ namespace rf21x_api_csharp
             List<char> digits = new List<char>();
             foreach (char digit in val)
             {
-                if (Convert.ToChar(digit) > ('A' + paramNum) || digits.Contains(digit))
+                if (digit > ('A' + paramNum) || digits.Contains(digit))
                 {
                     return false;
                 }
