@@ -135,7 +135,7 @@ namespace ClassConverter
                 RemoveVote = templateSettings.RemoveVote,
                 KeepAlive = templateSettings.KeepAlive,
                 KeepAliveTimeoutDays = templateSettings.KeepAliveTimeoutDays,
-                PleaseVoteNowMessage = (string) (string.IsNullOrEmpty(templateSettings.MessageText) ? "Please Vote Now" : templateSettings.MessageText),
+                PleaseVoteNowMessage = string.IsNullOrEmpty(templateSettings.MessageText) ? "Please Vote Now" : templateSettings.MessageText,
                 LastModifiedDateTime = templateSettings.LastModifiedDate
             };
 

@@ -115,7 +115,7 @@ namespace Microsoft.WindowsAzure.MediaServices.Client
         public IList<IAsset> OutputMediaAssets { get; } = new List<IAsset>();
 
         /// <summary>Encoding is not done here: the output asset holds the input's files.</summary>
-        public void Submit() => OutputMediaAssets.Add(_jobs.Assets.Create(_name, ((Asset)_input).Files));
+        public void Submit() => OutputMediaAssets.Add(_jobs.Assets.Create(_name, _input.Files));
     }
 
     public static class MediaServicesExtensions
