@@ -2208,14 +2208,14 @@ Public Class CloudVoteAPIClient
 
     Public Function SendModeratorInvitation(ByVal moderatorsSendInvitationViewModel As CloudVoteAPIViewModels.ViewModels.ModeratorList.ModeratorsSendInvitationViewModel)
 
-        Dim ModeratorList As Dictionary(Of String, Object) = New Dictionary(Of String, Object)
+        Dim APIResponse As Dictionary(Of String, Object) = New Dictionary(Of String, Object)
 
         Using client As New ProxyAwareHttpClient(_IsAutoProxy, New HttpClientHandler, _proxyAddress, _Proxyport, _Proxyusername, _Proxypasswd, True)
             client.BaseAddress = New Uri(_ApiBaseUri)
             client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
             SetDefaultHeaders(client)
             Dim response As HttpResponseMessage = client.PostAsJsonAsync("api/moderator/send/session/invitation", moderatorsSendInvitationViewModel).Result
-            ModeratorList = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
+            APIResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
         End Using
 
     End Function

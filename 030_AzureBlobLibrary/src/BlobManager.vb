@@ -859,8 +859,7 @@ Public Class BlobManager
             TargetContainerName = NormalizeToUseBlobFolderDelimiter(TargetContainerName)
             TargetFolderPathRelativeToContainer = NormalizeToUseBlobFolderDelimiter(TargetFolderPathRelativeToContainer)
             LastFetchedCloudBlobs = Nothing
-            Dim prefix As String = TargetContainerName & BlobFolderDelimiter & TargetFolderPathRelativeToContainer & BlobFolderDelimiter
-            LastFetchedCloudBlobs = MyCloudBlobClient.ListBlobsWithPrefix(prefix)
+            LastFetchedCloudBlobs = MyCloudBlobClient.ListBlobsWithPrefix(TargetContainerName & BlobFolderDelimiter & TargetFolderPathRelativeToContainer & BlobFolderDelimiter)
         Catch scex As Microsoft.WindowsAzure.StorageClient.StorageClientException
             Throw New Exception("EnumerateCloudBlobs() [Storage Client error] ", scex)
         Catch ex As Exception

@@ -10,11 +10,11 @@ namespace MelreTor.ViewModels.Helper {
             if (date != DateTime.MinValue) {
                 // Throws TimeZoneNotFoundException for an id unknown to the host, so callers must
                 // pass a system zone id.
-                TimeZoneInfo destinationTimeZone = TimeZoneInfo.FindSystemTimeZoneById(timeZone);
+                TimeZoneInfo sourceTimeZone = TimeZoneInfo.FindSystemTimeZoneById(timeZone);
                 // The kind is forced to Unspecified because ConvertTimeToUtc rejects a Local or
                 // Utc kind that disagrees with the source zone. The value is read purely as a time
                 // in that zone.
-                return TimeZoneInfo.ConvertTimeToUtc(DateTime.SpecifyKind(date, DateTimeKind.Unspecified), destinationTimeZone);
+                return TimeZoneInfo.ConvertTimeToUtc(DateTime.SpecifyKind(date, DateTimeKind.Unspecified), sourceTimeZone);
             }            
             return DateTime.MinValue;
         }
