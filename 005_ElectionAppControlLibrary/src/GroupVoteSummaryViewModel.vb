@@ -289,7 +289,7 @@ Public Class GroupVoteSummaryViewModel : Implements INotifyPropertyChanged
                     myNewGroupVoteSummary.TotalVoteCount = 100
             End Select
 
-            myNewGroupVoteSummary.IsPercent = (ResultType = 0 OrElse
+            myNewGroupVoteSummary.IsPercent = (ResultType = ResultsTypeEnumeration.Percent OrElse
                                                ResultType = ResultsTypeEnumeration.WeightedPercent)
 
             ' ----------------

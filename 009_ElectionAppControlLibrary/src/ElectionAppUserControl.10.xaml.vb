@@ -125,7 +125,7 @@ Partial Public Class ElectionAppUserControl
 
         If _OfflineKeypadVoteUiUpdateTimer Is Nothing Then
             _OfflineKeypadVoteUiUpdateTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _OfflineKeypadVoteUiUpdateTimer.Interval = TimeSpan.FromMilliseconds(50)
+            _OfflineKeypadVoteUiUpdateTimer.Interval = TimeSpan.FromMilliseconds(OfflineKeypadVoteUiUpdateIntervalMs)
             AddHandler _OfflineKeypadVoteUiUpdateTimer.Tick, AddressOf OfflineKeypadVoteUiUpdateTimer_Tick
         End If
 
@@ -404,7 +404,7 @@ Partial Public Class ElectionAppUserControl
 
         If _OnlineVoteUiUpdateTimer Is Nothing Then
             _OnlineVoteUiUpdateTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _OnlineVoteUiUpdateTimer.Interval = TimeSpan.FromMilliseconds(50)
+            _OnlineVoteUiUpdateTimer.Interval = TimeSpan.FromMilliseconds(OnlineVoteUiUpdateIntervalMs)
             AddHandler _OnlineVoteUiUpdateTimer.Tick, AddressOf OnlineVoteUiUpdateTimer_Tick
         End If
 
@@ -539,7 +539,7 @@ Partial Public Class ElectionAppUserControl
         _VoteSummaryRefreshPending = True
         If _VoteSummaryRefreshTimer Is Nothing Then
             _VoteSummaryRefreshTimer = New DispatcherTimer(DispatcherPriority.Background)
-            _VoteSummaryRefreshTimer.Interval = TimeSpan.FromMilliseconds(100)
+            _VoteSummaryRefreshTimer.Interval = TimeSpan.FromMilliseconds(VoteSummaryRefreshDebounceMs)
             AddHandler _VoteSummaryRefreshTimer.Tick, AddressOf VoteSummaryRefreshTimer_Tick
         End If
 

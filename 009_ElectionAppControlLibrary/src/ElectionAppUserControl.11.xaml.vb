@@ -404,8 +404,7 @@ Partial Public Class ElectionAppUserControl
                 Return
             End If
             ' record a log
-            Dim message As System.String = " Answer Ordinal : " + ans.ToString + vbTab + ", Participant Key : " + participantKey
-            LogInformation("ResponseRemoved()", message)
+            LogInformation("ResponseRemoved()", " Answer Ordinal : " + ans.ToString + vbTab + ", Participant Key : " + participantKey)
 
             Dim voteMadeResponse As New Response With {
                         .SelectedAnswerOrdinal = -11,
@@ -461,8 +460,7 @@ Partial Public Class ElectionAppUserControl
                 Return
             End If
             ' record a log
-            Dim message As System.String = " Participant Key : " + participantKey
-            LogInformation("ResponseRemoved()", message)
+            LogInformation("ResponseRemoved()", " Participant Key : " + participantKey)
 
             Dim voteMadeResponse As New Response With {
                         .SelectedAnswerOrdinal = -11,

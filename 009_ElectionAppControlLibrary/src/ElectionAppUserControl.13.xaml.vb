@@ -220,8 +220,7 @@ Partial Public Class ElectionAppUserControl
     ''' </summary>
     ''' <returns>True if demo mode is active, false otherwise.</returns>
     Private Function IsDemoModeActive() As Boolean
-        Dim demoModeActive As Boolean = (MyHardwarePollingManager IsNot Nothing AndAlso MyHardwarePollingManager.DemoMode)
-        Return demoModeActive
+        Return (MyHardwarePollingManager IsNot Nothing AndAlso MyHardwarePollingManager.DemoMode)
     End Function
 
     ''' <summary>

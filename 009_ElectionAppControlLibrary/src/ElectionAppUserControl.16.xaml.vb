@@ -290,7 +290,7 @@ Partial Public Class ElectionAppUserControl
         ElseIf CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule Then
             ' A topic that defers to the session uses the session rule, or SimpleMajority when no
             ' session rule is set.
-            Return CType(If(_SessionVotingRule?.Rule, VotingRuleEnum.SimpleMajority), VotingRuleEnum)
+            Return If(_SessionVotingRule?.Rule, VotingRuleEnum.SimpleMajority)
         Else
             Return CurrentTopicVotingRule.Rule
         End If

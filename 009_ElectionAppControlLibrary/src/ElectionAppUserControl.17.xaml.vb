@@ -137,8 +137,7 @@ Partial Public Class ElectionAppUserControl
 
         CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.NoGrid
 
-        Dim ProgramExactLayoutSettings = New List(Of String)
-        ApplyNoGridSettings(ProgramExactLayoutSettings)
+        ApplyNoGridSettings(New List(Of String))
         RaiseEvent ApplyNoGridForProjector()
         RaiseEvent ResetOPOnToggle()
     End Sub

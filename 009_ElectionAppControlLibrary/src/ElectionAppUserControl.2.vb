@@ -405,7 +405,7 @@ Partial Public Class ElectionAppUserControl
                     Dim newParticipant As PollModels.Participant = New PollModels.Participant()
                     ' Keypad serials are left-padded with zeros to 7 characters, e.g. "1234"
                     ' becomes "0001234". Longer serials are left unchanged.
-                    newParticipant.ParticipantKey = participant.KeypadSerialNumber.PadLeft(7, "0"c)
+                    newParticipant.ParticipantKey = participant.KeypadSerialNumber.PadLeft(LengthOfParticipantKey, "0"c)
                     newParticipant.Tag = "-1"
                     newParticipant.Weight = participant.Weight
                     newParticipant.FirstName = participant.FirstName

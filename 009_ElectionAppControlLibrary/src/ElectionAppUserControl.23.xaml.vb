@@ -20,7 +20,7 @@ Partial Public Class ElectionAppUserControl
 
 
         Try
-            Dim olstUpdateParticipants As New System.ComponentModel.BindingList(Of PollModels.Response)
+            Dim newResponses As New System.ComponentModel.BindingList(Of PollModels.Response)
             ' Default to the cloud participant collection so offline walk-ins without hardware easy accounts
             ' can still display descriptors and weights in the vote summary once the active clicker layer is
             ' unavailable or no longer contains that identity.
@@ -130,14 +130,14 @@ Partial Public Class ElectionAppUserControl
             End If
 
             'now populate the new responses to the right answer tag in the MyAnswerList
-            For Each behr As HardwarePollingManager.Response In responses
+            For Each keypadResponse As HardwarePollingManager.Response In responses
                 ' A keypad blocked either individually or through its group is skipped. Both lists
                 ' are checked because Or does not short-circuit.
-                If Me.BlockedParticipants.Contains(behr.KeypadID) Or Me.BlockedGroupParticipants.Contains(behr.KeypadID) Then
+                If Me.BlockedParticipants.Contains(keypadResponse.KeypadID) Or Me.BlockedGroupParticipants.Contains(keypadResponse.KeypadID) Then
                     Continue For 'this participant is blocked from voting
                 End If
 
-                If onlineClickerKeypadIds IsNot Nothing AndAlso onlineClickerKeypadIds.Contains(behr.KeypadID) Then
+                If onlineClickerKeypadIds IsNot Nothing AndAlso onlineClickerKeypadIds.Contains(keypadResponse.KeypadID) Then
                     Continue For ' This is one of the Onine clickers participant that should not be called at the recording response.
                 End If
 
@@ -149,71 +149,71 @@ Partial Public Class ElectionAppUserControl
 
                 ' Offline sessions and hybrid sessions look the participant up for hardware responses;
                 ' a response without a selected answer is not looked up.
-                If (Not Me.OnlineSession Or Me.IsHybrid) AndAlso behr.SelectedAnswerOrdinal <> 0 Then
+                If (Not Me.OnlineSession Or Me.IsHybrid) AndAlso keypadResponse.SelectedAnswerOrdinal <> 0 Then
                     ' When no lookup happens (an answer ordinal of 0, or an online-only session),
                     ' PresentParticipant stays Nothing. Restrictive list mode then drops that
                     ' response.
-                    activeParticipantsBySerialNumber.TryGetValue(behr.KeypadID, PresentParticipant)
+                    activeParticipantsBySerialNumber.TryGetValue(keypadResponse.KeypadID, PresentParticipant)
                 End If
 
                 'If it is a restrictive participant mode active, skip people not on the list
                 If Me.RestrictiveListModeChecked AndAlso PresentParticipant Is Nothing Then Continue For
 
                 'whether or not the user entered a value that is within the bounds of the number of answers
-                If behr.SelectedAnswerOrdinal = 1 OrElse
-                    behr.SelectedAnswerOrdinal = 2 OrElse
-                    behr.SelectedAnswerOrdinal = 3 OrElse
-                    behr.SelectedAnswerOrdinal = 4 OrElse
-                    behr.SelectedAnswerOrdinal = 5 OrElse
-                    behr.SelectedAnswerOrdinal = 6 OrElse
-                    behr.SelectedAnswerOrdinal = 7 OrElse
-                    behr.SelectedAnswerOrdinal = 8 OrElse
-                    behr.SelectedAnswerOrdinal = 9 OrElse
-                    behr.SelectedAnswerOrdinal = 10 OrElse
-                    behr.SelectedAnswerOrdinal <= Me.MyAnswersList.Count Then
+                If keypadResponse.SelectedAnswerOrdinal = 1 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 2 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 3 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 4 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 5 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 6 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 7 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 8 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 9 OrElse
+                    keypadResponse.SelectedAnswerOrdinal = 10 OrElse
+                    keypadResponse.SelectedAnswerOrdinal <= Me.MyAnswersList.Count Then
 
                     ' RecordedDateTime uses local time, while the timestamps sent to the hub and
                     ' held offline use UTC.
                     Dim oResponse As New PollModels.Response With {
-                   .SelectedAnswerOrdinal = behr.SelectedAnswerOrdinal,
-                   .ParticipantKey = behr.KeypadSerialNumber,
-                   .KeypadID = behr.KeypadID,
+                   .SelectedAnswerOrdinal = keypadResponse.SelectedAnswerOrdinal,
+                   .ParticipantKey = keypadResponse.KeypadSerialNumber,
+                   .KeypadID = keypadResponse.KeypadID,
                    .RecordedDateTime = Now
                }
                     'Keep track of the responses for this poll who have the 'KeypadId, AnswerOrdinal' not already present
                     ' we have to make sure that the response history is not null
                     ' develop a "clean" space for local participants to create their first answer choice.
-                    If Not Me.ResponseHistory.ContainsKey(behr.KeypadID) Then
+                    If Not Me.ResponseHistory.ContainsKey(keypadResponse.KeypadID) Then
                         ' The first response from a keypad creates its history list, and that
                         ' response starts with an empty list of its own.
-                        Me.ResponseHistory.Item(behr.KeypadID) = New List(Of Integer)
+                        Me.ResponseHistory.Item(keypadResponse.KeypadID) = New List(Of Integer)
                         oResponse.ResponseHistory = New List(Of Integer)
                     End If
 
                     ' find the "key-pair" value for a particular participant
                     ' KeypadID = Key
                     ' SelectedAnswerOrdinal = Value(s)
-                    If Not Me.ResponseHistory.Item(behr.KeypadID).Contains(behr.SelectedAnswerOrdinal) Then
+                    If Not Me.ResponseHistory.Item(keypadResponse.KeypadID).Contains(keypadResponse.SelectedAnswerOrdinal) Then
                         ' An ordinal already in the history is not added again, and in that case
                         ' the response's own ResponseHistory is not assigned here. For example,
                         ' keypad 12 answering 2, then 3, then 2 leaves the history as 2, 3.
-                        Me.ResponseHistory.Item(behr.KeypadID).Add(behr.SelectedAnswerOrdinal)
-                        oResponse.ResponseHistory = Me.ResponseHistory.Item(behr.KeypadID)
+                        Me.ResponseHistory.Item(keypadResponse.KeypadID).Add(keypadResponse.SelectedAnswerOrdinal)
+                        oResponse.ResponseHistory = Me.ResponseHistory.Item(keypadResponse.KeypadID)
                     End If
 
-                    olstUpdateParticipants.Add(oResponse)
+                    newResponses.Add(oResponse)
                 End If
             Next
 
             'skip this processing everythign if the response collection is null or empty
-            If olstUpdateParticipants.Count > 0 Then
+            If newResponses.Count > 0 Then
                 Dim latestResponses As List(Of PollModels.Response) = Nothing
                 ' The data manager writes and the snapshot are taken together under
                 ' onlineVoteLock, so any other holder of that lock cannot interleave between them.
                 ' Local persistence runs after the lock is released.
                 SyncLock onlineVoteLock
                     If Me.CurrentMultiVoteSettings.IsEnabled Then
-                        For Each r As PollModels.Response In olstUpdateParticipants
+                        For Each r As PollModels.Response In newResponses
                             ' The VoteOverwrite rule of the current question is applied to every
                             ' response in this batch.
                             Me.MyMultiVoteDataManager.AddResponse(_ActivePollSlideOrdinal, r, QuestionViewModel.currentQuestion.VotingRule.VoteOverwrite, False, "")
@@ -221,7 +221,7 @@ Partial Public Class ElectionAppUserControl
                         Next
 
                     Else
-                        For Each r As PollModels.Response In olstUpdateParticipants
+                        For Each r As PollModels.Response In newResponses
                             Me.MySingleVoteDataManager.AddResponse(_ActivePollSlideOrdinal, r, QuestionViewModel.currentQuestion.VotingRule.VoteOverwrite, "")
                         Next
                     End If
@@ -257,8 +257,7 @@ Partial Public Class ElectionAppUserControl
     Friend Function GetDisplayParticipant(ByVal participantKey As String) As GridParticipant
         ' This returns Nothing when no display participant has that serial number. If several
         ' match, the first one wins.
-        Dim returnVal As GridParticipant = Me.DisplayParticipants.FirstOrDefault(Function(p) p.KeypadSerialNumber = participantKey)
-        Return returnVal
+        Return Me.DisplayParticipants.FirstOrDefault(Function(p) p.KeypadSerialNumber = participantKey)
     End Function
 
 

@@ -359,7 +359,7 @@ Partial Public Class ElectionAppUserControl
         ' attaches a second handler.
         If _AnswerGroupingTimer Is Nothing Then
             _AnswerGroupingTimer = New System.Windows.Threading.DispatcherTimer(System.Windows.Threading.DispatcherPriority.Background)
-            _AnswerGroupingTimer.Interval = TimeSpan.FromMilliseconds(150)
+            _AnswerGroupingTimer.Interval = TimeSpan.FromMilliseconds(AnswerGroupingDebounceMs)
             AddHandler _AnswerGroupingTimer.Tick, AddressOf AnswerGroupingTimer_Tick
         End If
 

@@ -118,10 +118,10 @@ Public Class ElectionQuestion
     End Property
     Public ReadOnly Property HasPolled As Boolean
         Get
-            ' True only for a status that is none of zero, InProgress and Stopped. The And
+            ' True only for a status that is none of NotYetPolled, InProgress and Stopped. The And
             ' operator evaluates all three comparisons; this reads the field, so the Status setter
             ' must raise the HasPolled notification itself.
-            Return _Status <> 0 And _Status <> VotingStatus.InProgress And _Status <> VotingStatus.Stopped
+            Return _Status <> VotingStatus.NotYetPolled And _Status <> VotingStatus.InProgress And _Status <> VotingStatus.Stopped
         End Get
     End Property
     Private _VotingGridSpeakerQueue As Boolean = False

@@ -524,7 +524,7 @@ Partial Public Class MainLayout
             QuestionViewModel.ExportTopicListToJson()
         Else
             'open report with selected orientation
-            QuestionViewModel.PrintTopicList(CStr(OrientationType))
+            QuestionViewModel.PrintTopicList(OrientationType)
         End If
         HidePopups()
         ' The chosen export type and orientation are kept through the sidebar settings event.

@@ -21,8 +21,7 @@ Public Class PollingSummaryViewModel
             ' The displayed total ignores the stored field and is built from the online and
             ' offline counts. For example, online "12" and offline "3" give "15 - Online(12),
             ' Offline(3)". A count that is not a whole number throws FormatException here.
-            Dim total As String = (Convert.ToInt32(OnlineRegisteredVoters) + Convert.ToInt32(OfflineRegisteredVoters)).ToString & " - Online(" & OnlineRegisteredVoters & "), Offline(" & OfflineRegisteredVoters & ")"
-            Return total
+            Return (Convert.ToInt32(OnlineRegisteredVoters) + Convert.ToInt32(OfflineRegisteredVoters)).ToString & " - Online(" & OnlineRegisteredVoters & "), Offline(" & OfflineRegisteredVoters & ")"
         End Get
         Set(value As String)
             _RegisteredVoters = value

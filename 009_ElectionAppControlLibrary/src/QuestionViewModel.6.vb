@@ -396,7 +396,7 @@ Partial Public Class QuestionViewModel
 
     Public Sub UpdateInLocal(gridtype As ElectionAppEnums.VotingGridTypeEnum)
         If (VotingQuestion IsNot Nothing) Then
-            VotingQuestion.VotingGridType = CType(gridtype, ElectionAppEnums.VotingGridTypeEnum)
+            VotingQuestion.VotingGridType = gridtype
         End If
         RaiseEvent UpdateTopicsLocally()
     End Sub

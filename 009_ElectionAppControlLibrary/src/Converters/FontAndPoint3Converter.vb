@@ -15,7 +15,7 @@ Public Class FontAndPoint3Converter
             Return DependencyProperty.UnsetValue
         End If
 
-        Dim text = TryCast(values(0).ToString(), String)
+        Dim text = values(0).ToString()
         ' The parameter must convert to Integer, the second value to Double, and the first value
         ' must not be null, or these lines throw.
         Dim fontSize = CInt(parameter)
