@@ -567,8 +567,7 @@ Public Class HardwarePollingManager
                 ' Always simulated, whatever DemoMode is. It makes 50 votes whose keypad IDs
                 ' cycle from 1 to MaxDemoResponses; with 0 they run 1 to 50. Responses outside
                 ' the answer range are dropped before the cap is applied.
-                Dim APIResponseList As List(Of DraneTo.ResponseSimple) = CreateDemoResponses(50, MaximumDemoAnswerOrdinal, False, MaxDemoResponses)
-                ResponseList = FromAPIResponses(APIResponseList)
+                ResponseList = FromAPIResponses(CreateDemoResponses(50, MaximumDemoAnswerOrdinal, False, MaxDemoResponses))
                 If ResponseList.Count > 0 Then
                     ResponsesRemainingCounter = MaxKeypadResponses - Me.RestrictedKeypadResponseCount
                     If ResponsesRemainingCounter > 0 Then

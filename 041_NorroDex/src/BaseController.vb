@@ -3004,9 +3004,7 @@ Public Class BaseController
         Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - Sending Message '" & messageType.ToString() & "'")
 
         pl.MessageTypeCode = messageType
-        Dim sendBytes As Byte() = pl.FormatForSending()
-
-        objSerialPortManager.Write(sendBytes)
+        objSerialPortManager.Write(pl.FormatForSending())
 
 
         isPVCConnectCalled = True

@@ -66,8 +66,7 @@ Friend Class Enjoy
     ''' </summary>
     Public ReadOnly Property KeypadPollingGroups As PollingGroup Implements IBase.KeypadPollingGroups
         Get
-            Dim objEnjoyPollingGroup As PollingGroup = New PollingGroup()
-            Return objEnjoyPollingGroup
+            Return New PollingGroup()
         End Get
     End Property
 

@@ -467,7 +467,7 @@ Friend Class Payload
                 End Select
 
             Case MessageFieldCodes.MFC_MessageTypeCode
-                ThisFieldByteLength = 1
+                ThisFieldByteLength = MTCByteLength
                 NextField = MessageFieldCodes.MFC_PayloadByteLength
                 Select Case nextByteValue
                     Case MessageTypeCodes.KeypadResponseData,
@@ -492,7 +492,7 @@ Friend Class Payload
                 End Select
 
             Case MessageFieldCodes.MFC_PayloadByteLength
-                ThisFieldByteLength = 1
+                ThisFieldByteLength = PBLByteLength
                 NextField = MessageFieldCodes.MFC_Payload
                 payloadByteLengthInt = 0
 
@@ -519,7 +519,7 @@ Friend Class Payload
                 If MessageFieldByteBeingLoaded > ThisFieldByteLength Then SetMessageFieldBeingLoaded(NextField)
 
             Case MessageFieldCodes.MFC_CRC
-                ThisFieldByteLength = 2
+                ThisFieldByteLength = CRCByteLength
                 NextField = MessageFieldCodes.MFC_StartOfTransmission
                 crc(0) = 0
                 ' The first CRC byte goes to crc(1) (high) and the second to crc(2) (low). This

@@ -529,7 +529,7 @@ Friend Class SerialPortManager
                 Dim keypadAddress As Byte = objPayload.Byte(Enums.PayloadByte.KeypadResponseData_KeypadAddress)
 
                 ' Keypad ID from group and address
-                Dim _keypadID As Integer = CInt((keypadGroup * NumberOfMembersInEachGroup) + (keypadAddress))
+                Dim _keypadID As Integer = (keypadGroup * NumberOfMembersInEachGroup) + (keypadAddress)
 
                 ' Get selected option
                 Dim SelectedOption As Integer = CInt(objPayload.Byte(Enums.PayloadByte.KeypadResponseData_SelectedOption))
@@ -541,7 +541,7 @@ Friend Class SerialPortManager
 
                 If SelectedOption <> 0 Then
                     'Convert ASCII code into actual number. 
-                    Dim truAns As Integer = CInt((SelectedOption - 48))
+                    Dim truAns As Integer = SelectedOption - 48
 
                     ' The option byte is ASCII, so '3' (51) becomes 3. Only the upper bound is
                     ' checked here, while the zero byte was excluded above. The keypad ID is group
