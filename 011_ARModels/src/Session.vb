@@ -122,7 +122,7 @@ Public Class Session
     ''' </summary>
     Public Sub New(GenerateKey As Boolean)
         Try
-            SessionKey = CStr(Common.GenerateNewKey())
+            SessionKey = Common.GenerateNewKey()
         Catch ex As Exception
             Common.HandleException("New(" & CType(GenerateKey, String) & ")", ex)
         End Try

@@ -235,9 +235,7 @@ Public Class ARServiceForFileSystem
 
     Public Function TemplateSessionResourcesPathAbsolute(TargetSessionKey As String) As String
         Try
-            Dim MyResourcesPath As String = String.Empty
-            MyResourcesPath = TemplateSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey & PathDelimiter & ResourcesFolderName
-            Return MyResourcesPath
+            Return TemplateSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey & PathDelimiter & ResourcesFolderName
         Catch ex As Exception
             Throw New Exception("TemplateSessionResourcesPathAbsolute() ", ex)
         End Try
@@ -466,8 +464,7 @@ Public Class ARServiceForFileSystem
 
     Private Function PollingSessionPathAbsolute(TargetSessionKey As String) As String
         Try
-            Dim MyPollingSessionPath As String = PollingSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey
-            Return MyPollingSessionPath
+            Return PollingSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey
         Catch ex As Exception
             Throw New Exception("PollingSessionPathAbsolute() ", ex)
         End Try
@@ -828,8 +825,7 @@ Public Class ARServiceForFileSystem
 
     Private Function PollingSessionPollPathAbsolute(TargetSessionKey As String, TargetPollOrdinal As Integer) As String
         Try
-            Dim MyPollingSessionPollPath As String = PollingSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey & PathDelimiter & ResponsesFolderName & PathDelimiter & PollFileNamePrefix & TargetPollOrdinal.ToString("000")
-            Return MyPollingSessionPollPath
+            Return PollingSessionsPathAbsolute & PathDelimiter & SessionFolderNamePrefix & TargetSessionKey & PathDelimiter & ResponsesFolderName & PathDelimiter & PollFileNamePrefix & TargetPollOrdinal.ToString("000")
         Catch ex As Exception
             Throw New Exception("PollingSessionPollPathAbsolute() ", ex)
         End Try

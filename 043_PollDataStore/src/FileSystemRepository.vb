@@ -296,8 +296,7 @@ Public Class FileSystemRepository
             SaveSession(TargetSubscriptionKey, TargetAppID, DestinationSessionKey, SourceSession, Date.Now, State)
 
             ' Remove old session file from new session folder
-            Dim OldSessionPath As String = DestinationSessionFolder + DataStorePathDelimiter + SessionKeyToDataStoreFileName(SourceSessionKey)
-            My.Computer.FileSystem.DeleteFile(OldSessionPath)
+            My.Computer.FileSystem.DeleteFile(DestinationSessionFolder + DataStorePathDelimiter + SessionKeyToDataStoreFileName(SourceSessionKey))
 
         Catch ex As Exception
             HandleException("RenameSessionInDataStore()", ex)

@@ -60,8 +60,7 @@ Partial Public Class SessionsDataStore
                                 ' tests match the same case. The template must be uploaded first,
                                 ' because the polling data carries its id.
                                 If templateId = Nothing Or templateId = 0 Then
-                                    Dim templateVM As TemplateUploadViewModel = GetTemplateViewModeFromLocalStoreUsingPollSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state)
-                                    polledDataViewModel.TemplateId = _CloudVoteAPIClientObj.UploadTemplate(templateVM)
+                                    polledDataViewModel.TemplateId = _CloudVoteAPIClientObj.UploadTemplate(GetTemplateViewModeFromLocalStoreUsingPollSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state))
                                 End If
 
                                 ' When the template upload returns 0 or less, the polling data is

@@ -26,9 +26,7 @@ Partial Public Class SessionsDataStore
             Else
                 ' The local store returns only Active-state participants. On any error the caller
                 ' gets an empty list.
-                Dim list As List(Of Participant) = _Repo.GetParticipants(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Active)
-                Dim bindingResult As New BindingList(Of Participant)(list)
-                MyParticipants = bindingResult
+                MyParticipants = New BindingList(Of Participant)(_Repo.GetParticipants(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionState.Active))
             End If
 
         Catch ex As Exception
@@ -57,8 +55,7 @@ Partial Public Class SessionsDataStore
             ' blob-name order.
             Dim lstParticipantKeys As IEnumerable(Of String) = (From Response In lstBlobs Order By Response.BlobName Descending Select Response.BlobName.Substring(Txt_IndexToParticipantKey, Txt_LengthOfParticipantKey))
             For Each ParticipantKey As String In lstParticipantKeys
-                Dim MyParticipant As Participant = DeserializeParticipantFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, ParticipantKey, Session.SessionState.Active)
-                MyParticipants.Add(MyParticipant)
+                MyParticipants.Add(DeserializeParticipantFromDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, ParticipantKey, Session.SessionState.Active))
             Next
 
         Catch ex As Exception

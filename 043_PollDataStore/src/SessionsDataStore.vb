@@ -303,7 +303,7 @@ Partial Public Class SessionsDataStore
 
     End Sub
     Public Sub ImportTemplateSessionSlideBackgroundFile(ByVal TargetSubscriptionKey As String, ByVal TargetAppID As String, ByVal TargetSessionKey As String,
-                                            ByVal TargetSession As Session, ByVal TargetSideOrdinal As Integer, ByVal TargetImageFilePath As String)
+                                            ByVal TargetSession As Session, ByVal TargetSlideOrdinal As Integer, ByVal TargetImageFilePath As String)
 
         'This MUST do the following:
         'For SINGLE slide:
@@ -326,7 +326,7 @@ Partial Public Class SessionsDataStore
             '
             '           b)   if path to new file does NOT exist, make copy of existing file in new location and name
             '
-            If TargetSession.Slides.Count < TargetSideOrdinal Then
+            If TargetSession.Slides.Count < TargetSlideOrdinal Then
                 Throw New Exception("Specified slide ordinal does not exist in specified session.")
             End If
 
@@ -335,7 +335,7 @@ Partial Public Class SessionsDataStore
             End If
 
             For index = 0 To TargetSession.Slides.Count - 1
-                If TargetSession.Slides(index).SlideOrdinal = TargetSideOrdinal Then
+                If TargetSession.Slides(index).SlideOrdinal = TargetSlideOrdinal Then
                     NewFilePath = SessionFolderAbsolutePath(TargetSubscriptionKey, TargetAppID, TargetSessionKey, Session.SessionTypeEnumeration.TemplateSession, Session.SessionState.Active)
                     NewFilePath += DataStorePathDelimiter + DataStoreSessionResourcesFolderName
                     ' The new name is the prefix plus the source file name after the last

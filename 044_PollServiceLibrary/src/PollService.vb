@@ -510,9 +510,9 @@ Public Class PollService
         End Try
     End Sub
 
-    Private Sub ImportTemplateSessionSlideBackgroundFile(ByVal TargetCredential As Credential, ByVal TargetSessionKey As String, ByVal TargetSession As Session, ByVal TargetSideOrdinal As Integer, ByVal TargetImageFilePath As String)
+    Private Sub ImportTemplateSessionSlideBackgroundFile(ByVal TargetCredential As Credential, ByVal TargetSessionKey As String, ByVal TargetSession As Session, ByVal TargetSlideOrdinal As Integer, ByVal TargetImageFilePath As String)
         Try
-            MySessionsDataStore.ImportTemplateSessionSlideBackgroundFile(TargetCredential.SubscriptionKey, TargetCredential.WebAppID, TargetSessionKey, TargetSession, TargetSideOrdinal, TargetImageFilePath)
+            MySessionsDataStore.ImportTemplateSessionSlideBackgroundFile(TargetCredential.SubscriptionKey, TargetCredential.WebAppID, TargetSessionKey, TargetSession, TargetSlideOrdinal, TargetImageFilePath)
         Catch ex As System.Exception
             HandleException("Unable to import slide backgrounds.", ex)
         End Try
