@@ -14,10 +14,10 @@ Public Class PollingInfo
 
     Private _slideShowViewerControl As SlideShowViewerControl = Nothing
 
-    Public Sub New(ByRef temp As SlideShowViewerControl)
+    Public Sub New(ByRef slideViewer As SlideShowViewerControl)
         ' Every member dereferences this reference, including each Catch block that calls
         ' HandleException, so it must not be Nothing.
-        _slideShowViewerControl = temp
+        _slideShowViewerControl = slideViewer
     End Sub
 
     Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged

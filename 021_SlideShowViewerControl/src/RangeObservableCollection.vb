@@ -65,9 +65,9 @@ Public Class RangeObservableCollection(Of T)
     ''' This raises a Replace notification only and does not change the contents. The first
     ''' argument is passed as the new items and the second as the old.
     ''' </summary>
-    Public Sub ReplaceWithRange(items__1 As IEnumerable(Of T), items__2 As IEnumerable(Of T))
+    Public Sub ReplaceWithRange(newItems As IEnumerable(Of T), oldItems As IEnumerable(Of T))
         OnCollectionChanged(New Specialized.NotifyCollectionChangedEventArgs(
-                                   Specialized.NotifyCollectionChangedAction.Replace, items__1, items__2))
+                                   Specialized.NotifyCollectionChangedAction.Replace, newItems, oldItems))
     End Sub
 
     Private Sub SendNotifications()

@@ -99,12 +99,12 @@ Public Class Slide
     ''' constructor for slide object to setup path of default image
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub New(temp As SlideShowViewerControl)
+    Public Sub New(slideViewer As SlideShowViewerControl)
         createDefaultSlideNotFoundImage()
         ' CodeBase is a URI string, so the placeholder path is turned into a local file path
         ' before any file access.
         _inValidImagePath = New Uri(_inValidImagePath).LocalPath
-        _slideShowViewerControl = temp
+        _slideShowViewerControl = slideViewer
     End Sub
     Public Sub Show(ByVal targetSlideImagePath As String)
         Try

@@ -282,24 +282,24 @@ Public Class ResponseGrid
                     Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Visible
 
                 Case Enums.ResponseGridTransitionEnumeration.Fade
-                    Dim scaleTransform As New DoubleAnimation          'Fade Transition Deceleration
+                    Dim fadeAnimation As New DoubleAnimation          'Fade Transition Deceleration
 
-                    scaleTransform.From = 0.0
-                    scaleTransform.[To] = 1.0
-                    scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(1))
+                    fadeAnimation.From = 0.0
+                    fadeAnimation.[To] = 1.0
+                    fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(1))
 
-                    scaleTransform.EasingFunction = _slideShowViewerControl.GetEasingFunction()
+                    fadeAnimation.EasingFunction = _slideShowViewerControl.GetEasingFunction()
 
-                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
 
 
                 Case Enums.ResponseGridTransitionEnumeration.FromTop    'Easing from top upon showing animation 
-                    Dim scaleTransform As New DoubleAnimation
-                    scaleTransform.From = 0.0
-                    scaleTransform.[To] = 1.0
-                    scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(0.5))
+                    Dim fadeAnimation As New DoubleAnimation
+                    fadeAnimation.From = 0.0
+                    fadeAnimation.[To] = 1.0
+                    fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.5))
 
-                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
 
                     ' Only From is set, so the slide ends at the transform's base value of 0,
                     ' which is the grid's laid-out position.
@@ -326,12 +326,12 @@ Public Class ResponseGrid
                     translateTrans.BeginAnimation(TranslateTransform.YProperty, slideInfo)
 
                 Case Enums.ResponseGridTransitionEnumeration.FromBottom
-                    Dim scaleTransform As New DoubleAnimation
-                    scaleTransform.From = 0.0
-                    scaleTransform.[To] = 1.0
-                    scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(0.5))
+                    Dim fadeAnimation As New DoubleAnimation
+                    fadeAnimation.From = 0.0
+                    fadeAnimation.[To] = 1.0
+                    fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.5))
 
-                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                    Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
 
                     Dim slideInfo = New DoubleAnimation
 
@@ -369,20 +369,20 @@ Public Class ResponseGrid
                     ' Nothing is animated when the grid is already hidden, so a second Hide does
                     ' not replay the exit.
                     If (Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Visible) Then    'Fade Decelaration  
-                        Dim scaleTransform As New DoubleAnimation
+                        Dim fadeAnimation As New DoubleAnimation
 
-                        scaleTransform.From = 1.0
-                        scaleTransform.[To] = 0.0
-                        scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(1))
+                        fadeAnimation.From = 1.0
+                        fadeAnimation.[To] = 0.0
+                        fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(1))
 
-                        scaleTransform.EasingFunction = _slideShowViewerControl.GetEasingFunction()
+                        fadeAnimation.EasingFunction = _slideShowViewerControl.GetEasingFunction()
 
-                        RemoveHandler scaleTransform.Completed, AddressOf HideResponseGridViewAnim_Completed
+                        RemoveHandler fadeAnimation.Completed, AddressOf HideResponseGridViewAnim_Completed
                         ' The Fade case has no slide, so the fade's own Completed collapses the
                         ' grid.
-                        AddHandler scaleTransform.Completed, AddressOf HideResponseGridViewAnim_Completed
+                        AddHandler fadeAnimation.Completed, AddressOf HideResponseGridViewAnim_Completed
 
-                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
                     End If
                 Case Enums.ResponseGridTransitionEnumeration.FromTop
                     If (Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Visible) Then    'Easing fade upon hiding animation 
@@ -405,16 +405,16 @@ Public Class ResponseGrid
                         AddHandler slideOutInfo.Completed, AddressOf HideResponseGridViewAnim_Completed
                         translateTrans.BeginAnimation(TranslateTransform.YProperty, slideOutInfo)
 
-                        Dim scaleTransform As New DoubleAnimation
+                        Dim fadeAnimation As New DoubleAnimation
                         ' The fade starts 500 ms in and lasts 0.5 s, so it ends together with the
                         ' 1 s slide. This keeps the grid visible for the first half of the
                         ' slide-out.
-                        scaleTransform.BeginTime = New TimeSpan(0, 0, 0, 0, 500)
-                        scaleTransform.From = 1.0
-                        scaleTransform.[To] = 0.0
-                        scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(0.5))
-                        scaleTransform.EasingFunction = _slideShowViewerControl.GetEasingFunction()
-                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                        fadeAnimation.BeginTime = New TimeSpan(0, 0, 0, 0, 500)
+                        fadeAnimation.From = 1.0
+                        fadeAnimation.[To] = 0.0
+                        fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.5))
+                        fadeAnimation.EasingFunction = _slideShowViewerControl.GetEasingFunction()
+                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
                     End If
                 Case Enums.ResponseGridTransitionEnumeration.FromBottom
                     If (Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Visible) Then    'Easing fade upon hiding animation 
@@ -434,13 +434,13 @@ Public Class ResponseGrid
                         AddHandler slideOutInfo.Completed, AddressOf HideResponseGridViewAnim_Completed
                         translateTrans.BeginAnimation(TranslateTransform.YProperty, slideOutInfo)
 
-                        Dim scaleTransform As New DoubleAnimation
-                        scaleTransform.BeginTime = New TimeSpan(0, 0, 0, 0, 500)
-                        scaleTransform.From = 1.0
-                        scaleTransform.[To] = 0.0
-                        scaleTransform.Duration = New Duration(TimeSpan.FromSeconds(0.5))
-                        scaleTransform.EasingFunction = _slideShowViewerControl.GetEasingFunction()
-                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, scaleTransform)
+                        Dim fadeAnimation As New DoubleAnimation
+                        fadeAnimation.BeginTime = New TimeSpan(0, 0, 0, 0, 500)
+                        fadeAnimation.From = 1.0
+                        fadeAnimation.[To] = 0.0
+                        fadeAnimation.Duration = New Duration(TimeSpan.FromSeconds(0.5))
+                        fadeAnimation.EasingFunction = _slideShowViewerControl.GetEasingFunction()
+                        Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
                     End If
             End Select
         Catch ex As Exception

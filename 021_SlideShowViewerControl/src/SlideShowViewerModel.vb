@@ -69,8 +69,7 @@ Class SlideShowViewerModel
         Dim cnt As Integer = 0
         For Each col As Color In lstDataPointColors
             Dim dictionary As New ResourceDictionary()
-            Dim solidColorBrush As SolidColorBrush = New SolidColorBrush(col)
-            dictionary.Add("Brush" & cnt, solidColorBrush)
+            dictionary.Add("Brush" & cnt, New SolidColorBrush(col))
             _resourceDictionaryCollection_New.Add(dictionary)
         Next col
 

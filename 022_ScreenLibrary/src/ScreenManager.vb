@@ -245,7 +245,7 @@ Public Class ScreenManager
         ' come from integer rectangles, so CInt loses nothing.
         Dim bmpScreenCapture As New Bitmap(CInt(CurrentScreen.Width), CInt(CurrentScreen.Height))
         Dim gCapture As Graphics = Nothing
-        Dim OutputPNGFilename As String = ""
+        Dim OutputJPGFilename As String = ""
 
         Try
             ' Missing parent folders are created as well.
@@ -259,14 +259,14 @@ Public Class ScreenManager
             gCapture.CopyFromScreen(CInt(CurrentScreen.Left), CInt(CurrentScreen.Top), 0, 0, bmpScreenCapture.Size)
 
             ' The file is always written as JPEG, whatever extension the name carries.
-            OutputPNGFilename = FullPathName + "/" + JPGFileName
+            OutputJPGFilename = FullPathName + "/" + JPGFileName
 
             ' Any earlier file of the same name is removed so the new capture takes its place.
-            If My.Computer.FileSystem.FileExists(OutputPNGFilename) Then
-                My.Computer.FileSystem.DeleteFile(OutputPNGFilename)
+            If My.Computer.FileSystem.FileExists(OutputJPGFilename) Then
+                My.Computer.FileSystem.DeleteFile(OutputJPGFilename)
             End If
 
-            bmpScreenCapture.Save(OutputPNGFilename, System.Drawing.Imaging.ImageFormat.Jpeg)
+            bmpScreenCapture.Save(OutputJPGFilename, System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch ex As Exception
             HandleException(ex, "CaptureCurrentScreen()")
         Finally
@@ -275,7 +275,7 @@ Public Class ScreenManager
             End If
         End Try
         ' Only reached on success, because HandleException always throws.
-        Return OutputPNGFilename
+        Return OutputJPGFilename
 
     End Function
 
