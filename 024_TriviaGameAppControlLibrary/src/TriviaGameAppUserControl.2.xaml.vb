@@ -183,8 +183,6 @@ Partial Public Class TriviaGameAppUserControl
     End Sub
     Private Sub InvokeNextState()
 
-        Dim MyCorrectAnswerOrdinal As Integer
-
         ' The remaining time is seeded from the duration of the state being left, not the one
         ' being entered. Only StartCountdown reseeds it below. So ClosePolling entered from
         ' EndCountdown (duration 0) starts with 0 remaining, and the first tick takes it to -1,
@@ -282,8 +280,7 @@ Partial Public Class TriviaGameAppUserControl
 
                 ClosePolling()
                 'Highlight the correct answer only after a trivia question is answered.
-                MyCorrectAnswerOrdinal = MyPollingSlide.Question.FirstAnswerOrdinalWithCorrect()
-                ShowResults(MyCorrectAnswerOrdinal)
+                ShowResults(MyPollingSlide.Question.FirstAnswerOrdinalWithCorrect())
                 ShowAudienceMessage("")
 
                 ' A single-question session advances on its own instead of waiting for the

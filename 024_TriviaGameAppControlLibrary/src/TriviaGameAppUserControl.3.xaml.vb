@@ -477,13 +477,11 @@ Partial Public Class TriviaGameAppUserControl
 
     Private Sub NumberOfAnswersButton_Click(sender As Object, e As RoutedEventArgs)
         Dim NumberOfAnswersButton As Button
-        Dim ClickedButtonName As String
         Try
             ' This assumes the sender is a Button. Anything else fails the conversion and is
             ' reported by the handler below.
             NumberOfAnswersButton = sender
-            ClickedButtonName = NumberOfAnswersButton.Name
-            SetNumberOfAnswers(ClickedButtonName)
+            SetNumberOfAnswers(NumberOfAnswersButton.Name)
         Catch ex As Exception
             HandleException(ex, "NumberOfAnswersButton_Click", False)
         End Try

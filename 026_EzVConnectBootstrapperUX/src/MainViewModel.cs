@@ -719,8 +719,7 @@ namespace EzVConnectBootstrapperUX
         private void RunExecute()
         {
             System.Diagnostics.ProcessStartInfo mAELauncherInfo = new System.Diagnostics.ProcessStartInfo();
-            string path = GenericMembers.GetCloudeVoteExePath();
-            mAELauncherInfo.FileName = path; 
+            mAELauncherInfo.FileName = GenericMembers.GetCloudeVoteExePath(); 
             System.Diagnostics.Process.Start(mAELauncherInfo);
             ExitExecute();
         }

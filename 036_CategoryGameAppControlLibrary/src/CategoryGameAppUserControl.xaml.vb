@@ -1715,8 +1715,8 @@ Partial Public Class CategoryGameAppUserControl
             ' on slide ordinal N sitting at index N - 1.
             MyPollingSlide = MyPollingSession.Slides(MyPollingSession.Polls(MyPollingSession.MostRecentPollOrdinal - 1).SlideOrdinal - 1)
             ' The keypad poll is sized to this slide's answer count.
-            Dim RetVal As HardwarePollingManager.PollHeader = MyHardwarePollingManager.OpenPolling(MyPollingSlide.Question.Answers.Count)
-            RaiseEvent PollingSessionStarted(RetVal)
+            Dim OpenedPollHeader As HardwarePollingManager.PollHeader = MyHardwarePollingManager.OpenPolling(MyPollingSlide.Question.Answers.Count)
+            RaiseEvent PollingSessionStarted(OpenedPollHeader)
             ' This is checked before CurrentState is overwritten with OpenPolling a few lines
             ' down. That order is what lets PollTeamSlide get the team polling view.
             If CurrentState = StateEnumeration.PollTeamQuestion Then
@@ -1745,20 +1745,20 @@ Partial Public Class CategoryGameAppUserControl
     ''' </summary>
     Private Sub ClosePolling()
         Try
-            Dim RetVal As HardwarePollingManager.PollHeader = MyHardwarePollingManager.ClosePolling()
-            RaiseEvent PollingClosed(RetVal)
+            Dim ClosedPollHeader As HardwarePollingManager.PollHeader = MyHardwarePollingManager.ClosePolling()
+            RaiseEvent PollingClosed(ClosedPollHeader)
 
             'Persist Player Responses:
             Dim NewResponses As New BindingList(Of Response)
             Dim NewResponse As Response
-            Dim AllResponsesForOpenPoll = MyHardwarePollingManager.GetAllResponsesForPollID(RetVal.PollID, True)
-            For Each MaxResponse In AllResponsesForOpenPoll
+            Dim AllResponsesForOpenPoll = MyHardwarePollingManager.GetAllResponsesForPollID(ClosedPollHeader.PollID, True)
+            For Each KeypadResponse In AllResponsesForOpenPoll
                 NewResponse = New Response
-                NewResponse.ParticipantKey = MaxResponse.KeypadSerialNumber
-                NewResponse.SelectedAnswerOrdinal = MaxResponse.SelectedAnswerOrdinal
+                NewResponse.ParticipantKey = KeypadResponse.KeypadSerialNumber
+                NewResponse.SelectedAnswerOrdinal = KeypadResponse.SelectedAnswerOrdinal
                 ' Every response gets the time of closing, not the time its key was pressed.
                 NewResponse.RecordedDateTime = Now
-                NewResponse.KeypadID = MaxResponse.KeypadID
+                NewResponse.KeypadID = KeypadResponse.KeypadID
                 NewResponses.Add(NewResponse)
             Next
             ' Nothing is written when no keypad answered.

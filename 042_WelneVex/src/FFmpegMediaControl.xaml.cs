@@ -214,8 +214,7 @@ namespace WelneVex
         {
             try
             {
-                var span = Media.Position;
-                return span.TotalSeconds;
+                return Media.Position.TotalSeconds;
             }
             catch (Exception)
             {
@@ -229,8 +228,7 @@ namespace WelneVex
         {
             // Throws InvalidOperationException when NaturalDuration has no TimeSpan. Fractional
             // seconds are truncated, so 125.9 s gives 125.
-            var span = Media.NaturalDuration.TimeSpan;
-            return (uint)span.TotalSeconds;
+            return (uint)Media.NaturalDuration.TimeSpan.TotalSeconds;
         }
         public event PropertyChangedEventHandler PropertyChanged;
         public event Action MediaEnded;
