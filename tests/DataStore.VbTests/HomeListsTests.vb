@@ -34,7 +34,7 @@ Partial Public Class PollServiceTests
     Public Sub PolledTemplateStaysAndItsPollIsListed()
         Dim template = NewListedTemplate("100003")
 
-        ' The presenter's offline start and end (PollingSessionSetupAndControlWindow, MainWindow.8).
+        ' The presenter's offline start and end (PollingSessionSetupAndControlWindow, AppScreen.SaveAndResumeSession).
         Dim polling = LocalService.CreatePollingSession(Credential, template.SessionKey, "EzVote")
         Directory.CreateDirectory(LocalService.GetPollingSessionResourcesFolderAbsolutePath(Credential, polling.SessionKey, "\"))
         LocalService.ActivatePollingSession(Credential, polling.SessionKey)
@@ -53,7 +53,7 @@ Partial Public Class PollServiceTests
         Dim polling = NewPolledSession("Deleted from the archive")
         LocalService.ArchiveSession(Credential, polling.SessionKey, Session.SessionTypeEnumeration.Polling)
 
-        ' MainWindow.16: DoDeletePolls on the archived list, DoRestoreDeletedPolls on the deleted one.
+        ' MainWindow.ArchiveRestorePrompts: DoDeletePolls on the archived list, DoRestoreDeletedPolls on the deleted one.
         LocalService.SoftDeleteSession(Credential, polling.SessionKey, Session.SessionTypeEnumeration.Polling)
         Assert.Empty(ListedPolls(Session.SessionState.Archived))
         Assert.Equal({polling.SessionKey}, ListedPolls(Session.SessionState.Deleted))
@@ -79,7 +79,7 @@ Partial Public Class PollServiceTests
             New ARModels.Response With {.ParticipantKey = "2", .KeypadID = 2, .SelectedAnswerOrdinal = 2}})
         games.ClosePolling(played.SessionKey)
 
-        ' The start-up conversion (MainWindow.24 ConvertGamesPollToPollingSessions) finds it in the games folder.
+        ' The start-up conversion (MainWindow.PollSessionConversion ConvertGamesPollToPollingSessions) finds it in the games folder.
         Dim sessionFolder = Directory.GetDirectories(PathsLocator.GetFolderPath(PathsLocator.LocationNames.GamesFolderRoot)).Where(Function(f) f.Contains("App8")).
             SelectMany(Function(f) Directory.GetDirectories(f & "\PollingSessions")).Single()
         Assert.EndsWith("Session" & played.SessionKey, sessionFolder)
@@ -124,7 +124,7 @@ Partial Public Class PollServiceTests
             Dim templateId = client.UploadTemplate(New TemplateUploadViewModel With {.TemplateName = "Synced",
                 .Slides = New List(Of SlideViewModel) From {New SlideViewModel With {.SlideOrdinal = 1, .URL = New Uri(image).AbsoluteUri & "?v=1", .Questions = New List(Of QuestionViewModel) From {question}}}})
 
-            ' MainWindow.12 DownloadActiveTemplates, for each template the cloud lists.
+            ' MainWindow.TemplateSync DownloadActiveTemplates, for each template the cloud lists.
             Dim cloudService As New PollService(Repository, "teststorage", "key", GenericDataStore.DataStoreLocationEnumeration.Cloud, "v1", True)
             For Each info In client.GetTemplatesInfoByUserId()
                 cloudService.MoveSessionFromCloudDrive(Credential, info.TemplateId, Session.SessionTypeEnumeration.Template, Session.SessionState.Active)

@@ -12,7 +12,7 @@ Public Class ModelsTests
 
     <Fact>
     Public Sub GameSessionConvertsWithItsAnswerLabelsAndPolls()
-        ' The import of a game session (MainWindow.24): ConvertARModelSession, then AssignPollOrdinal.
+        ' The import of a game session (MainWindow.PollSessionConversion): ConvertARModelSession, then AssignPollOrdinal.
         Dim arSession As New ARModels.Session With {.SessionName = "Quiz"}
         Dim arSlide As New ARModels.Slide With {.SlideOrdinal = 2}
         arSlide.Question.QuestionText = "Capital?"
