@@ -1,7 +1,7 @@
 Partial Public Class MainLayout
 
     ''' <summary>
-    ''' Loads MainLayout.xaml. MainLayout.xaml.vb and MainLayout.10.xaml.vb hold the rest of what the
+    ''' Loads MainLayout.xaml. MainLayout.xaml.vb and MainLayout.ComponentConnector.xaml.vb hold the rest of what the
     ''' markup compiler makes from it (the element fields and Connect).
     ''' </summary>
     <System.Diagnostics.DebuggerNonUserCode(),
