@@ -2,7 +2,7 @@
 // Media Services can't be had here, so each account is a folder under a local root
 // (AZURE_MEDIA_STANDIN_ROOT, or a folder in local application data), each asset a folder named by
 // its id holding its files and a "name" file. Encoding jobs copy their input asset. Only the
-// members that 002_AzureMediaServicesLibrary calls are here.
+// members that AzureMediaServicesLibrary calls are here.
 using System;
 using System.Collections;
 using System.Collections.Generic;

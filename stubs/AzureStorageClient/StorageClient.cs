@@ -2,7 +2,7 @@
 // Azure storage can't be had here, so each account is a folder under a local root, each container
 // a folder in it, each blob a file, and a blob's metadata a "<blob>.metadata" file beside it
 // (name=value lines). The root is AZURE_STORAGE_STANDIN_ROOT, or a folder in local application data.
-// Only the members that 030_AzureBlobLibrary calls are here.
+// Only the members that AzureBlobLibrary calls are here.
 using System;
 using System.Collections.Generic;
 using System.Collections.Specialized;
