@@ -738,9 +738,12 @@ Public Class AppCenterServiceProxy
 
                 If File.Exists(LoginDataStoreFileFullPathName) Then
                     LoginFilestream = File.OpenRead(LoginDataStoreFileFullPathName)
-                    LoginSerializerFormatter = New BinaryFormatter
-                    LocalLoginDatastore = CType(LoginSerializerFormatter.Deserialize(LoginFilestream), LoginDataStore)
-                    LoginFilestream.Close()
+                    Try
+                        LoginSerializerFormatter = New BinaryFormatter
+                        LocalLoginDatastore = CType(LoginSerializerFormatter.Deserialize(LoginFilestream), LoginDataStore)
+                    Finally
+                        LoginFilestream.Close()
+                    End Try
                 End If
 
 
