@@ -430,8 +430,8 @@ Public Class ParticipantGroupItemViewModel
         Set(value As ResponseStateEnumeration)
             _ResponseState = value
 
-            ' DidNotRespond falls to Case Else, which clears the image but keeps the previous
-            ' colour, so resetting an item leaves its last vote colour showing.
+            ' DidNotRespond falls to Case Else, which clears the image and sets the did-not-vote
+            ' colour.
             Select Case _ResponseState
                 Case ResponseStateEnumeration.Yes
                     ResponseStateColor = VoteColorsViewModel.YesSolidColorBrush
@@ -443,6 +443,7 @@ Public Class ParticipantGroupItemViewModel
                     ResponseStateColor = VoteColorsViewModel.AbstainSolidColorBrush
                     ResponseStateImage = "Resources\Abstain_Icon.png"
                 Case Else
+                    ResponseStateColor = VoteColorsViewModel.DidNotVoteSolidColorBrush
                     ResponseStateImage = ""
             End Select
 
