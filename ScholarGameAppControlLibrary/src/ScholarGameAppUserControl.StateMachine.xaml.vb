@@ -250,10 +250,8 @@ Partial Public Class ScholarGameAppUserControl
 
     Private Sub InvokeNextState()
 
-        ' This copies the duration of the state being left, because the Select below sets the new
-        ' state's duration. A branch that needs a matching start value, as StartCountdown does,
-        ' has to set CurrentStateSecondsRemaining itself.
-        CurrentStateSecondsRemaining = CurrentStateDuration
+        ' The Select below sets the new state's duration, and CurrentStateSecondsRemaining is
+        ' set from it after the Select.
         CurrentState = NextState
         HideMessage()
 
@@ -418,7 +416,11 @@ Partial Public Class ScholarGameAppUserControl
 
         End Select
 
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        CurrentStateSecondsRemaining = CurrentStateDuration
+
+        If MyHardwarePollingManager.DemoMode = False Then
+            DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        End If
 
 
     End Sub
@@ -687,7 +689,9 @@ Partial Public Class ScholarGameAppUserControl
 
         End Select
 
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        If MyHardwarePollingManager.DemoMode = False Then
+            DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        End If
 
         Select Case CurrentState
 
