@@ -314,13 +314,13 @@ Partial Public Class ScholarGameAppUserControl
 
     Public Sub ConfirmBaseHasBeenDetected()
         Try
-            ' The demo indicator is collapsed again as soon as timer setup returns, before
-            ' StartScholarGame, whatever the mode.
+            ' The demo indicator is collapsed as soon as timer setup returns, before
+            ' StartScholarGame, unless the manager is in demo mode.
             If MyHardwarePollingManager.DemoMode Then
                 DemoModeIndicatorElement.Visibility = Windows.Visibility.Visible
             End If
             AutoDetectBase_Completed()
-            DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+            If Not MyHardwarePollingManager.DemoMode Then DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
             StartScholarGame()
         Catch ex As Exception
             HandleException(ex, "Unable to initialize.", True)
@@ -344,9 +344,9 @@ Partial Public Class ScholarGameAppUserControl
             End If
             Dim TargetPowerPointTemplateRelativeFileName As String = String.Empty
             Dim TargetPowerPointTemplateFileName As String = String.Empty
-            ' hh is the 12-hour clock and the stamp stops at minutes. Two launches in the same
-            ' minute, or at 02:05 and 14:05 on the same day, produce the same file name.
-            Dim TimeStamp As String = Now.ToString("yyyy_MMM_dd@hh_mm")
+            ' HH is the 24-hour clock and the stamp runs to seconds, so each launch gets its
+            ' own file name.
+            Dim TimeStamp As String = Now.ToString("yyyy_MMM_dd@HH_mm_ss")
             Select Case MyGameAppViewModel.GameBoardStyle
                 ' All three board styles currently copy the same template to the same kind of
                 ' target name.
