@@ -136,6 +136,7 @@ Partial Public Class ScholarGameAppUserControl
 
     Catch ex As Exception
       HandleException(ex, "CreateSession", False)
+      Return Nothing
     End Try
 
     Return MyTemplateSessionForEditing
