@@ -112,7 +112,7 @@ Public Class AddOnlineParticipantPopup
 
             For Each kv In ParticipantData
                 If kv.Key <> "Weight" AndAlso Not String.IsNullOrWhiteSpace(kv.Value) AndAlso
-                    Not participant.ContainsValue(kv.Value) Then
+                    Not participant.ContainsKey(kv.Key) Then
                     participant.Add(kv.Key, kv.Value)
                 End If
             Next
@@ -149,9 +149,11 @@ Public Class AddOnlineParticipantPopup
 
         If (e.DataObject.GetDataPresent(GetType(String))) Then
             Dim text = CStr(e.DataObject.GetData(GetType(String)))
-            ' Pasted text is checked on its own, not merged with the existing text, and anything
-            ' that is not text is refused.
-            If Not NumericInputHelper.IsDeciamlText(text) Then
+            Dim textBox = CType(sender, TextBox)
+            Dim combined = textBox.Text.Remove(textBox.SelectionStart, textBox.SelectionLength).Insert(textBox.SelectionStart, text)
+            ' Pasted text is checked together with the text it joins, and anything that is not
+            ' text is refused.
+            If Not NumericInputHelper.IsDeciamlText(combined) Then
                 e.CancelCommand()
             End If
         Else
