@@ -29,7 +29,7 @@ Public Class EnumToBooleanMatchingConverter
         Dim stringParameter = parameter.ToString()
         ' Unchecking returns Nothing. The parameter must name a member of targetType, or
         ' Enum.Parse throws.
-        If boolValue Then Return [Enum].Parse(targetType, stringParameter)
+        If boolValue Then Return [Enum].Parse(targetType, stringParameter, True)
 
         Return Nothing
     End Function
