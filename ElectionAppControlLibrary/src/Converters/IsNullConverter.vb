@@ -11,7 +11,7 @@ Friend Class IsNullConverter
 
     Public Function Convert(values As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
 
-        If values = Nothing Then
+        If values Is Nothing Then
             Return True
         Else
             Return False
