@@ -563,7 +563,6 @@ Partial Public Class ElectionAppUserControl
             Else
                 DemoModeIndicatorElement.Visibility = Visibility.Collapsed
             End If
-            DemoModeIndicatorElement.Visibility = Visibility.Collapsed
         Catch ex As System.Exception
             HandleException(ex, "ToggleDemoMode()", False)
         End Try
