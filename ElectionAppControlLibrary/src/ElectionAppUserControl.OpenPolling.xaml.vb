@@ -434,7 +434,7 @@ Partial Public Class ElectionAppUserControl
                         CreateDirectoryPath(_MyPollingSessionResourcesPath & "\")
                         createLogoImage(slidePath)
                         If CurrentGridType = ElectionAppEnums.VotingGridTypeEnum.AnswersGrid Then
-                            _MyPollingSession.Slides.Add(GetNewSlide(Me.MyAnswersList, CurrentMultiVoteSettings.IsEnabled)) 'Adds Cached answers 1, 2, 3, ...
+                            _MyPollingSession.Slides.Add(GetNewSlide(Me.MyAnswersList, CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled)) 'Adds Cached answers 1, 2, 3, ...
                         Else
                             _MyPollingSession.Slides.Add(GetNewSlide(_CustomAnswerText1Str, _CustomAnswerText2Str, _CustomAnswerText3Str))
                         End If
@@ -523,7 +523,7 @@ Partial Public Class ElectionAppUserControl
                 slide.initials = initials
                 _MyPollingSession = _MyLocalPollService.PutPollingSession(MyLocalCredential, _MyPollingSession.SessionKey, _MyPollingSession)
 
-                _MyLocalPollService.UpdatePolledQuestionResult(MyLocalCredential, _MyPollingSession.SessionKey, _ActivePollSlideOrdinal, StatusText)
+                _MyLocalPollService.UpdatePolledQuestionResult(MyLocalCredential, _MyPollingSession.SessionKey, ordinal, result_status)
 
 
                 log_message = Environment.NewLine & "********************Updating already polled Question***********************" & Environment.NewLine
@@ -555,17 +555,17 @@ Partial Public Class ElectionAppUserControl
                 SetAppCredentialsObj(creds)
             End If
             _MyPollingSession = _MyLocalPollService.GetPollingSession(MyLocalCredential, "0")
-            ' The slide image is created only when a new session is started here. Otherwise the
-            ' existing resources folder is reused.
+            ' A new session is started here when none exists. Otherwise the existing resources
+            ' folder is reused.
             If IsNothing(_MyPollingSession) Then
                 InitializePollingSession()
-
-                Dim slidePath = _MyPollingSessionResourcesPath & "\Slide" & _ActivePollSlideOrdinal & ".jpg"
-                CreateDirectoryPath(_MyPollingSessionResourcesPath & "\")
-                createLogoImage(slidePath)
             End If
 
             If String.IsNullOrEmpty(_MyPollingSessionResourcesPath) Then _MyPollingSessionResourcesPath = _MyLocalPollService.GetPollingSessionResourcesFolderAbsolutePath(MyLocalCredential, _MyPollingSession.SessionKey, "\")
+
+            Dim slidePath = _MyPollingSessionResourcesPath & "\Slide" & _ActivePollSlideOrdinal & ".jpg"
+            CreateDirectoryPath(_MyPollingSessionResourcesPath & "\")
+            createLogoImage(slidePath)
 
             _MyPollingSession.Slides.Add(GetNewPreVoteSlide(Topic, Notes, MotionSelectedItem, SecondSelectedItem, result_status))
             _MyPollingSession = _MyLocalPollService.PutPollingSession(MyLocalCredential, _MyPollingSession.SessionKey, _MyPollingSession)
