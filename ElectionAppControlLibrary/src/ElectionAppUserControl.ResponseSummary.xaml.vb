@@ -166,6 +166,10 @@ Partial Public Class ElectionAppUserControl
             'update numberic totals. Inculdes the Numeric, Percent. 
             ProcessNumericOrPercentResults(responses, responsePerAnswer)
 
+            'total weight of the participants that didn't vote plus the weighted responses
+            _TotalParticipantResponseWeight = MyParticipants.Where(Function(p) p.HasParticipantVoted = False).Sum(Function(p) p.Weight) +
+                                                weightedResponsePerAnswer.Sum
+
             'update weighted totals
             ProcessWeightedResults(responses, weightedResponsePerAnswer)
 
@@ -337,13 +341,13 @@ Partial Public Class ElectionAppUserControl
 
             Dim answers = MyAnswersList.ToList()
             ' A custom tie rule applies when the topic rule is Custom with a custom sub-rule
-            ' number, or is SessionRule with that flag while the session rule is Custom. Then
+            ' number, or is SessionRule while the session rule is Custom with that flag. Then
             ' UpdatePollResult gets the top vote count instead of a percentage.
             Dim hasSessionCustomTieRule As Boolean = CurrentTopicVotingRule IsNot Nothing AndAlso
                 ((CurrentTopicVotingRule.Rule = VotingRuleEnum.Custom AndAlso CurrentTopicVotingRule.IsCustomSubRuleNumber) OrElse
                 (CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso
-                 CurrentTopicVotingRule.IsCustomSubRuleNumber AndAlso
                  _SessionVotingRule IsNot Nothing AndAlso
+                 _SessionVotingRule.IsCustomSubRuleNumber AndAlso
                  _SessionVotingRule.Rule = VotingRuleEnum.Custom))
 
             Dim totalResponseCount = answers.Sum(Function(ans) If((DefaultResultType = ResultsTypeEnumeration.Numeric OrElse DefaultResultType = ResultsTypeEnumeration.Percent), ans.AbsoluteVotes, ans.WeightedVotes))
