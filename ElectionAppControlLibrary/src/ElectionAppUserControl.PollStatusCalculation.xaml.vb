@@ -209,7 +209,7 @@ Partial Public Class ElectionAppUserControl
             ' Percent result types use head counts; the weighted types use weights.
             Dim votingResultFunc As Func(Of ElectionAnswer, Decimal) = Function(ans)
                                                                            If (Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.Custom AndAlso Me.CurrentTopicVotingRule.IsCustomSubRuleNumber) OrElse (
-                                                    Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso Me.CurrentTopicVotingRule.IsCustomSubRuleNumber AndAlso _SessionVotingRule.Rule = VotingRuleEnum.Custom) Then
+                                                    Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso If(_SessionVotingRule?.IsCustomSubRuleNumber, False) AndAlso _SessionVotingRule.Rule = VotingRuleEnum.Custom) Then
                                                                                Return If(Me.DefaultResultType = ResultsTypeEnumeration.Numeric OrElse Me.DefaultResultType = ResultsTypeEnumeration.Percent, ans.AbsoluteVotes, ans.WeightedVotes)
                                                                            End If
 
@@ -228,11 +228,11 @@ Partial Public Class ElectionAppUserControl
             ' types.
             Dim allVoteCompleteMinVoted As Decimal = If(answersList.Count <= 2, 0, answersList.Min(Function(ans) ans.AbsoluteVotes))
             Dim minVoteAnswers As List(Of ElectionAnswer) = answersList.Where(Function(a) a.AbsoluteVotes = allVoteCompleteMinVoted).ToList()
-            Dim total As Integer = GetTotalForResultCalculation(pollSlideOrdinal)
+            Dim total As Integer = CInt(Math.Ceiling(GetTotalForResultCalculation(pollSlideOrdinal)))
 
             ' A raw-vote maximum goes in the second argument of UpdatePollResult and a percentage
             ' in the first, matching what votingResultFunc returned.
-            If (Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.Custom AndAlso Me.CurrentTopicVotingRule.IsCustomSubRuleNumber) OrElse (Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso Me.CurrentTopicVotingRule.IsCustomSubRuleNumber AndAlso _SessionVotingRule.Rule = VotingRuleEnum.Custom) Then
+            If (Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.Custom AndAlso Me.CurrentTopicVotingRule.IsCustomSubRuleNumber) OrElse (Me.CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso If(_SessionVotingRule?.IsCustomSubRuleNumber, False) AndAlso _SessionVotingRule.Rule = VotingRuleEnum.Custom) Then
 
                 UpdatePollResult(0, winningVotesCount)
             Else
