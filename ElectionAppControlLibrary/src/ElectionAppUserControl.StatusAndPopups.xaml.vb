@@ -261,7 +261,7 @@ Partial Public Class ElectionAppUserControl
                     ' set. Otherwise the raw Yes count or weight is compared against the same
                     ' defined value as a threshold, e.g. 7 Yes votes pass a threshold of 7. With a
                     ' threshold of 0, a topic with no votes (0 >= 0) is marked passed.
-                    IsPollPassed = If(CurrentTopicVotingRule.IsCustomSubRulePercent,
+                    IsPollPassed = If(If(CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule, _SessionVotingRule.IsCustomSubRulePercent, CurrentTopicVotingRule.IsCustomSubRulePercent),
                                   If(winnerPercentage >= passPercentage, True, False),
                                   If(winnerVotes >= passPercentage, True, False))
                     Return
