@@ -193,10 +193,9 @@ Partial Public Class ElectionAppUserControl
 
         ' Binary search on font size between 2 and 250. Each pass tries the midpoint and
         ' halves the range: the first try is 126, and if that is too tall the next is 64. It
-        ' stops once the measured height is within 0.5 px of the target. The pass count comes
-        ' from VoteSummaryRefreshDebounceMs; if that is zero or less, the loop does not run
-        ' and NoGridFontSize keeps its previous value.
-        For i As Integer = 0 To VoteSummaryRefreshDebounceMs - 1  ' Adjust the number of iterations as needed
+        ' stops once the measured height is within 0.5 px of the target, or once the search
+        ' range is narrower than that tolerance.
+        Do While maxFontSize - minFontSize > toleranceFont
             NoGridFontSize = (minFontSize + maxFontSize) / 2
             ' Measuring with infinite width and height gives the text's unconstrained size, so
             ' the height compared below is not limited by the panel.
@@ -205,13 +204,13 @@ Partial Public Class ElectionAppUserControl
             Dim difHeight = desiredFontSize.Height - desiredHeight
             Dim absoluteDifHeight = Math.Abs(difHeight)
             If absoluteDifHeight < toleranceFont Then
-                Exit For
+                Exit Do
             ElseIf desiredFontSize.Height < desiredHeight Then
                 minFontSize = NoGridFontSize
             Else
                 maxFontSize = NoGridFontSize
             End If
-        Next
+        Loop
 
 
 
@@ -316,7 +315,7 @@ Partial Public Class ElectionAppUserControl
 
             End If
         Catch ex As Exception
-
+            Me.HandleException(ex, "ShowToastMessageLocal()", False)
         End Try
 
     End Sub
@@ -408,11 +407,11 @@ Partial Public Class ElectionAppUserControl
         Dim rowValue As Integer
         Dim colValue As Integer
 
-        ' A size is accepted only when both values parse as integers and neither exceeds 20.
+        ' A size is accepted only when both values parse as integers between 1 and 20.
         If Integer.TryParse(SetRows, rowValue) AndAlso Integer.TryParse(SetCols, colValue) Then
-            ' Check if both inputs are less than or equal to 20
-            If rowValue > 20 OrElse colValue > 20 Then
-                RaiseEvent ShowToastMessage("Both Row and Column values must be 20 or less.", "Input Validation", 2000)
+            ' Check if both inputs are between 1 and 20
+            If rowValue > 20 OrElse colValue > 20 OrElse rowValue < 1 OrElse colValue < 1 Then
+                RaiseEvent ShowToastMessage("Both Row and Column values must be between 1 and 20.", "Input Validation", 2000)
                 Return
             End If
         Else
