@@ -75,7 +75,7 @@ Partial Public Class ElectionAppUserControl
         Try
 
 
-            If CurrentMultiVoteSettings.IsEnabled Then
+            If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
                  Dim pollResponses As List(Of PollModels.Response)
                 ' The multi-vote manager commits under the lock before its responses are read, so
                 ' the list sent below matches what was committed. The service calls run outside
@@ -152,6 +152,7 @@ Partial Public Class ElectionAppUserControl
 
             ' Save scoring mode for the poll
             state.Force100Percent = Force100Percent
+            state.BlockingEnabled = Me.BlockingEnabled
 
             state.isScreenShotSaved = ScreenShotSavingEnabled
 
@@ -234,7 +235,7 @@ Partial Public Class ElectionAppUserControl
             state.ResultsDisplayIndex = ResultsDisplaySelectedIndex
 
             ' Save Topic and Session Rules (voting rules, bubbles to the session level, topic level)
-            state.SessionVotingRule = _SessionVotingRule.Clone()
+            state.SessionVotingRule = _SessionVotingRule?.Clone()
             state.TopicVotingRule = Me.CurrentTopicVotingRule.Clone()
             state.PollSlideOrdinal = _ActivePollSlideOrdinal
             
@@ -313,7 +314,7 @@ Partial Public Class ElectionAppUserControl
             Me.TotalVoteCount = state.TotalVoteCount
             Me.StatusText = state.StatusText
             Me.CurrentTopicVotingRule = state.TopicVotingRule.Clone()
-            _SessionVotingRule = state.SessionVotingRule.Clone()
+            _SessionVotingRule = state.SessionVotingRule?.Clone()
             ' The status bar is treated as a screenshot result when any saved answer text contains
             ' the current status text.
             Dim isScreenShot As Boolean = state.Answers IsNot Nothing AndAlso state.Answers.Any(Function(a) a.AnswerText.Contains(StatusText))
