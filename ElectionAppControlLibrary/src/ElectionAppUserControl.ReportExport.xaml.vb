@@ -87,7 +87,7 @@ Partial Public Class ElectionAppUserControl
                     Await SaveElementContentToJPGFileAsync(ElementDefiningScreenShotArea, ExportFolder & "\Image" & CStr(ProgressActivity) & ".jpg")
                     DisplayNextPageOfParticipants(True)
                     ' Reports the page now shown, e.g. after Image1 of 4 pages, 50.
-                    ScreenshotProgress = (CDbl(ProgressActivity + 1) / TotalPages) * 100
+                    ScreenshotProgress = Math.Min((CDbl(ProgressActivity + 1) / TotalPages) * 100, 100)
 
                 Next
 
@@ -150,8 +150,11 @@ Partial Public Class ElectionAppUserControl
                 SnapshotImageJpegCreator.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(MyImageRenderer))
                 'Write images to jpg (or another format)
                 Dim AsSaved As Stream = System.IO.File.Create(JPGFullPathFileName)
-                SnapshotImageJpegCreator.Save(AsSaved)
-                AsSaved.Close()
+                Try
+                    SnapshotImageJpegCreator.Save(AsSaved)
+                Finally
+                    AsSaved.Close()
+                End Try
             Catch ex As Exception
                 HandleException(ex, "SaveElementContentToJPGFileAsync()", False)
             End Try
