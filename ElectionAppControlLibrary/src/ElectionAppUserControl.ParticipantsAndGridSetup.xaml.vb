@@ -230,7 +230,9 @@ Partial Public Class ElectionAppUserControl
         Try
             If sortingColumn.Equals("Last Name", StringComparison.OrdinalIgnoreCase) Then
                 Dim firstParticipant As GridParticipant = MyParticipants.FirstOrDefault()
-                Dim hasNameDescriptor As Boolean? = firstParticipant?.Descriptors.Keys.Any(Function(key) key.Equals("Last Name", StringComparison.OrdinalIgnoreCase))
+                Dim hasNameDescriptor As Boolean? = If(firstParticipant Is Nothing, CType(Nothing, Boolean?),
+                                                       firstParticipant.Descriptors IsNot Nothing AndAlso
+                                                       firstParticipant.Descriptors.Keys.Any(Function(key) key.Equals("Last Name", StringComparison.OrdinalIgnoreCase)))
                 ' Inverted here, so True means the first participant has no "Last Name"
                 ' descriptor. An empty MyParticipants leaves it Nothing, and the column is then
                 ' kept.
@@ -260,10 +262,11 @@ Partial Public Class ElectionAppUserControl
 
         Catch ex As Exception
             HandleException(ex, "SortOnlineGroup()", False)
+            Return groupItems
         End Try
 
-        ' An empty input or an exception returns an empty collection. The caller assigns this to
-        ' GroupItems, so a failed sort leaves the group with no rows.
+        ' An empty input returns an empty collection. On an exception the original items are
+        ' returned, so a failed sort leaves the group's rows in place.
         Return New ObservableCollection(Of GridParticipant)()
     End Function
 
@@ -284,9 +287,10 @@ Partial Public Class ElectionAppUserControl
 
         Catch ex As Exception
             HandleException(ex, "SortOfflineGroup()", False)
+            Return groupItems
         End Try
-        ' As with the online sort, an exception here returns an empty collection, and the group
-        ' loses its rows.
+        ' As with the online sort, an exception here returns the original items, and an empty
+        ' input an empty collection.
         Return New ObservableCollection(Of GridParticipant)()
 
     End Function
