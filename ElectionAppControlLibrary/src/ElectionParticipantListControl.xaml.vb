@@ -79,8 +79,10 @@ Partial Public Class ElectionParticipantListControl
         If e.DataObject.GetDataPresent(GetType(String)) Then
             Dim text = CType(e.DataObject.GetData(GetType(String)), String)
 
-            ' Only the pasted text is checked, not the text it joins.
-            If Not IsDeciamlText(text) Then
+            Dim textBox = CType(sender, TextBox)
+            Dim combined = textBox.Text.Remove(textBox.SelectionStart, textBox.SelectionLength).Insert(textBox.SelectionStart, text)
+            ' The pasted text is checked together with the text it joins.
+            If Not IsDeciamlText(combined) Then
                 e.CancelCommand()
             End If
         Else
@@ -295,6 +297,9 @@ Partial Public Class ElectionParticipantListControl
         End If
 
         'Empty SortDescriptions everytime to prevent multiple sort description
+        If SortDescriptions Is SortDescriptionsProperty.DefaultMetadata.DefaultValue Then
+            SortDescriptions = New ObservableCollection(Of SortDescription)
+        End If
         SortDescriptions.Clear()
         SortDescriptions.Add(New SortDescription(sortMemberPath, currentSortDirection.Value))
         ' Reset sort icon of other columns 
