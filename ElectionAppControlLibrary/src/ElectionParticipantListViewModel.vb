@@ -784,7 +784,7 @@ Public Class ElectionParticipantListViewModel
 #Region "Add Keypad Range Button Handler"
     ''' <summary>
     ''' Both fields are required and must be non-zero with From below To. If CInt cannot convert
-    ''' either text, the exception reaches the empty Catch and no message is shown.
+    ''' either text, the Catch shows a message asking for a valid range.
     ''' </summary>
     Public Sub AddKeypadRange_Handler()
         Try
@@ -810,14 +810,17 @@ Public Class ElectionParticipantListViewModel
                 ShowExceptionMsg = True
             End If
         Catch ex As Exception
+            ExceptionMessage = "Please enter a valid range, e.g. 1 and 100, or 45 and 220."
+            ShowExceptionMsg = True
         End Try
     End Sub
 
     Public Sub AddKeypadRange(ByVal startingKeypadId As Integer, ByVal endingKeypadId As Integer)
-        ' Category_Color is shared by every GridParticipant. Clearing it drops every category
-        ' colour already chosen, not just those of this range, and only the blank category is
-        ' reseeded as white.
-        GridParticipant.Category_Color.Clear()
+        ' Category_Color is shared by every GridParticipant. It is cleared only when the list is
+        ' empty, so colours already chosen are kept, and the blank category is seeded as white.
+        If _participantList.Count = 0 Then
+            GridParticipant.Category_Color.Clear()
+        End If
         If Not GridParticipant.Category_Color.ContainsKey("") Then
             GridParticipant.Category_Color.Add("", New SolidColorBrush(CType(ColorConverter.ConvertFromString("#FFFFFF"), Color)))
         End If
@@ -1235,6 +1238,7 @@ Public Class ElectionParticipantListViewModel
             Dim fileName As String = filePath.Substring(filePath.LastIndexOf("\") + 1)
 
             If filePath <> "" Then
+                Try
                 ' An existing file at the chosen path is deleted before the new records are
                 ' written.
                 If (File.Exists(filePath)) Then
@@ -1252,6 +1256,10 @@ Public Class ElectionParticipantListViewModel
                     resultFile.Records.Add(item.DisplaySN & "," & item.Weight & "," & item.FirstName & "," & item.LastName & "," & item.Category)
                 Next
                 resultFile.SaveRecordsAsFile(True)
+                Catch ex As Exception
+                    HandleException(ex, "ExportParticipantList_Handler", False)
+                    RaiseEvent ShowToastMessage("The participant list could not be exported.", "Error", 5000)
+                End Try
             End If
 
         Catch ex As Exception
@@ -1652,13 +1660,13 @@ Public Class ElectionParticipantListViewModel
 
             ResetOnlineParticipantData(clearSelectedName)
             ' All rows that share a ParticipantUniqueId become one dictionary holding only the
-            ' operator-visible keys. Any key containing OfflineSupportColumn is renamed "Keypad
+            ' operator-visible keys. The key equal to OfflineSupportColumn is renamed "Keypad
             ' ID". If two keys end up as "Keypad ID", ToDictionary throws the duplicate-key
             ' ArgumentException handled below.
             Dim data = group.ParticipantListData.GroupBy(Function(p) p.ParticipantUniqueId).
                 Select(Function(g)
                            Dim participantData As Dictionary(Of String, String) = g.Where(Function(i) i.IsOperatorVisible).
-                               ToDictionary(Function(i) If(i.Key.Contains(OfflineSupportColumn), "Keypad ID", i.Key), Function(i) i.Value)
+                               ToDictionary(Function(i) If(Not String.IsNullOrEmpty(OfflineSupportColumn) AndAlso i.Key = OfflineSupportColumn, "Keypad ID", i.Key), Function(i) i.Value)
                            ' Weight comes from the first row of the group. KeypadSerialNumber is
                            ' set to the unique id, replacing any value already stored under that
                            ' key.
@@ -1962,6 +1970,7 @@ Public Class ElectionParticipantListViewModel
             Dim temp = participants.OrderByDescending(Function(t) t.GetType().GetProperty(SortOfflineBy).GetValue(t, Nothing)).ToList()
             ParticipantList = New ObservableCollection(Of GridParticipant)(temp)
         End If
+        FilteredParticipants.Filter = AddressOf Filter
     End Function
 
     Public Function GetParticipantGroupOnlineViewModels(col As String) As ObservableCollection(Of ParticipantGroupModel)
@@ -1978,10 +1987,8 @@ Public Class ElectionParticipantListViewModel
             group.GroupColor = New SolidColorBrush(CType(ColorConverter.ConvertFromString(c.Value), Color))
             group.HeaderText = c.Key
             group.GroupItems = New ObservableCollection(Of GridParticipant)
-            ' Membership is tested against every descriptor value, not only column col. A
-            ' participant can therefore join a group because of another column's value, and can
-            ' appear in several groups.
-            Dim temp = lst.Where(Function(p) p.Descriptors.ContainsValue(c.Key))
+            ' Membership is tested against the value of column col only.
+            Dim temp = lst.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
             For Each t In temp
                 group.GroupItems.Add(t)
             Next
@@ -2029,7 +2036,7 @@ Public Class ElectionParticipantListViewModel
             group.HeaderText = c.Key
             group.GroupItems = New ObservableCollection(Of GridParticipant)
 
-            Dim temp = participantList.Where(Function(p) p.Descriptors.ContainsValue(c.Key))
+            Dim temp = participantList.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
             For Each t In temp
                 group.GroupItems.Add(t)
             Next
