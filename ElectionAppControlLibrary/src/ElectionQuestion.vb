@@ -113,7 +113,7 @@ Public Class ElectionQuestion
         End Get
         Set(ByVal value As Boolean)
             _isPolledTopicReSaved = value
-            NotifyPropertyChanged("isPolledTopicReSaveed")
+            NotifyPropertyChanged("isPolledTopicReSaved")
         End Set
     End Property
     Public ReadOnly Property HasPolled As Boolean
