@@ -20,7 +20,8 @@ Partial Public Class GroupVoteSummaryPopup
                 ViewModel.CloseSummary()
             End If
         Catch ex As Exception
-
+            System.Diagnostics.Trace.TraceError("GroupVoteSummaryPopup close failed: " & ex.ToString())
+            MessageBox.Show(ex.Message, "Close", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
     End Sub
 End Class
