@@ -120,15 +120,16 @@ Partial Public Class MainLayout
                         If AddTopicPopup.HasUnSavedData() Then
                             AddTopicPopup.ShowUnSavedDataMsg()
 
-                        ElseIf (Not IsPopupVisible(MainLayoutPopupType.ResumeOfflineSessionConfirmation) And IsPopupVisible(MainLayoutPopupType.ResumeOnlineSessionConfirmation)) Then
+                        ElseIf (Not IsPopupVisible(MainLayoutPopupType.ResumeOfflineSessionConfirmation) And Not IsPopupVisible(MainLayoutPopupType.ResumeOnlineSessionConfirmation)) Then
 
                             HidePopups()
                         End If
 
+                    Else
+
+
+                        HidePopups()
                     End If
-
-
-                    HidePopups()
 
                 Case Key.Space
                     ' Space stops polling through the same handler as the stop command.
