@@ -160,7 +160,7 @@ Partial Public Class MainLayout
 
         ' Settings are applied to all questions only after the new question has been added.
         If IsApplyAll Then
-            QuestionViewModel.ApplySettingsToALL(answer, multivoteSettings, gridSettings, groupingField, gridType, NoGridLayout, rule, Passing, isCustomSubRulePercent, IgnNonVoters, vtOverwrite, False)
+            QuestionViewModel.ApplySettingsToALL(answer, multivoteSettings, gridSettings, groupingField, gridType, NoGridLayout, rule, Passing, isCustomSubRulePercent, IgnNonVoters, vtOverwrite, IsAnonymousVoting)
         End If
         ' The text is cleared so the next topic starts empty.
         QuestionViewModel.QuestionText = String.Empty
