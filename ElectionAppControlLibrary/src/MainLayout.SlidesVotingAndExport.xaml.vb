@@ -149,7 +149,7 @@ Partial Public Class MainLayout
         Dim ms As MemoryStream = New MemoryStream()
         ' The image is encoded as JPEG to match the slide's "JPG" ImageType.
         img.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-        Return Convert.ToBase64String(ms.GetBuffer())
+        Return Convert.ToBase64String(ms.ToArray())
     End Function
 
 
