@@ -75,6 +75,7 @@ Partial Public Class PreVote
       _model.updateMotionMember(s.SelectedItem)
       StartTimmerButton.Focus()
     Catch ex As Exception
+      System.Diagnostics.Trace.TraceError(ex.ToString())
     End Try
   End Sub
 
@@ -84,6 +85,7 @@ Partial Public Class PreVote
       Dim s As ComboBox = secondCombo
       _model.updateSecondMember(s.SelectedItem)
     Catch ex As Exception
+      System.Diagnostics.Trace.TraceError(ex.ToString())
     End Try
 
   End Sub
