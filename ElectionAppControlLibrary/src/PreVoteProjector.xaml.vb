@@ -28,9 +28,9 @@ Public Class PreVoteProjector
             
                 If desiredSize.Height < blockHeightAvailable - 10 Then
                     preVoteTopic.FontSize += 1
-                ElseIf (desiredSize.Height > blockHeightAvailable - 10) Then
+                ElseIf (desiredSize.Height > blockHeightAvailable) Then
                     preVoteTopic.FontSize -= 1
-                ElseIf (blockHeightAvailable - desiredSize.Height) < 10 And (blockHeightAvailable - desiredSize.Height) >= 0 Then
+                ElseIf (blockHeightAvailable - desiredSize.Height) <= 10 And (blockHeightAvailable - desiredSize.Height) >= 0 Then
                     Exit Do
                 End If
             
