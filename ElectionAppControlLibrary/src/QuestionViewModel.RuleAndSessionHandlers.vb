@@ -47,7 +47,8 @@ Partial Public Class QuestionViewModel
                 ShowExceptionMessage = True
             End If
         Catch ex As Exception
-            ShowExceptionMessage = False
+            ShowExceptionMessage = True
+            HandleException(ex, NameOf(SaveQuestionRuleCommand_Handler), True)
         End Try
     End Sub
 
