@@ -97,6 +97,10 @@ Partial Public Class QuestionViewModel
     Public Sub UpdateSelectedTopics()
         Dim firstSelectedTopic = _questionList.FirstOrDefault(Function(x) x.IsSelected)
         If firstSelectedTopic IsNot Nothing Then
+            If _questionList.Any(Function(x) x.IsSelected And x.PollingInProgress) Then
+                RaiseEvent QuestionDeleteSelectedConfirmationEvent(-1)
+                Return
+            End If
             For Each q As ElectionQuestion In _questionList
                 ' A selected topic that is being polled stops the bulk edit with the same -1
                 ' signal.
