@@ -187,6 +187,7 @@ Public Class SpeakerQueueViewModel
             ' Online, polling is closed on the shared control and the question list reset before
             ' the queue is handed back.
             If OnlineVoteElectionApp IsNot Nothing Then
+                RemoveHandler OnlineVoteElectionApp.OnlineVoteForSpeakerQueue, AddressOf OnlineResponseReceived
                 OnlineVoteElectionApp.OnClosePolling()
                 RaiseEvent ResetQuestionList()
             End If
@@ -432,19 +433,26 @@ Public Class SpeakerQueueViewModel
     Private Sub UpdateGrids()
         Try
             SyncLock _PollingResponses
-                _PollingResponses = MyHardwarePollingManager.GetAllResponsesForOpenPoll(50)
+                If MyHardwarePollingManager IsNot Nothing Then
+                    _PollingResponses = MyHardwarePollingManager.GetAllResponsesForOpenPoll(50)
+                End If
 
                 ' Fetched responses are applied only in demo mode; real keypad presses arrive
                 ' through KeypadResponseReceived.
-                If MyHardwarePollingManager.DemoMode Then
+                If MyHardwarePollingManager IsNot Nothing AndAlso MyHardwarePollingManager.DemoMode Then
                     UpdatePollResponsesForDemoParticipants(_PollingResponses)
                     For Each pollResponse As Response In _PollingResponses
-                        ProcessResponse(pollResponse.KeypadID, If(pollResponse.SelectedAnswerOrdinal = 1, Voter.SpeakInType.Favor, Voter.SpeakInType.Oppose))
+                        Dim DemoSide As Voter.SpeakInType = If(pollResponse.SelectedAnswerOrdinal = 1, Voter.SpeakInType.Favor, Voter.SpeakInType.Oppose)
+                        If Not (_DictionaryOfVoters.ContainsKey(pollResponse.KeypadID) AndAlso _DictionaryOfVoters(pollResponse.KeypadID).SpeakIn = DemoSide) Then
+                            ProcessResponse(pollResponse.KeypadID, DemoSide)
+                        End If
                     Next
                 End If
                 RefreshDisplayLists()
             End SyncLock
-        Catch
+        Catch ex As Exception
+            RefreshDisplayLists()
+            HandleException(ex, "UpdateGrids()", False)
         End Try
 
     End Sub
@@ -514,7 +522,7 @@ Public Class SpeakerQueueViewModel
         ' Clears any busy cursor so the screen is not left showing a wait state after a failure.
         Mouse.OverrideCursor = Nothing
 
-        RaiseEvent HandleExceptiions(TargetException, "SpeakerQueueViewModel", True)
+        RaiseEvent HandleExceptiions(TargetException, Message, IsFatal)
 
     End Sub
 
