@@ -12,7 +12,7 @@ Public Class TopicListImportExportManager
     Private Const USER_DEFINED_PASSING_PERCENTAGE_VALUE As Decimal = -9999D
     Public Function Import(fileName As String) As TownVoteSessionViewModel
 
-        Dim result As New TownVoteSessionViewModel
+        Dim result As TownVoteSessionViewModel = Nothing
         Try
             If Not File.Exists(fileName) Then
                 Throw New Exception("File does not exist [" & fileName & "].")
@@ -139,6 +139,13 @@ Public Class TopicListImportExportManager
         Catch ex As Exception
             HandleException(ex, "TopicListImportExportManager.ImportExcelTopics")
 
+        Finally
+            If ExcelApplication IsNot Nothing Then
+                ExcelApplication.DisplayAlerts = False
+                ExcelApplication.Quit()
+                If Marshal.IsComObject(ExcelApplication) Then Marshal.ReleaseComObject(ExcelApplication)
+                ExcelApplication = Nothing
+            End If
         End Try
     End Function
     ''' <summary>
@@ -179,15 +186,23 @@ Public Class TopicListImportExportManager
     Public Sub Export(topics As List(Of ElectionQuestion), sessionName As String, fileName As String, AppendToExistingFile As Boolean)
 
         Try
-            ' With AppendToExistingFile True, the new JSON text is written after any existing
-            ' content, while Import reads the whole file as a single document.
-            Using tw As New StreamWriter(fileName, AppendToExistingFile)
-                Dim serialized = JsonConvert.SerializeObject(New TownVoteSessionViewModel With {.VotingQuestions = ConvertElectionQuestionstoGeneralQuestion(topics), .SessionName = sessionName})
+            ' With AppendToExistingFile True, the new topics are added to the existing document's
+            ' topics, since Import reads the whole file as a single document.
+            Dim exportModel As New TownVoteSessionViewModel With {.VotingQuestions = ConvertElectionQuestionstoGeneralQuestion(topics), .SessionName = sessionName}
+            If AppendToExistingFile AndAlso File.Exists(fileName) Then
+                Dim existing = JsonConvert.DeserializeObject(Of TownVoteSessionViewModel)(File.ReadAllText(fileName))
+                If existing IsNot Nothing AndAlso existing.VotingQuestions IsNot Nothing Then
+                    existing.VotingQuestions.AddRange(exportModel.VotingQuestions)
+                    exportModel.VotingQuestions = existing.VotingQuestions
+                End If
+            End If
+            Using tw As New StreamWriter(fileName, False)
+                Dim serialized = JsonConvert.SerializeObject(exportModel)
                 tw.WriteLine(serialized)
             End Using
         Catch ex As Exception
             HandleException(ex, "TopicListImportExportManager.Export")
-
+            Throw
         End Try
 
     End Sub
@@ -284,15 +299,15 @@ Public Class TopicListImportExportManager
     End Sub
     ''' <summary>
     ''' VotingRule goes through Clone before ValidateCustomPassPercentageValue is turned off.
-    ''' Answers, GridSettings, MultiVoteSettings and NoGridLayout are assigned directly, so IsWinner
-    ''' is reset on whatever list topic.Answers returns.
+    ''' Answers are copied through JSON, so IsWinner is reset on the copy only; GridSettings,
+    ''' MultiVoteSettings and NoGridLayout are assigned directly.
     ''' </summary>
     Private Function ConvertElectionQuestionstoGeneralQuestion(topics As List(Of ElectionQuestion)) As List(Of GeneralElectionQuestion)
         Dim Result As New List(Of GeneralElectionQuestion)
         Dim tempQuestion As GeneralElectionQuestion
         For Each topic In topics
             tempQuestion = New GeneralElectionQuestion
-            tempQuestion.Answers = topic.Answers
+            tempQuestion.Answers = JsonConvert.DeserializeObject(Of List(Of ElectionAnswer))(JsonConvert.SerializeObject(topic.Answers))
             tempQuestion.GridSettings = topic.GridSettings
             tempQuestion.MultiVoteSettings = topic.MultiVoteSettings
             tempQuestion.NoGridLayout = topic.NoGridLayout
