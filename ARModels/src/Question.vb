@@ -169,7 +169,7 @@ Public Class Question
     End Property
 
     ''' <summary>
-    ''' Scans every answer without stopping, so the result is the ordinal of the last answer flagged
+    ''' Stops at the first answer flagged correct, so the result is the ordinal of the first answer flagged
     ''' correct in list order. Returns 1 when no answer is flagged or Answers is empty.
     ''' </summary>
     Public Function FirstAnswerOrdinalWithCorrect() As Integer
@@ -178,6 +178,7 @@ Public Class Question
             For Each Answer In Answers
                 If Answer.AnswerIsCorrect Then
                     Result = Answer.AnswerOrdinal
+                    Exit For
                 End If
             Next
         Catch ex As Exception
