@@ -292,9 +292,13 @@ Public Class ExcelHelper
 
             If imagePartCount = 1 Then
                 ' This is the first imagePart.
-                Dim generatedDrawing1 As New DocumentFormat.OpenXml.Spreadsheet.Drawing()
-                generatedDrawing1.Id = TargetDrawingsPart.GetIdOfPart(imagePart1)
-                TargetWorksheetDrawing.Append(New OpenXmlElement() {generatedDrawing1})
+                Dim parentWorksheetPart As WorksheetPart = TargetDrawingsPart.GetParentParts().OfType(Of WorksheetPart)().FirstOrDefault()
+                If parentWorksheetPart IsNot Nothing AndAlso parentWorksheetPart.Worksheet.GetFirstChild(Of DocumentFormat.OpenXml.Spreadsheet.Drawing)() Is Nothing Then
+                    Dim generatedDrawing1 As New DocumentFormat.OpenXml.Spreadsheet.Drawing()
+                    generatedDrawing1.Id = parentWorksheetPart.GetIdOfPart(TargetDrawingsPart)
+                    parentWorksheetPart.Worksheet.Append(New OpenXmlElement() {generatedDrawing1})
+                    parentWorksheetPart.Worksheet.Save()
+                End If
             End If
 
             ' Ids and names follow the image part count, so the third image gets Id 1027 and the
@@ -499,7 +503,7 @@ Public Class ExcelHelper
                 '
                 ' The WorksheetDrawingRootElement (OpenXmlPartRootElement) is created and insert Charts into it.
                 '
-                Dim worksheetDrawingRootElement As New Xdr.WorksheetDrawing
+                Dim worksheetDrawingRootElement As Xdr.WorksheetDrawing = If(targetDrawingsPart.WorksheetDrawing, New Xdr.WorksheetDrawing)
                 '
                 ' Save the worksheet.
                 ' SpreadhseetDocument.WorkbookPart.WorksheetParts.First.Save() does not save changes made to the DrawingsPart.
@@ -620,15 +624,7 @@ Public Class ExcelHelper
 
         Try
 
-            Dim workbook1 As Workbook
-            If Not IsNothing(TargetWorkbookPart.Workbook) = True Then
-
-                workbook1 = New Workbook
-
-            Else
-                workbook1 = TargetWorkbookPart.Workbook
-
-            End If
+            Dim workbook1 As New Workbook
 
             workbook1.AddNamespaceDeclaration("r", "http://schemas.openxmlformats.org/officeDocument/2006/relationships")
 
