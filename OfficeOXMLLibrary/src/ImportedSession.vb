@@ -150,9 +150,12 @@ Public Class ImportedSession
 
             If My.Computer.FileSystem.FileExists(PowerPointFileFullPathName) Then
                 Dim MyPPTXSlideToFileConvertor As New PPTXConvertor.PPTXSlideToImageFileConvertor
-                MyPPTXSlideToFileConvertor.SetFileName(PowerPointFileFullPathName)
-                ReturnSlideCount = MyPPTXSlideToFileConvertor.CreateImageFilesFromSlides(SlideJPGsFolderName, True, ImageFileType.JPG)
-                MyPPTXSlideToFileConvertor.ClosePPTProcessSafely()
+                Try
+                    MyPPTXSlideToFileConvertor.SetFileName(PowerPointFileFullPathName)
+                    ReturnSlideCount = MyPPTXSlideToFileConvertor.CreateImageFilesFromSlides(SlideJPGsFolderName, True, ImageFileType.JPG)
+                Finally
+                    MyPPTXSlideToFileConvertor.ClosePPTProcessSafely()
+                End Try
             Else
                 Throw New Exception("Can not create images.  File does not exist: " & PowerPointFileFullPathName)
             End If
@@ -235,11 +238,12 @@ Public Class ImportedSession
         Dim MinuteString As String = String.Empty
         Dim Hour24 As Integer = 0
         Dim AMorPM As String = String.Empty
+        Dim CurrentTime As DateTime = Now
 
         Try
 
             ' Month abbreviations are fixed English text and do not depend on the current culture.
-            Select Case Now.Month
+            Select Case CurrentTime.Month
                 Case 1
                     MonthString = "Jan"
                 Case 2
@@ -268,18 +272,18 @@ Public Class ImportedSession
 
             ' The Integer is converted to String implicitly; single digits are padded to two
             ' below.
-            DayString = Now.Day
+            DayString = CurrentTime.Day
             If DayString.Length = 1 Then
                 DayString = "0" & DayString
             End If
 
             ' Converts to a 12-hour clock: hour 0 becomes 12 am, 12 becomes 12 pm, and 13 becomes
             ' 01 pm.
-            If Now.Hour < 12 Then
-                Hour24 = Now.Hour
+            If CurrentTime.Hour < 12 Then
+                Hour24 = CurrentTime.Hour
                 AMorPM = "am"
             Else
-                Hour24 = Now.Hour - 12
+                Hour24 = CurrentTime.Hour - 12
                 AMorPM = "pm"
             End If
             If Hour24 = 0 Then
@@ -291,12 +295,12 @@ Public Class ImportedSession
                 HourString = "0" & HourString
             End If
 
-            MinuteString = Now.Minute
+            MinuteString = CurrentTime.Minute
             If MinuteString.Length = 1 Then
                 MinuteString = "0" & MinuteString
             End If
 
-            ReturnString = Now.Year & "_" & MonthString & "_" & DayString & "@" & AMorPM & "_" & HourString & "_" & MinuteString
+            ReturnString = CurrentTime.Year & "_" & MonthString & "_" & DayString & "@" & AMorPM & "_" & HourString & "_" & MinuteString
 
         Catch ex As Exception
             Throw New Exception("CurrentDateTimeAsString() ", ex)
