@@ -28,6 +28,7 @@ Public Class ImportedTextMessage
         End Get
         Set(ByVal value As DateTime)
             _RecordedDateTime = value
+            OnPropertyChanged("RecordedDateTime")
         End Set
     End Property
 
