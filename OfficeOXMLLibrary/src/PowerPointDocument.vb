@@ -90,7 +90,7 @@ Public Class PowerPointDocument
 
                         If Not MyPresentationDocument.PresentationPart.Presentation.PresentationExtensionList Is Nothing Then
                             For Each Item As DocumentFormat.OpenXml.Presentation.PresentationExtension In MyPresentationDocument.PresentationPart.Presentation.PresentationExtensionList
-                                For Each SectionLists As DocumentFormat.OpenXml.Office2010.PowerPoint.SectionList In Item.ChildElements
+                                For Each SectionLists As DocumentFormat.OpenXml.Office2010.PowerPoint.SectionList In Item.Elements(Of DocumentFormat.OpenXml.Office2010.PowerPoint.SectionList)()
                                     For Each PointerSection As DocumentFormat.OpenXml.Office2010.PowerPoint.Section In SectionLists
                                         NewPowerPointSection = New PowerPointSection
 
