@@ -265,7 +265,7 @@ Partial Public Class ResponseSummaryReportManager
             Dim SubtitleColor As New Color With {
                 .Val = "7F7F7F",
                 .ThemeColor = ThemeColorValues.Background1,
-                .ThemeShade = "A6"
+                .ThemeShade = "80"
             }
 
             Dim SubtitleBold As New Bold
