@@ -198,6 +198,7 @@ Partial Public Class ResponseSummaryReportManager
 				' from the first byte.
 				fileStream.Position = 0
 				QuestionImage = New System.Drawing.Bitmap(fileStream)
+				QuestionImage.Dispose()
 			End Using
 
 			' Only one BinaryWriter touches the part stream, and disposing it closes that stream.
