@@ -326,7 +326,7 @@ Partial Public Class ResponseSummaryReportManager
 
             'Add table footer row with totals
             Dim ratingValue As String = String.Empty
-            If IncludeRating Then
+            If IncludeRating AndAlso TargetQuestionResposneSummary.TotalResponseCount > 0 Then
                 ' TotalCount is the sum of ResponseCount * AnswerOrdinal, so this is the average
                 ' ordinal chosen. "/" divides as Double, so 3 answers at ordinal 1 and 2 at
                 ' ordinal 4 give (3 + 8) / 5 = "2.2".
