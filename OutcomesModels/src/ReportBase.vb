@@ -6,6 +6,7 @@
 Public MustInherit Class ReportBase
     Implements System.ComponentModel.INotifyPropertyChanged
 
+    <NonSerialized()> _
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
     Sub OnPropertyChanged(ByVal PropertyName As String)
         RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(PropertyName))
@@ -103,7 +104,7 @@ Public MustInherit Class ReportBase
     Sub New(ByVal GenerateKey As Boolean)
 
         Try
-            Me.ReportKey = Common.GenerateNewKey()
+            If GenerateKey Then Me.ReportKey = Common.GenerateNewKey()
             ReportDescendentProvidedConstructor()
 
         Catch ex As Exception
