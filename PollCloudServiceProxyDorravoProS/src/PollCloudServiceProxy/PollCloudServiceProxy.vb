@@ -1068,6 +1068,8 @@ Public Class PollCloudServiceProxy
                 ResultSession.SessionType = .SessionType
                 ResultSession.LastModifiedDate = .LastModifiedDate
                 ResultSession.SessionName = .SessionName
+                ResultSession.OriginalSessionKey = .OriginalSessionKey
+                ResultSession.WebParticipantCount = .WebParticipantCount
 
                 ' Unlike ToWCFSession, the result's lists are not created here. These loops add to
                 ' whatever lists the new PollModels.Session already holds.
