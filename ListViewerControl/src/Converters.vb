@@ -150,7 +150,7 @@ Friend Class Point2Converter
     End Function
 
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-        Return value * 0.2
+        Return value / 0.2
     End Function
 End Class
 
@@ -162,7 +162,7 @@ Friend Class Point3Converter
     End Function
 
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
-        Return value * 0.3
+        Return value / 0.33
     End Function
 End Class
 
