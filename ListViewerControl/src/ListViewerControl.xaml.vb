@@ -108,6 +108,9 @@ Partial Public Class ListViewerControl
                     btnDateDesc_Click(Nothing, Nothing)
                 Case SortOrderEnumeration.NotSorted
                     ' Do nothing
+                Case SortOrderEnumeration.Ordinal
+                    ReNavigate()
+                    btnOrdinalAsc_Click(Nothing, Nothing)
                 Case Else
                     btnDateDesc_Click(Nothing, Nothing)
             End Select
@@ -496,13 +499,14 @@ Partial Public Class ListViewerControl
     End Sub
     ''' <summary>
     ''' Each sort handler returns early when the order is already set. Resetting to NotSorted first
-    ''' forces the sort and ReNavigate to run again. If the saved order is NotSorted, the setter
-    ''' does nothing and no page is shown.
+    ''' forces the sort and ReNavigate to run again. If the saved order is NotSorted, the current
+    ''' page is shown without sorting.
     ''' </summary>
     Private Sub ReSortListItems()
         Dim oldSort As SortOrderEnumeration = _SortOrder
         _SortOrder = SortOrderEnumeration.NotSorted
         SortOrder = oldSort
+        If oldSort = SortOrderEnumeration.NotSorted Then ReNavigate()
     End Sub
     Private Sub ReNavigate()
         ' The handler is detached so that changing CurrentPageNumber here does not cause a second
@@ -548,6 +552,9 @@ Partial Public Class ListViewerControl
         End If
         ' Filtering changes the item order and count, so the list is re-sorted and shown from page
         ' 1.
+        _totalPages = Math.Ceiling(_items.Count / _pageSize)
+        PageNumbers = Enumerable.Range(1, _totalPages).ToList
+        ShowPagination = _totalPages > 1
         _LoadFirstPage = True
         ReSortListItems()
     End Sub
@@ -596,6 +603,7 @@ Partial Public Class ListViewerControl
     Public Sub LoadItems(ByVal items As List(Of ListItemViewModel), Optional ByVal delayDisplayingItems As Boolean = True)
         Try
             _items = items
+            _unFilteredItems = New List(Of ListItemViewModel)
             AllTags = New ObservableCollection(Of Tag)(GetAllAvailableTags)
             UnselectAll()
             ' For example, 100 items with 48 per page gives 2.08, which rounds up to 3 pages. An
