@@ -265,10 +265,11 @@ Public Class ARServiceForFileSystem
 
     Private Sub SerializeSessionToFile(TargetSession As ARModels.Session, TargetFilePath As String)
         Try
-            Dim MyFileStream As IO.Stream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            MyFormatter.Serialize(MyFileStream, TargetSession)
-            MyFileStream.Close()
+            Using MyFileStream As IO.Stream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
+                Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                MyFormatter.Serialize(MyFileStream, TargetSession)
+                MyFileStream.Close()
+            End Using
         Catch ex As Exception
             Throw New Exception("Unable to store session. [SerializeSessionToFile()] ", ex)
         End Try
@@ -277,10 +278,12 @@ Public Class ARServiceForFileSystem
     Private Function DeserializeSessionFromFile(TargetFileName As String) As ARModels.Session
         Try
             If IO.File.Exists(TargetFileName) Then
-                Dim MyFileStream As IO.Stream = IO.File.OpenRead(TargetFileName)
-                Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                Dim MyResult As ARModels.Session = MyFormatter.Deserialize(MyFileStream)
-                MyFileStream.Close()
+                Dim MyResult As ARModels.Session
+                Using MyFileStream As IO.Stream = IO.File.OpenRead(TargetFileName)
+                    Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    MyResult = MyFormatter.Deserialize(MyFileStream)
+                    MyFileStream.Close()
+                End Using
                 MyResult.UpdateSlideBackgroundImageFileFullPaths(TargetFileName.Substring(0, TargetFileName.LastIndexOf(PathDelimiter) + 1) & ResourcesFolderName, PathDelimiter)
                 Return MyResult
             Else
@@ -490,10 +493,11 @@ Public Class ARServiceForFileSystem
 
     Private Sub SerializeResponseToFile(TargetResponse As ARModels.Response, TargetFilePath As String)
         Try
-            Dim MyFileStream As IO.Stream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            MyFormatter.Serialize(MyFileStream, TargetResponse)
-            MyFileStream.Close()
+            Using MyFileStream As IO.Stream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
+                Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                MyFormatter.Serialize(MyFileStream, TargetResponse)
+                MyFileStream.Close()
+            End Using
         Catch ex As Exception
             Throw New Exception("Unable to store session. [SerializeResponseToFile()] ", ex)
         End Try
@@ -723,7 +727,7 @@ Public Class ARServiceForFileSystem
     Public Function ReCaclulateTeamScores(TargetSessionKey As String) As ARModels.Session
         Dim MySession As ARModels.Session
         Try
-            Dim MySlideScore As Integer = 0
+            Dim MySlideScore As Single = 0
 
             MySession = GetPollingSession(TargetSessionKey)
 
@@ -836,11 +840,12 @@ Public Class ARServiceForFileSystem
     Private Function DeserializeResponseFromFile(TargetFileName As String) As ARModels.Response
         Try
             If IO.File.Exists(TargetFileName) Then
-                Dim MyFileStream As IO.Stream = IO.File.OpenRead(TargetFileName)
-                Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
                 Dim MyResult As ARModels.Response
-                MyResult = MyFormatter.Deserialize(MyFileStream)
-                MyFileStream.Close()
+                Using MyFileStream As IO.Stream = IO.File.OpenRead(TargetFileName)
+                    Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    MyResult = MyFormatter.Deserialize(MyFileStream)
+                    MyFileStream.Close()
+                End Using
                 Return MyResult
             End If
             Return Nothing
