@@ -87,6 +87,7 @@ Public Class LockboxManager
         ' Notice that this method doesn't do a get
         Try
             MyLockbox.PutStringList(TargetKey, TargetValue)
+            Return TargetValue
         Catch ex As Exception
             Throw New Exception("PutStringList: ", ex)
         End Try
