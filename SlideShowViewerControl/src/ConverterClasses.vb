@@ -63,9 +63,9 @@ Public Class ReverseBooleanToVisibilityConverterMultiSeries
                                 ByVal culture As CultureInfo) As Object _
         Implements IValueConverter.ConvertBack
         If value.Equals(Visibility.Visible) Then
-            Return True
-        Else
             Return False
+        Else
+            Return True
         End If
     End Function
 
@@ -130,7 +130,7 @@ Friend Class IntegerToHorizontalMarginConverter
 
     ''' <summary>
     ''' Dividing the late-bound value by 2 yields a Double, so 30 gives "15,0,15,0" and 7 gives
-    ''' "3.5,0,3.5,0" in cultures that use a dot.
+    ''' "3.5,0,3.5,0" in every culture.
     ''' </summary>
     Public Function Convert(value As Object,
                             targetType As Type,
@@ -139,7 +139,7 @@ Friend Class IntegerToHorizontalMarginConverter
         As Object _
         Implements IValueConverter.Convert
         ' left, top , right, bottom 
-        Return String.Format("{0},0,{0},0", value / 2)
+        Return String.Format(CultureInfo.InvariantCulture, "{0},0,{0},0", value / 2)
     End Function
 
     Public Function ConvertBack(value As Object,
@@ -168,7 +168,7 @@ Friend Class IntegerToVerticalMarginConverter
         As Object _
         Implements IValueConverter.Convert
         ' left, top , right, bottom 
-        Return String.Format("0,{0},0,{0}", value / 2)
+        Return String.Format(CultureInfo.InvariantCulture, "0,{0},0,{0}", value / 2)
     End Function
 
     Public Function ConvertBack(value As Object,
@@ -203,7 +203,7 @@ Friend Class Point15Converter
                                 culture As Globalization.CultureInfo) _
         As Object _
         Implements IValueConverter.ConvertBack
-        Return value * 0.1
+        Return value / 0.1
     End Function
 End Class
 
@@ -228,7 +228,7 @@ Friend Class Point2Converter
                                 culture As Globalization.CultureInfo) _
         As Object _
         Implements IValueConverter.ConvertBack
-        Return value * 0.2
+        Return value / 0.2
     End Function
 End Class
 
@@ -253,6 +253,6 @@ Friend Class Point9Converter
                                 culture As Globalization.CultureInfo) _
        As Object _
        Implements IValueConverter.ConvertBack
-        Return value * 0.9
+        Return value / 0.9
     End Function
 End Class
