@@ -30,6 +30,11 @@ Public Class Message
     Private _slideShowViewerControl As SlideShowViewerControl = Nothing
 
     ''' <summary>
+    ''' The banner transform in place when the latest hide animation started.
+    ''' </summary>
+    Private _hidingTransform As Transform = Nothing
+
+    ''' <summary>
     ''' This wraps the error and rethrows it so the caller sees it. Only the Height setter uses it;
     ''' the other members report through the viewer control instead.
     ''' </summary>
@@ -259,7 +264,9 @@ Public Class Message
 
     Private Sub HideNewMessageViewAnim_Completed(sender As Object, e As EventArgs)
         Try
-            _slideShowViewerControl.NewMessageView.Visibility = Visibility.Collapsed
+            If _slideShowViewerControl.NewMessageView.RenderTransform Is _hidingTransform Then
+                _slideShowViewerControl.NewMessageView.Visibility = Visibility.Collapsed
+            End If
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.Message.HideNewMessageViewAnim_Completed()", ex)
         End Try
@@ -283,6 +290,7 @@ Public Class Message
                         pollInfoFadeAnim.EasingFunction = _slideShowViewerControl.GetEasingFunction()
                         RemoveHandler pollInfoFadeAnim.Completed, New EventHandler(AddressOf HideNewMessageViewAnim_Completed)
                         AddHandler pollInfoFadeAnim.Completed, New EventHandler(AddressOf HideNewMessageViewAnim_Completed)
+                        _hidingTransform = _slideShowViewerControl.NewMessageView.RenderTransform
 
                         _slideShowViewerControl.NewMessageView.BeginAnimation(UIElement.OpacityProperty, pollInfoFadeAnim)
                     End If
@@ -304,6 +312,7 @@ Public Class Message
                         ' resting position, even if the slide in is still running.
                         Dim tt As New TranslateTransform
                         _slideShowViewerControl.NewMessageView.RenderTransform = tt
+                        _hidingTransform = tt
 
                         RemoveHandler PollInfoSizeAnim.Completed, New EventHandler(AddressOf HideNewMessageViewAnim_Completed)
                         ' The banner is collapsed when the slide finishes, not when the opacity
@@ -331,7 +340,7 @@ Public Class Message
                         If Location = Enums.MessageLocationEnumeration.Top Then
                             PollInfoSizeAnim.To = _slideShowViewerControl.MySlideShowViewerControl.ActualHeight
                         ElseIf Location = Enums.MessageLocationEnumeration.Bottom Then
-                            PollInfoSizeAnim.To = _slideShowViewerControl.Height
+                            PollInfoSizeAnim.To = _slideShowViewerControl.NewMessageView.Height
                         Else
                             PollInfoSizeAnim.To = 1 * (_slideShowViewerControl.MySlideShowViewerControl.ActualHeight + _slideShowViewerControl.NewMessageView.Height) / 2
                         End If
@@ -340,6 +349,7 @@ Public Class Message
 
                         Dim tt As New TranslateTransform
                         _slideShowViewerControl.NewMessageView.RenderTransform = tt
+                        _hidingTransform = tt
 
                         RemoveHandler PollInfoSizeAnim.Completed, New EventHandler(AddressOf HideNewMessageViewAnim_Completed)
                         AddHandler PollInfoSizeAnim.Completed, New EventHandler(AddressOf HideNewMessageViewAnim_Completed)
