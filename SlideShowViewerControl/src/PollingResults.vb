@@ -8,6 +8,8 @@ Imports System.Windows.Media
 ''' </summary>
 Public Class PollingResults
 	Private _slideShowViewerControl As SlideShowViewerControl = Nothing
+	' The panel transform in place when the latest hide animation started.
+	Private _hidingTransform As Transform = Nothing
 	Dim _transition As Enums.ResultTransitionEnumeration = Enums.ResultTransitionEnumeration.FromRight
 	''' <summary>
 	''' Fraction of the viewer's width, 0 to 1. Show multiplies it by ActualWidth, e.g. 0.35 ×
@@ -197,6 +199,7 @@ Public Class PollingResults
 				' The chart is drawn before any transition starts, so the panel arrives with
 				' its content.
 				Chart.DrawChart(_slideShowViewerControl)
+				SetResultsLocation()
 
 				Select Case Transition
 					Case Enums.ResultTransitionEnumeration.None
@@ -298,6 +301,7 @@ Public Class PollingResults
 					hideResultsViewAnim.EasingFunction = _slideShowViewerControl.GetEasingFunction
 					RemoveHandler hideResultsViewAnim.Completed, AddressOf HidePollingResultsViewAnim_Completed
 					AddHandler hideResultsViewAnim.Completed, AddressOf HidePollingResultsViewAnim_Completed
+					_hidingTransform = _slideShowViewerControl.PollingResultsView.RenderTransform
 					_slideShowViewerControl.PollingResultsView.BeginAnimation(UIElement.OpacityProperty, hideResultsViewAnim)
 				Case Enums.ResultTransitionEnumeration.FromLeft
 					Dim hideResultsViewAnim2 As New Animation.DoubleAnimation
@@ -317,6 +321,7 @@ Public Class PollingResults
 					hideResultsViewAnim2.EasingFunction = _slideShowViewerControl.GetEasingFunction
 					Dim hideResultsViewTT As New TranslateTransform
 					_slideShowViewerControl.PollingResultsView.RenderTransform = hideResultsViewTT
+					_hidingTransform = hideResultsViewTT
 					RemoveHandler hideResultsViewAnim2.Completed, AddressOf HidePollingResultsViewAnim_Completed
 					AddHandler hideResultsViewAnim2.Completed, AddressOf HidePollingResultsViewAnim_Completed
 					hideResultsViewTT.BeginAnimation(TranslateTransform.XProperty, hideResultsViewAnim2)
@@ -344,6 +349,7 @@ Public Class PollingResults
 					hideResultsViewAnim2.EasingFunction = _slideShowViewerControl.GetEasingFunction
 					Dim hideResultsViewTT As New TranslateTransform
 					_slideShowViewerControl.PollingResultsView.RenderTransform = hideResultsViewTT
+					_hidingTransform = hideResultsViewTT
 					RemoveHandler hideResultsViewAnim2.Completed, AddressOf HidePollingResultsViewAnim_Completed
 					AddHandler hideResultsViewAnim2.Completed, AddressOf HidePollingResultsViewAnim_Completed
 
@@ -387,7 +393,9 @@ Public Class PollingResults
 	''' </summary>
 	Private Sub HidePollingResultsViewAnim_Completed(ByVal sender As System.Object, ByVal e As System.EventArgs)
 		Try
-			_slideShowViewerControl.PollingResultsView.Visibility = Visibility.Hidden
+			If _slideShowViewerControl.PollingResultsView.RenderTransform Is _hidingTransform Then
+				_slideShowViewerControl.PollingResultsView.Visibility = Visibility.Hidden
+			End If
 		Catch ex As Exception
 			_slideShowViewerControl.HandleException("SlideShowViewerControl.PollingResults.HidePollingResultsViewAnim_Completed()", ex)
 		End Try
