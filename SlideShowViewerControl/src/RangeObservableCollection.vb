@@ -28,7 +28,7 @@ Public Class RangeObservableCollection(Of T)
 
             ' These events are raised even when list is empty.
             OnCollectionChanged(New Specialized.NotifyCollectionChangedEventArgs(
-                                Specialized.NotifyCollectionChangedAction.Add, list))
+                                Specialized.NotifyCollectionChangedAction.Reset))
             ' "Count" and "Item[]" are the names bindings listen on for the count and the
             ' indexer.
             OnPropertyChanged(New ComponentModel.PropertyChangedEventArgs("Count"))
@@ -45,20 +45,20 @@ Public Class RangeObservableCollection(Of T)
             Next
 
             OnCollectionChanged(New Specialized.NotifyCollectionChangedEventArgs(
-                                Specialized.NotifyCollectionChangedAction.Remove, list))
+                                Specialized.NotifyCollectionChangedAction.Reset))
             OnPropertyChanged(New ComponentModel.PropertyChangedEventArgs("Count"))
             OnPropertyChanged(New ComponentModel.PropertyChangedEventArgs("Item[]"))
         End If
     End Sub
 
     Protected Overrides Sub ClearItems()
-        ' The items are copied before clearing so they can still be reported as removed.
+        ' The items are copied before clearing.
         Dim removedItems As List(Of T) = New List(Of T)(Me)
-        ' The base clear already raises a Reset event. The Remove event below follows it, so
+        ' The base clear already raises a Reset event. The Reset event below follows it, so
         ' handlers see both.
         MyBase.ClearItems()
         MyBase.OnCollectionChanged(New Specialized.NotifyCollectionChangedEventArgs(
-                                   Specialized.NotifyCollectionChangedAction.Remove, removedItems))
+                                   Specialized.NotifyCollectionChangedAction.Reset))
     End Sub
 
     ''' <summary>
