@@ -44,15 +44,14 @@ Public Class SeriesData
             Return _seriesDescription
         End Get
         Set
-            ' Setting the description raises no PropertyChanged, so bindings keep showing the
-            ' old text.
             _seriesDescription = Value
+            NotifyPropertyChanged("SeriesDescription")
         End Set
     End Property
 
     ''' <summary>
-    ''' Items stays Nothing until it is assigned. Replacing it raises no PropertyChanged, so
-    ''' bindings on it don't refresh.
+    ''' Items stays Nothing until it is assigned. Replacing it raises PropertyChanged, so
+    ''' bindings on it refresh.
     ''' </summary>
     Public Property Items As RangeObservableCollection(Of DataPoint)
         Get
@@ -60,6 +59,7 @@ Public Class SeriesData
         End Get
         Set
             m_Items = Value
+            NotifyPropertyChanged("Items")
         End Set
     End Property
 #End Region
