@@ -108,9 +108,9 @@ Public Class Slide
     End Sub
     Public Sub Show(ByVal targetSlideImagePath As String)
         Try
-            ' Any path containing "http" anywhere, including "https", takes the download route.
+            ' Any path starting with "http://" or "https://" takes the download route.
             ' Everything else is opened as a local file.
-            If targetSlideImagePath.Contains("http") = True Then
+            If targetSlideImagePath.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse targetSlideImagePath.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then
                 SetBitMapImageInCaseOfURL(targetSlideImagePath)
             Else
                 SetBitMapImage(targetSlideImagePath)
@@ -615,6 +615,7 @@ Public Class Slide
             ' deleting anything when the folder path is empty or the folder does not exist.
             If isStart Then
                 isStart = False
+                GeneratedDestinationImagePath()
                 DeleteAllImagesFromTempDir(ImageDirectoryPath)
             End If
             ' Queued at Background priority, so Show returns before any file or network work
