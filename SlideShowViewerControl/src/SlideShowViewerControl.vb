@@ -34,7 +34,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As Slide)
             _slideObj = value
-            NotifyPropertyChanged("Slide()")
+            NotifyPropertyChanged("Slide")
         End Set
     End Property
     ''' <summary>
@@ -50,7 +50,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As PollingInfo)
             _pollingInfoObj = value
-            NotifyPropertyChanged("PollingInfo()")
+            NotifyPropertyChanged("PollingInfo")
         End Set
     End Property
     Private _pollingInfoObj As New PollingInfo(Me)
@@ -61,7 +61,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As PollingResults)
             _pollingResultsObj = value
-            NotifyPropertyChanged("pollingResults()")
+            NotifyPropertyChanged("PollingResult")
         End Set
     End Property
     Private _pollingResultsObj As New PollingResults(Me)
@@ -78,7 +78,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As Message)
             _messageObj = value
-            NotifyPropertyChanged("Message()")
+            NotifyPropertyChanged("Message")
         End Set
     End Property
     Private _messageObj As New Message(Me)
