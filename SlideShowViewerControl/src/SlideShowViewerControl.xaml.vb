@@ -132,6 +132,8 @@ End Class
 ''' </summary>
 Public Class ResponseGrid
     Private _slideShowViewerControl As SlideShowViewerControl = Nothing
+    ' The grid transform in place when the latest hide animation started.
+    Private _hidingTransform As Transform = Nothing
 
     Public Sub New(ByRef slideShowViewerObj As SlideShowViewerControl)
         _slideShowViewerControl = slideShowViewerObj
@@ -267,6 +269,8 @@ Public Class ResponseGrid
             ' This runs before any transition because Hide leaves the grid collapsed, and an
             ' animation on a collapsed element would not be seen.
             Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Visible
+            ' A fresh transform drops any offset that an earlier slide-out left in place.
+            Me._slideShowViewerControl.ResponseGridView.RenderTransform = New TranslateTransform
 
             ' Any location other than Top or Bottom centres the grid.
             If Location = Enums.ResponseGridLocationEnumeration.Top Then
@@ -381,6 +385,7 @@ Public Class ResponseGrid
                         ' The Fade case has no slide, so the fade's own Completed collapses the
                         ' grid.
                         AddHandler fadeAnimation.Completed, AddressOf HideResponseGridViewAnim_Completed
+                        _hidingTransform = Me._slideShowViewerControl.ResponseGridView.RenderTransform
 
                         Me._slideShowViewerControl.ResponseGridView.BeginAnimation(UIElement.OpacityProperty, fadeAnimation)
                     End If
@@ -398,6 +403,7 @@ Public Class ResponseGrid
                         slideOutInfo.EasingFunction = _slideShowViewerControl.GetEasingFunction()
                         Dim translateTrans As New TranslateTransform
                         Me._slideShowViewerControl.ResponseGridView.RenderTransform = translateTrans
+                        _hidingTransform = translateTrans
                         RemoveHandler slideOutInfo.Completed, AddressOf HideResponseGridViewAnim_Completed
                         ' Collapsing on Completed keeps the grid visible until the slide finishes.
                         ' The opacity animation carries no handler, so only the slide triggers the
@@ -422,7 +428,7 @@ Public Class ResponseGrid
                         If Me.Location = Enums.ResponseGridLocationEnumeration.Top Then
                             slideOutInfo.To = Me._slideShowViewerControl.MySlideShowViewerControl.ActualHeight
                         ElseIf Me.Location = Enums.ResponseGridLocationEnumeration.Bottom Then
-                            slideOutInfo.To = Me._slideShowViewerControl.Height
+                            slideOutInfo.To = Me._slideShowViewerControl.ResponseGridView.Height
                         Else
                             slideOutInfo.To = 1 * (Me._slideShowViewerControl.MySlideShowViewerControl.ActualHeight + Me._slideShowViewerControl.ResponseGridView.Height) / 2
                         End If
@@ -430,6 +436,7 @@ Public Class ResponseGrid
                         slideOutInfo.EasingFunction = _slideShowViewerControl.GetEasingFunction()
                         Dim translateTrans As New TranslateTransform
                         Me._slideShowViewerControl.ResponseGridView.RenderTransform = translateTrans
+                        _hidingTransform = translateTrans
                         RemoveHandler slideOutInfo.Completed, AddressOf HideResponseGridViewAnim_Completed
                         AddHandler slideOutInfo.Completed, AddressOf HideResponseGridViewAnim_Completed
                         translateTrans.BeginAnimation(TranslateTransform.YProperty, slideOutInfo)
@@ -483,7 +490,9 @@ Public Class ResponseGrid
 
     Private Sub HideResponseGridViewAnim_Completed(sender As Object, e As EventArgs)
         Try
-            Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Collapsed
+            If Me._slideShowViewerControl.ResponseGridView.RenderTransform Is _hidingTransform Then
+                Me._slideShowViewerControl.ResponseGridView.Visibility = Visibility.Collapsed
+            End If
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.ResponseGrid.HideResponseGridViewAnim_Completed()", ex)
         End Try
