@@ -57,9 +57,9 @@ Class SlideShowViewerModel
         SelectedPalette = Palettes.FirstOrDefault
     End Sub
     Friend Sub SetDataPointColors(ByRef lstDataPointColors As List(Of Color))
-        ' The "Default" palette holds this same collection instance, so clearing it here also
-        ' leaves the "Default" entry empty.
-        _resourceDictionaryCollection.Clear()
+        ' The "Default" palette keeps its own collection instance, so the field is given a new
+        ' empty one here and the "Default" entry stays intact.
+        _resourceDictionaryCollection = New ResourceDictionaryCollection()
         Dim _resourceDictionaryCollection_New As New ResourceDictionaryCollection()
         ' Dictionary.Add throws on a duplicate key, so any earlier "New" palette is removed first.
         ' Remove does nothing when the key is absent.
@@ -86,9 +86,8 @@ Class SlideShowViewerModel
         TotalSum = lstOfDataPoints.Sum(Function(dp As DataPoint) dp.Number)
         For ctr As Integer = 0 To lstOfDataPoints.Count - 1
             Dim DataPointItem As New DataPoint
-            ' The category list must have at least as many entries as lstOfDataPoints, or
-            ' Item(ctr) throws ArgumentOutOfRangeException.
-            DataPointItem.Category = _lstOfDataPointCategories.Item(ctr)
+            ' Points past the end of the category list keep their own category.
+            DataPointItem.Category = If(ctr < _lstOfDataPointCategories.Count, _lstOfDataPointCategories.Item(ctr), lstOfDataPoints.Item(ctr).Category)
             DataPointItem.Number = lstOfDataPoints.Item(ctr).Number
             DataPointItem.Percentage = If(TotalSum = 0, 0, FormatNumber((lstOfDataPoints.Item(ctr).Number / (TotalSum)) * 100, _decimalPlaces))
             lstOfDataPoints_Percentage.Add(DataPointItem)
@@ -230,10 +229,13 @@ Class SlideShowViewerModel
             TempSerieData.SeriesDescription = SerieData.SeriesDescription
 
             '--build list of categories based on the first serie data
-            _lstOfDataPointCategories.Clear()
-            ' Categories are rebuilt from every incoming series, comparison included. They must be
-            ' in place before GetChartDataPoints, which reads them in comparison mode.
-            _lstOfDataPointCategories.AddRange(SerieData.Items.Select(Function(item As DataPoint) item.Category).ToList)
+            ' Categories are rebuilt from the main series, or from the comparison series while none
+            ' exist yet. They must be in place before GetChartDataPoints, which reads them in
+            ' comparison mode.
+            If _currentSerieType.Equals(Enums.SeriesType.SimpleSeries) OrElse _lstOfDataPointCategories.Count = 0 Then
+                _lstOfDataPointCategories.Clear()
+                _lstOfDataPointCategories.AddRange(SerieData.Items.Select(Function(item As DataPoint) item.Category).ToList)
+            End If
             TempSerieData.Items = GetChartDataPoints(SerieData, decimalPlaces, labelType)
 
             '--recalculate percentages for the series that are already added
@@ -319,7 +321,7 @@ Class SlideShowViewerModel
                 Dim _indexOf As Integer = _obsCollSeries.IndexOf(resSeriesData)
 
                 resSeriesData.Items = GetChartDataPoints(SerieData, decimalPlaces, labelType)
-                _obsCollSeries.Item(_indexOf) = SerieData
+                _obsCollSeries.Item(_indexOf) = resSeriesData
             End If
 
         End If
@@ -327,7 +329,7 @@ Class SlideShowViewerModel
         Series = _obsCollSeries
         ' Unlike the other builders, Points follows the last series, which is the one just
         ' appended when the name is new.
-        Points = Series.LastOrDefault.Items
+        Points = If(Series.Count > 0, Series.LastOrDefault.Items, Nothing)
 
     End Sub
     Friend Sub SetSeriesTitle(OldTitle As String, NewTitle As String)
