@@ -14,6 +14,7 @@ Public Class TimelineOverlay
     Private _TimeTick As UInt32 = 0
     Private _DataPool As New ConcurrentDictionary(Of UInt32, List(Of Tuple(Of String, Int32, String)))
     Private _Loger As New Logging("Timeline Overlay")
+    Private ReadOnly _PoolLock As New Object()
 
     Public Sub New(ByRef slideViewer As SlideShowViewerControl)
         _SlideShowViewerControl = slideViewer
@@ -43,7 +44,13 @@ Public Class TimelineOverlay
 
             _Loger.LogInformation("UpdateOverlay", "Update overlay: at timetick: " & lastTimeTick)
 
-            If _DataPool.TryGetValue(lastTimeTick, votesList) Then
+            ' The tick is taken out of the pool before plotting so FinishUpdatingOverlay neither
+            ' plots it again nor logs it as missed, and no vote can be added to it while plotting.
+            Dim removed As Boolean
+            SyncLock _PoolLock
+                removed = _DataPool.TryRemove(lastTimeTick, votesList)
+            End SyncLock
+            If removed Then
 
                 _Loger.LogInformation("UpdateOverlay", "updating overlay... votes count: " & votesList.Count)
 
@@ -84,9 +91,7 @@ Public Class TimelineOverlay
                 End If
                 groupsFinalWeight.Clear()
 
-                ' The processed tick is removed so FinishUpdatingOverlay neither plots it again
-                ' nor logs it as missed.
-                _DataPool.TryRemove(lastTimeTick, Nothing)
+
 
 
             End If
@@ -116,9 +121,13 @@ Public Class TimelineOverlay
             ' then the pool is cleared.
             For Each poolItem In _DataPool
 
-                If poolItem.Key >= _TimeTick Then
+                votesList = Nothing
+                SyncLock _PoolLock
+                    _DataPool.TryRemove(poolItem.Key, votesList)
+                End SyncLock
+                If votesList Is Nothing Then Continue For
 
-                    votesList = poolItem.Value
+                If poolItem.Key >= _TimeTick Then
 
                     For Each vote In votesList
 
@@ -191,13 +200,15 @@ Public Class TimelineOverlay
 
         Dim votesList As List(Of Tuple(Of String, Int32, String)) = Nothing
 
-        If _DataPool.TryGetValue(timeTick, votesList) Then
-            votesList.Add(New Tuple(Of String, Int32, String)(groupName, pointValue, keypadId))
-        Else
-            votesList = New List(Of Tuple(Of String, Int32, String))
-            votesList.Add(New Tuple(Of String, Int32, String)(groupName, pointValue, keypadId))
-            _DataPool.TryAdd(timeTick, votesList)
-        End If
+        SyncLock _PoolLock
+            If _DataPool.TryGetValue(timeTick, votesList) Then
+                votesList.Add(New Tuple(Of String, Int32, String)(groupName, pointValue, keypadId))
+            Else
+                votesList = New List(Of Tuple(Of String, Int32, String))
+                votesList.Add(New Tuple(Of String, Int32, String)(groupName, pointValue, keypadId))
+                _DataPool.TryAdd(timeTick, votesList)
+            End If
+        End SyncLock
 
     End Sub
 
