@@ -205,7 +205,12 @@ Public Class ScreenManager
 
         '' *** Get secondary screen. ***
         If System.Windows.Forms.Screen.AllScreens.Count > 1 Then
-            SecondaryScreen.WindowsScreen = System.Windows.Forms.Screen.AllScreens(1)
+            For Each WinScreen As System.Windows.Forms.Screen In System.Windows.Forms.Screen.AllScreens
+                If Not WinScreen.Primary Then
+                    SecondaryScreen.WindowsScreen = WinScreen
+                    Exit For
+                End If
+            Next
             Screens.Add(SecondaryScreen)
             IsSecondaryScreen = True
         End If
@@ -273,6 +278,7 @@ Public Class ScreenManager
             If gCapture IsNot Nothing Then
                 gCapture.Dispose()
             End If
+            bmpScreenCapture.Dispose()
         End Try
         ' Only reached on success, because HandleException always throws.
         Return OutputJPGFilename
@@ -320,22 +326,26 @@ Public Class ScreenManager
         Try
             '' *** Get combined total screen view (if there is ever a screen above another screen, or to the left or down to a lower screen,
             '' *** we need to know about the screen boundaries without having offsets....
-            If PrimaryScreen.Left < SecondaryScreen.Left Then
+            Dim Secondary As Screen = SecondaryScreen
+            If Not IsSecondaryScreen Then
+                Secondary = New Screen
+            End If
+            If PrimaryScreen.Left < Secondary.Left Then
                 CombinedScreenLeft = PrimaryScreen.Left
             Else
-                CombinedScreenLeft = SecondaryScreen.Left
+                CombinedScreenLeft = Secondary.Left
             End If
-            If PrimaryScreen.Top < SecondaryScreen.Top Then
+            If PrimaryScreen.Top < Secondary.Top Then
                 CombinedScreenTop = PrimaryScreen.Top
             Else
-                CombinedScreenTop = SecondaryScreen.Top
+                CombinedScreenTop = Secondary.Top
             End If
-            CombinedScreenWidth = PrimaryScreen.Width + SecondaryScreen.Width
+            CombinedScreenWidth = PrimaryScreen.Width + Secondary.Width
 
-            If PrimaryScreen.Height > SecondaryScreen.Height Then
+            If PrimaryScreen.Height > Secondary.Height Then
                 CombinedScreenHeight = PrimaryScreen.Height
             Else
-                CombinedScreenHeight = SecondaryScreen.Height
+                CombinedScreenHeight = Secondary.Height
             End If
         Catch ex As Exception
             HandleException(ex, "UpdateCombinedScreenBounds()")
