@@ -183,11 +183,8 @@ Partial Public Class TriviaGameAppUserControl
     End Sub
     Private Sub InvokeNextState()
 
-        ' The remaining time is seeded from the duration of the state being left, not the one
-        ' being entered. Only StartCountdown reseeds it below. So ClosePolling entered from
-        ' EndCountdown (duration 0) starts with 0 remaining, and the first tick takes it to -1,
-        ' which advances it.
-        CurrentStateSecondsRemaining = CurrentStateDuration
+        ' The Select below sets the new state's duration, and CurrentStateSecondsRemaining is
+        ' set from it after the Select.
         CurrentState = NextState
         HideMessage()
 
@@ -250,8 +247,8 @@ Partial Public Class TriviaGameAppUserControl
                 End If
 
             Case StateEnumeration.StartCountdown
-                ' This is the only state that resets the remaining seconds to its own duration, so
-                ' the countdown gets its full length.
+                ' The remaining seconds start from the countdown's own length, so the countdown
+                ' gets its full length.
                 CurrentStateDuration = MyCountdownViewModel.DefaultCountdownValue
                 CurrentStateSecondsRemaining = CurrentStateDuration
                 NextState = StateEnumeration.EndCountdown
@@ -340,7 +337,11 @@ Partial Public Class TriviaGameAppUserControl
 
         End Select
 
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        CurrentStateSecondsRemaining = CurrentStateDuration
+
+        If Not MyHardwarePollingManager.DemoMode Then
+            DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        End If
 
     End Sub
     Private Sub ReloadSessionHeaders()
@@ -630,7 +631,9 @@ Partial Public Class TriviaGameAppUserControl
 
         End Select
 
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        If Not MyHardwarePollingManager.DemoMode Then
+            DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        End If
 
         Select Case CurrentState
             Case StateEnumeration.ChooseGameSession
