@@ -311,6 +311,8 @@ Partial Public Class TriviaGameAppUserControl
 
             RaiseEvent PollingSessionStarted(openedPollHeader)
 
+            pollingIsOpen = True
+
             ' This must be tested before CurrentState is overwritten below. PollTeamSlide sets
             ' PollTeamQuestion just before calling here, and that is what selects the team polling
             ' view.
