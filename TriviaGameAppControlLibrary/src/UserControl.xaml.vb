@@ -182,6 +182,7 @@ Partial Public Class TriviaGameAppUserControl
             MyARServiceForFileSystem.PutTemplateSession(MyTemplateSessionForEditing)
         Catch ex As Exception
             HandleException(ex, "CreateSession", False)
+            Return Nothing
         End Try
 
         Return MyTemplateSessionForEditing
