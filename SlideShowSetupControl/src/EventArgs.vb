@@ -58,7 +58,7 @@ Public Class PollingInfoSettings
         Try
             RaiseEvent OnNumberOfAnswersSelected(value)
         Catch ex As Exception
-
+            ExceptionHandler.HandleException(Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name + "." + System.Reflection.MethodBase.GetCurrentMethod().Name, ex)
         End Try
     End Sub
 
@@ -66,7 +66,7 @@ Public Class PollingInfoSettings
         Try
             RaiseEvent OnFlyAnswerSelecte(enable)
         Catch ex As Exception
-
+            ExceptionHandler.HandleException(Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name + "." + System.Reflection.MethodBase.GetCurrentMethod().Name, ex)
         End Try
     End Sub
 
