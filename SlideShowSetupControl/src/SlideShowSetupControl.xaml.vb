@@ -363,9 +363,9 @@ Partial Public Class SlideShowSetupControl
 #Region "Other Handler Section"
     Private Sub cbxColorScheme_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cbxColorScheme.SelectionChanged
         Try
-            ' First throws when no scheme has the selected name. The catch then skips everything
-            ' below, including reporting the scheme and resetting the foreground.
-            Dim foreGroundColorItems = GeneralSettings.ColorSchemes.First(Function(x) x.Name.Equals(cbxColorScheme.SelectedValue))
+            ' FirstOrDefault returns Nothing when no scheme has the selected name, which clears
+            ' the foreground list below.
+            Dim foreGroundColorItems = GeneralSettings.ColorSchemes.FirstOrDefault(Function(x) x.Name.Equals(cbxColorScheme.SelectedValue))
             If foreGroundColorItems IsNot Nothing Then
                 If cbxForeground.DataContext Is Nothing Then
                     cbxForeground.DataContext = foreGroundColorItems
