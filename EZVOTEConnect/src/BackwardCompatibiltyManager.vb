@@ -224,7 +224,8 @@ Public Class BackwardCompatibiltyManager
                         My.Computer.FileSystem.RenameDirectory(lockBoxFolderPath, "_Lockbox" & newFoldername)
                         Exit While
                     Catch
-                        ' Retries as "_Lockbox0", "_Lockbox1", and so on until a rename succeeds.
+                        If Not RenameTargetExists(lockBoxFolderPath, "_Lockbox" & newFoldername) Then Throw
+                        ' Retries as "_Lockbox0", "_Lockbox1", and so on while the name is already taken.
                         newFoldername = CStr(Integer.Parse(newFoldername) + 1)
                     End Try
                 End While
@@ -248,6 +249,7 @@ Public Class BackwardCompatibiltyManager
                         My.Computer.FileSystem.RenameDirectory(sessionsDataFolderPath, "_Sessions" & newFoldername)
                         Exit While
                     Catch
+                        If Not RenameTargetExists(sessionsDataFolderPath, "_Sessions" & newFoldername) Then Throw
                         ' The same numbering is used as for the lockbox: "_Sessions0",
                         ' "_Sessions1" and so on.
                         newFoldername = CStr(Integer.Parse(newFoldername) + 1)
@@ -275,6 +277,7 @@ Public Class BackwardCompatibiltyManager
                         My.Computer.FileSystem.RenameDirectory(cachedLogoFolderPath, "_Cache" & newFoldername)
                         Exit While
                     Catch
+                        If Not RenameTargetExists(cachedLogoFolderPath, "_Cache" & newFoldername) Then Throw
                         newFoldername = CStr(If(String.IsNullOrEmpty(newFoldername), 0, Integer.Parse(newFoldername)) + 1)
                     End Try
                 End While
@@ -284,6 +287,12 @@ Public Class BackwardCompatibiltyManager
         End Try
 
     End Sub
+
+    Private Function RenameTargetExists(ByVal folderPath As String, ByVal newName As String) As Boolean
+        Dim parentPath As String = Path.GetDirectoryName(folderPath.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar))
+        Dim targetPath As String = Path.Combine(parentPath, newName)
+        Return Directory.Exists(targetPath) OrElse File.Exists(targetPath)
+    End Function
 
 
 End Class
