@@ -172,7 +172,7 @@ Public Class BaseInfo
     Public Property _PortAddress As String
         Set(value As String)
             PortAddress = value
-            OnPropertyChanged("rfPower")
+            OnPropertyChanged("_PortAddress")
         End Set
         Get
             Return PortAddress
