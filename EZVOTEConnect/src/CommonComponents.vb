@@ -172,7 +172,7 @@ Module CommonComponents
                         ' sets the property to False instead of leaving it unchanged.
                         Boolean.TryParse(setting.Value, b)
                         MyPropInfo.SetValue(viewModelObj, b)
-                    Case "integer"
+                    Case "int32"
                         Dim b As Integer = 0
                         Integer.TryParse(setting.Value, b)
                         MyPropInfo.SetValue(viewModelObj, b)
