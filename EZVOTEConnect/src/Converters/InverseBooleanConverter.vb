@@ -8,12 +8,12 @@ Namespace Converters
         Implements IValueConverter
 
         ''' <summary>
-        ''' The defaults are Visible for true and Collapsed for false. Collapsed, unlike Hidden,
+        ''' The defaults are Collapsed for true and Visible for false. Collapsed, unlike Hidden,
         ''' frees the element's layout space.
         ''' </summary>
         Public Sub New()
-            Me.TrueValue = Visibility.Visible
-            Me.FalseValue = Visibility.Collapsed
+            Me.TrueValue = Visibility.Collapsed
+            Me.FalseValue = Visibility.Visible
         End Sub
 
         Public Property TrueValue As Visibility
