@@ -162,10 +162,10 @@ Partial Public Class AppScreen
     Public Sub OnResponsesReceived(responseCount As Integer, overrideTotal As Boolean) Handles OperatorPollHubProxy.OnUpdateResponseCount
         Try
             If AppStateModel.PollingAppType = DorravoCloudVoteEnums.PollingAppType.ElectionsTownvote Then Exit Sub
-            ' When overrideTotal is set, a higher count replaces the running total, but a count
-            ' that is not higher is added to it. With a running total of 10, an override of 12
-            ' gives 12, while an override of 8 gives 18.
-            If overrideTotal And responseCount > _ActivePollResponseCount Then
+            ' When overrideTotal is set, the count replaces the running total. Otherwise it is
+            ' added to it. With a running total of 10, an override of 12 gives 12, while an
+            ' override of 8 gives 8.
+            If overrideTotal Then
                 _ActivePollResponseCount = responseCount
             Else
                 _ActivePollResponseCount += responseCount
@@ -206,6 +206,7 @@ Partial Public Class AppScreen
 
         Finally
             g.Dispose()
+            capturedBitmap.Dispose()
 
         End Try
 
