@@ -91,14 +91,31 @@ Public Class ElectionAppStateManager
         End Try
     End Sub
     Public Sub SaveParticipantsCategory()
-        Try
-            SyncLock _ParticipantsCategorySaveLock
-                SaveDataToLocationWithRetry(Of Dictionary(Of String, String))(GetSerializableCategoryColors(), Category_key)
-            End SyncLock
+        ' Colours are read before the lock is taken, since reading them may wait on the UI thread.
+        SaveCategoryColors(ReadCategoryColors())
+    End Sub
 
+    Private Function ReadCategoryColors() As Dictionary(Of String, String)
+        Try
+            Return GetSerializableCategoryColors()
         Catch ex As Exception
             HandleException(ex)
+        End Try
 
+        Return Nothing
+    End Function
+
+    Private Sub SaveCategoryColors(categoryColors As Dictionary(Of String, String))
+        If categoryColors Is Nothing Then
+            Return
+        End If
+
+        Try
+            SyncLock _ParticipantsCategorySaveLock
+                SaveDataToLocationWithRetry(Of Dictionary(Of String, String))(categoryColors, Category_key)
+            End SyncLock
+        Catch ex As Exception
+            HandleException(ex)
         End Try
     End Sub
 
@@ -239,6 +256,10 @@ Public Class ElectionAppStateManager
 
     Public Sub SaveSessionState(questions As List(Of ElectionQuestion), participants As List(Of GridParticipant))
         Try
+            ' Colours are read before the lock is taken, since reading them may wait on the UI
+            ' thread.
+            Dim categoryColors As Dictionary(Of String, String) = ReadCategoryColors()
+
             SyncLock _SessionStateSaveLock
                 Dim currentQuestions As List(Of ElectionQuestion) = If(questions, New List(Of ElectionQuestion)())
                 Dim currentParticipants As List(Of GridParticipant) = If(participants, New List(Of GridParticipant)())
@@ -249,7 +270,7 @@ Public Class ElectionAppStateManager
 
                     SaveQuestionsState(currentQuestions)
 
-                    SaveParticipantsState(currentParticipants)
+                    SaveParticipantsState(currentParticipants, categoryColors)
 
                 Else
                     DiscardSessionSate()
@@ -263,11 +284,15 @@ Public Class ElectionAppStateManager
     End Sub
 
     Public Sub SaveParticipantsState(participants As List(Of GridParticipant))
+        SaveParticipantsState(participants, ReadCategoryColors())
+    End Sub
+
+    Private Sub SaveParticipantsState(participants As List(Of GridParticipant), categoryColors As Dictionary(Of String, String))
         Try
             SyncLock _SessionStateSaveLock
                 ' Category colours are saved with every participant save, since participants are
                 ' shown with those colours.
-                SaveParticipantsCategory()
+                SaveCategoryColors(categoryColors)
 
                 Dim currentParticipants As List(Of GridParticipant) = If(participants, New List(Of GridParticipant)())
 
@@ -286,51 +311,55 @@ Public Class ElectionAppStateManager
 
     Public Sub SaveQuestionsState(questions As List(Of ElectionQuestion))
         Try
-            SyncLock _SessionStateSaveLock
-                Dim currentQuestions As List(Of ElectionQuestion) = If(questions, New List(Of ElectionQuestion)())
-
-                ' Each question's state is written to its own file first. Only the questions whose
-                ' state file was written are detached, so the questions file never drops a state
-                ' that exists nowhere else on disk. A question whose state save failed is written
-                ' with its state inline.
-                If currentQuestions.Count > 0 Then
-                    Dim stashedOverlayPollStates As New Dictionary(Of ElectionQuestion, QuestionState)()
-                    Dim stashedUnloadFlags As New Dictionary(Of ElectionQuestion, Boolean)()
-
-                    Try
-                        For Each electionQuestion In currentQuestions
-                            If electionQuestion Is Nothing OrElse electionQuestion.QuestionState Is Nothing OrElse Not SaveQuestionState(electionQuestion) Then
-                                Continue For
-                            End If
-
-                            ' If a question appears twice in the list, the second pass skips it
-                            ' because its state is already Nothing. The stash therefore holds its
-                            ' real state, not Nothing.
-                            stashedOverlayPollStates(electionQuestion) = electionQuestion.QuestionState
-                            stashedUnloadFlags(electionQuestion) = electionQuestion.IsQuestionStateUnloaded
-                            electionQuestion.QuestionState = Nothing
-                            electionQuestion.IsQuestionStateUnloaded = True
-                        Next
-
-                        SaveDataToLocationWithRetry(Of List(Of ElectionQuestion))(currentQuestions, QUESTIONS_KEY)
-                    Finally
-                        For Each stashedKvp In stashedOverlayPollStates
-                            stashedKvp.Key.QuestionState = stashedKvp.Value
-                            stashedKvp.Key.IsQuestionStateUnloaded = stashedUnloadFlags(stashedKvp.Key)
-                        Next
-                    End Try
-                Else
-                    ' An empty list also removes every per-question state file, not only the
-                    ' questions file.
-                    _MyLocalPollService.RemoveData(_Location, QUESTIONS_KEY)
-                    DiscardQuestionStateFiles()
-                End If
-            End SyncLock
+            SaveQuestionsStateOrThrow(questions)
 
         Catch ex As Exception
             HandleException(ex)
 
         End Try
+    End Sub
+
+    Private Sub SaveQuestionsStateOrThrow(questions As List(Of ElectionQuestion))
+        SyncLock _SessionStateSaveLock
+            Dim currentQuestions As List(Of ElectionQuestion) = If(questions, New List(Of ElectionQuestion)())
+
+            ' Each question's state is written to its own file first. Only the questions whose
+            ' state file was written are detached, so the questions file never drops a state
+            ' that exists nowhere else on disk. A question whose state save failed is written
+            ' with its state inline.
+            If currentQuestions.Count > 0 Then
+                Dim stashedOverlayPollStates As New Dictionary(Of ElectionQuestion, QuestionState)()
+                Dim stashedUnloadFlags As New Dictionary(Of ElectionQuestion, Boolean)()
+
+                Try
+                    For Each electionQuestion In currentQuestions
+                        If electionQuestion Is Nothing OrElse electionQuestion.QuestionState Is Nothing OrElse Not SaveQuestionState(electionQuestion) Then
+                            Continue For
+                        End If
+
+                        ' If a question appears twice in the list, the second pass skips it
+                        ' because its state is already Nothing. The stash therefore holds its
+                        ' real state, not Nothing.
+                        stashedOverlayPollStates(electionQuestion) = electionQuestion.QuestionState
+                        stashedUnloadFlags(electionQuestion) = electionQuestion.IsQuestionStateUnloaded
+                        electionQuestion.QuestionState = Nothing
+                        electionQuestion.IsQuestionStateUnloaded = True
+                    Next
+
+                    SaveDataToLocationWithRetry(Of List(Of ElectionQuestion))(currentQuestions, QUESTIONS_KEY)
+                Finally
+                    For Each stashedKvp In stashedOverlayPollStates
+                        stashedKvp.Key.QuestionState = stashedKvp.Value
+                        stashedKvp.Key.IsQuestionStateUnloaded = stashedUnloadFlags(stashedKvp.Key)
+                    Next
+                End Try
+            Else
+                ' An empty list also removes every per-question state file, not only the
+                ' questions file.
+                _MyLocalPollService.RemoveData(_Location, QUESTIONS_KEY)
+                DiscardQuestionStateFiles()
+            End If
+        End SyncLock
     End Sub
 
     Private Function GetQuestionStateFileName(pollSlideOrdinal As Integer) As String
@@ -851,7 +880,7 @@ Public Class ElectionAppStateManager
                     Dim electionQuestions As List(Of ElectionQuestion) = JsonConvert.DeserializeObject(Of List(Of ElectionQuestion))(data)
                     ' Goes through SaveQuestionsState so inline question states are split into
                     ' their own files.
-                    SaveQuestionsState(electionQuestions)
+                    SaveQuestionsStateOrThrow(electionQuestions)
 
                     _LockboxManager.PutString("ElectionQuestions", String.Empty)
                 End If
