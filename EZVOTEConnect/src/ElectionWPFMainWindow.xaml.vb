@@ -390,7 +390,7 @@ Partial Public Class AppScreen
                     questions = Me.MyElectionMainAppUserControl.QuestionViewModel.QuestionList.ToList()
                 End If
 
-                _ElectionAppStateManager.SaveSessionState(Me.MyElectionMainAppUserControl.QuestionViewModel.QuestionList.ToList(), participants)
+                _ElectionAppStateManager.SaveSessionState(questions, participants)
 
                 Dim mainSidebarSettings As MainSidebarSettings = Me.MyElectionMainAppUserControl.GetMainSidebarSettings()
                 Dim votingGridSidebarSettings As VotingGridSideBarSettings = Me.MyElectionAppUserControl.GetVotingGridSidebarSettings()
