@@ -336,7 +336,7 @@ Public Class FeatureViewModel
         End Set
     End Property
 
-    Private _InstallStatusText As String = "Pending"
+    Private _InstallStatusText As String = "?"
     Public Property InstallStatusText As String
         Get
             Return _InstallStatusText
