@@ -32,7 +32,7 @@ Public Class LocalSubscriptionSettingsManager : Implements ISubscriptionSettings
     Public Async Function GetSetting(name As String, subscriptionId As Integer) As Task(Of SettingGetViewModel) Implements ISubscriptionSettingsManager.GetSetting
         ' Key match is exact and case-sensitive, and the first match wins. Returns Nothing when no
         ' setting has that key.
-        Return GetSettings(subscriptionId).Result.Settings.Where(Function(x) x.Key.Equals(name)).FirstOrDefault
+        Return GetSettings(subscriptionId).Result?.Settings.Where(Function(x) x.Key.Equals(name)).FirstOrDefault
     End Function
 
     Public Async Function SaveSettings(subscriptionId As Integer, settings As SubscriptionSettingsGetViewModel) As Task(Of Boolean) Implements ISubscriptionSettingsManager.SaveSettings
