@@ -182,7 +182,7 @@ Partial Public Class MainWindow
                     ShowLongOperationPopupBodyAndFooter(OperationType)
                     LongOperationPopup.Visibility = Visibility.Visible
                     BeginShowLongOperationPopupStoryboard()
-                    LoginAccessKeyTextBox.Focus()
+                    ReportConfigPopupBody.MoveFocus(New TraversalRequest(FocusNavigationDirection.First))
                     ' Report settings are copied from the app settings only on the first opening.
                     ' Later openings keep whatever the view model holds, so changes to the app
                     ' settings made after that are not picked up here.
