@@ -72,12 +72,12 @@ Partial Public Class MainWindow
                 ArchivedTemplateViewModel.TemplateId = ArchivedTemplateInfo.TemplateId
                 ArchivedTemplateViewModel.LastModifiedDate = ArchivedTemplateInfo.LastModifiedDate
                 ArchivedTemplateViewModel.TemplateName = ArchivedTemplateInfo.TemplateName
-                ' Add throws on a TemplateId that repeats across the two lists. The outer handler
-                ' then returns only the entries added before it.
-                ArchivedTemplatesTemp.Add(ArchivedTemplateViewModel.TemplateId, ArchivedTemplateViewModel)
+                ' A TemplateId that repeats across the two lists keeps the last entry read.
+                ArchivedTemplatesTemp(ArchivedTemplateViewModel.TemplateId) = ArchivedTemplateViewModel
             Next
         Catch ex As Exception
             HandleException("GetCloudArchivedTemplatesDictionary", ex)
+            Throw
         End Try
         Return ArchivedTemplatesTemp
     End Function
@@ -145,10 +145,11 @@ Partial Public Class MainWindow
                     lastModifiedTemplateSettingsTemp = CloudVoteApiClientObj.GetTemplateSettings(templateId)
                     ' An exception for one id ends the loop for all remaining ids.
                     templateSession = MyLocalPollService.GetTemplateSession(MyLocalCredential, templateId)
-                    localTemplateSettingsTemp = templateSession.TemplateSettings
+                    localTemplateSettingsTemp = templateSession?.TemplateSettings
                     ' A blank template name is filled from the session name before saving. The
                     ' filled name is saved only when the settings are also pushed.
-                    If String.IsNullOrWhiteSpace(templateSession.TemplateSettings.TemplateName) Then
+                    If localTemplateSettingsTemp IsNot Nothing AndAlso
+                        String.IsNullOrWhiteSpace(templateSession.TemplateSettings.TemplateName) Then
                         templateSession.TemplateSettings.TemplateName = templateSession.SessionName
                     End If
                     If localTemplateSettingsTemp IsNot Nothing AndAlso
@@ -446,9 +447,9 @@ Partial Public Class MainWindow
                                         lstUpAcT, lstUpArT)
             ' Settings are pushed after the session lists have been applied.
             SyncTemplateSettings()
-            ' The sync date is written even when earlier steps failed, because each step handles
-            ' its own exceptions. The next run asks the cloud for templates modified since this
-            ' moment.
+            ' The sync date is written even when the steps after the cloud lists failed, because
+            ' each of them handles its own exceptions. The next run asks the cloud for templates
+            ' modified since this moment.
             If Not IsDemoMode Then
                 ' This is stored as local time from Now.
                 MyLockboxManager.PutTemplatesLastSyncDate(MyCloudCredential.SubscriptionId, Now)
