@@ -236,9 +236,8 @@ Partial Public Class MainWindow
 
         Try
 
-            ' If this call throws, the handler below swallows it and an empty dictionary is
-            ' returned. Local polls are then compared only against the other cloud dictionaries
-            ' and, if absent there too, are queued for upload.
+            ' If this call throws, the handler below reports it and rethrows, so the sync does
+            ' not go on with an incomplete list of cloud active polls.
             Dim cloudCotnrolActivePolls = CommonComponents.CloudVoteApiClientObj.GetPollsInfoByUserId()
 
             For Each activeSession In cloudCotnrolActivePolls
@@ -246,12 +245,12 @@ Partial Public Class MainWindow
                 cloudActivePolls.PollingDataId = activeSession.PollingDataId
                 cloudActivePolls.LastModifiedDate = activeSession.LastModifiedDate
                 cloudActivePolls.TemplateName = activeSession.TemplateName
-                ' Add throws on a duplicate PollingDataId. The catch then returns only the polls
-                ' added before it.
+                ' Add throws on a duplicate PollingDataId. The catch then reports and rethrows it.
                 cloudActivePollsDictionary.Add(cloudActivePolls.PollingDataId, cloudActivePolls)
             Next
         Catch ex As Exception
             HandleException(NameOf(GetCloudActivePollsDictionary), ex)
+            Throw
         End Try
 
 
@@ -281,6 +280,7 @@ Partial Public Class MainWindow
             Next
         Catch ex As Exception
             HandleException(NameOf(GetCloudArchivedPollsDictionary), ex)
+            Throw
         End Try
 
 
@@ -308,6 +308,7 @@ Partial Public Class MainWindow
             Next
         Catch ex As Exception
             HandleException(NameOf(GetCloudDeletedPollsDictionary), ex)
+            Throw
         End Try
         Return cloudDeletedPollsDictionary
     End Function
