@@ -550,12 +550,15 @@ Partial Public Class MainWindow
             _HideToastMessageWithHyperlinkStoryboard.Begin()
             ' The visibility flag is cleared only when the hide animation completes, so the toast
             ' stays on screen while it fades out.
-            Dim hideAction = Sub() _MainWindowViewModelObj.ShowToastMessageWithHyperlink = False
-            RemoveHandler _HideToastMessageWithHyperlinkStoryboard.Completed, hideAction
-            AddHandler _HideToastMessageWithHyperlinkStoryboard.Completed, hideAction
+            RemoveHandler _HideToastMessageWithHyperlinkStoryboard.Completed, AddressOf HideToastMessageWithHyperlinkStoryboard_Completed
+            AddHandler _HideToastMessageWithHyperlinkStoryboard.Completed, AddressOf HideToastMessageWithHyperlinkStoryboard_Completed
         Catch ex As Exception
             HandleException(ex, "BeginHideToastMessageWithHyperlinkStoryboard")
         End Try
+    End Sub
+
+    Private Sub HideToastMessageWithHyperlinkStoryboard_Completed(sender As Object, e As EventArgs)
+        _MainWindowViewModelObj.ShowToastMessageWithHyperlink = False
     End Sub
 
     Private Sub StopShowToastMessageStoryboard()
@@ -570,12 +573,15 @@ Partial Public Class MainWindow
         Try
             _HideToastMessageStoryboard.Stop()
             _HideToastMessageStoryboard.Begin()
-            Dim hideAction = Sub() _MainWindowViewModelObj.ShowToastMessage = False
-            RemoveHandler _HideToastMessageStoryboard.Completed, hideAction
-            AddHandler _HideToastMessageStoryboard.Completed, hideAction
+            RemoveHandler _HideToastMessageStoryboard.Completed, AddressOf HideToastMessageStoryboard_Completed
+            AddHandler _HideToastMessageStoryboard.Completed, AddressOf HideToastMessageStoryboard_Completed
         Catch ex As Exception
             HandleException(ex, "BeginHideToastMessageStoryboard")
         End Try
+    End Sub
+
+    Private Sub HideToastMessageStoryboard_Completed(sender As Object, e As EventArgs)
+        _MainWindowViewModelObj.ShowToastMessage = False
     End Sub
 
     Private Sub StopHideToastMessageStoryboard()
