@@ -54,6 +54,10 @@ Partial Public Class MainWindow
             ' 4-module quiet zone on each side comes out 820 pixels wide.
             Dim bitmapImg = qrCode.GetGraphic(20)
             QRCodeImg.Source = CommonComponents.BitmapToImageSource(bitmapImg)
+            bitmapImg.Dispose()
+            qrCode.Dispose()
+            qrCodeData.Dispose()
+            QRCodeGen.Dispose()
             ShowLongOperationPopup(LongOperationType.ConfigureTwoFactorAuthentication)
         Else
             _MainWindowViewModelObj.ShowAuthenticateFailedMessage = True
@@ -290,7 +294,7 @@ Partial Public Class MainWindow
         ' through and does nothing.
         If e.Key = System.Windows.Input.Key.Escape AndAlso presenterAppObj IsNot Nothing AndAlso presenterAppObj.IsActive Then
             presenterAppObj.HideReportsView()
-        ElseIf e.Key = System.Windows.Input.Key.Delete Then
+        ElseIf e.Key = System.Windows.Input.Key.Delete AndAlso Not TypeOf e.OriginalSource Is System.Windows.Controls.Primitives.TextBoxBase AndAlso Not TypeOf e.OriginalSource Is System.Windows.Controls.PasswordBox Then
             ShowLongOperationPopup(LongOperationType.ArchivePolls)
         End If
     End Sub
