@@ -238,6 +238,7 @@ Partial Public Class MainWindow
                         End If
                         Await Task.Delay(500)
                     Loop
+                    sessionId = CInt(_lstTemplateSessionsUploaded(0))
                 End If
                 _Loger.LogInformation("CreateNewTemplateNDownloadFromCloud", "commandline: " & CommandLineParameter_SlideDeckSource)
                 ' Slide conversion and the session start run only when a positive session id was
