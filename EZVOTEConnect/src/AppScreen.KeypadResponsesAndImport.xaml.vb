@@ -266,6 +266,8 @@ Partial Public Class AppScreen
             ' uploads the converted template to the cloud.
             uploadedSessionKey = Await ImportSessionToDatastore(PollModels.Session.SessionTypeEnumeration.Template, "", True)
             CloudCred.SessionKey = uploadedSessionKey
+
+            Await DisplayTemplateSessionsAsync()
         Catch ex As Exception
             HandleException(ex, "CreateTemplateFromPPTX()")
 
