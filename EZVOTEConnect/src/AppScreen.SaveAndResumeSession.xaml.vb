@@ -14,7 +14,7 @@ Partial Public Class AppScreen
                 Case SlideShowTypeEnumeration.Online
                     ' A cloud poll with fewer than one response is deleted, so no empty poll
                     ' stays in the cloud.
-                    If _MyCloudPollService.GetAllPollResponsesCountFromCloud(CInt(_ActivePollingSessionHeader.ActivePollingDataId)) < 1 Then _MyCloudPollService.DeletePollingSessionFromCloud(CInt(_ActivePollingSessionHeader.ActivePollingDataId))
+                    If _ActivePollingSessionHeader IsNot Nothing AndAlso _MyCloudPollService.GetAllPollResponsesCountFromCloud(CInt(_ActivePollingSessionHeader.ActivePollingDataId)) < 1 Then _MyCloudPollService.DeletePollingSessionFromCloud(CInt(_ActivePollingSessionHeader.ActivePollingDataId))
                     ShowLongOperationPopup("")
                     If _ActivePollingSessionHeader IsNot Nothing Then
                         HubDeactivatePollingSession()
