@@ -542,9 +542,13 @@ Partial Public Class MainWindow
     Private Sub WaitForBackgroundTasksToComplete()
         Try
             If _StartSyncPollsTask IsNot Nothing Then
-                ' If a task faulted, Wait throws, and the tasks after it in this method are not
-                ' waited for.
-                _StartSyncPollsTask.Wait()
+                ' If this task faulted, Wait throws; that is reported here so the tasks after it
+                ' are still waited for.
+                Try
+                    _StartSyncPollsTask.Wait()
+                Catch ex As Exception
+                    HandleException("MainWindow.WaitForBackgroundTasksToComplete", ex)
+                End Try
             End If
 
             If _EZVOTEPPTXsConversionTask IsNot Nothing Then
@@ -652,10 +656,10 @@ Partial Public Class MainWindow
                 Else
 
                     For Each commandLineParameter_SingleLine In commandLineParameter_Raw
-                        ' A value that itself contains "=" is cut at its second "=". For example
-                        ' "SLIDEDECKSOURCE=a=b" stores "a". A pair with no "=" gets an empty
+                        ' Only the first "=" separates key and value, so a value may itself
+                        ' contain "=". A pair with no "=" gets an empty
                         ' value.
-                        Dim commandLineKeyValue As String() = commandLineParameter_SingleLine.Split({"="}, StringSplitOptions.None)
+                        Dim commandLineKeyValue As String() = commandLineParameter_SingleLine.Split({"="}, 2, StringSplitOptions.None)
                         ' Parameters:
                         commandLineParameter = ""
                         ' Split always returns at least one element, so the key is never missing,
