@@ -534,9 +534,9 @@ Partial Public Class AppScreen
             HideOperatorView()
             BeginHideOperatorPollingControlsStoryboard()
 
-            If _SlideShowType = SlideShowTypeEnumeration.Offline Then
+            If _SlideShowType = SlideShowTypeEnumeration.Offline AndAlso Not showEndSession Then
                 If _ActiveTemplateSession.Slides.Count > 0 Then
-                    ' This runs for every offline session, with a slide deck or without one.
+                    ' This runs for every offline session that is not ending, with a slide deck or without one.
                     ' It indexes by the header's ordinal, which as a zero-based index is the
                     ' slide after the current one.
                     ActiveTemplateSlide = Me._ActiveTemplateSession.Slides.Item(_ActivePollingSessionHeader.ActivePollSlideOrdinal)
