@@ -197,7 +197,7 @@ Partial Public Class MainWindow
     Private Sub ResetChangeStatusTemplateSessionsCount()
 
         Try
-            tblSyncPollsStatus.Text = String.Empty
+            tblSyncTemplatesStatus.Text = String.Empty
             _SessionsToChangeStatusCount = 0
         Catch ex As Exception
             HandleException("ResetChangeStatusTemplateSessionsCount", ex)
@@ -429,9 +429,10 @@ Partial Public Class MainWindow
                 Dim ViewModel As New ListItemViewModel() With {.ID = sessionHeader.SessionKey, .Ordinal = ordinal, .Caption = sessionHeader.GetTrimmedSessionName, .Descriptor = sessionHeader.SessionName, .DisplayDate = sessionHeader.DatePollStarted, .ImageSourcePath = MyLocalPollService.GetFirstSlideImagePath(CommonComponents.MyLocalCredential, sessionHeader.SessionKey, Session.SessionState.Active), .LastModifiedDate = sessionHeader.LastModifiedDate, .IsSynced = sessionHeader.IsSynced, .IsPartiallySynced = sessionHeader.IsPartiallySynced, .IsProcessed = sessionHeader.IsProcessed, .Tags = sessionHeader.Tags}
                 ordinal += 1
 
-                ' Add the item to the new items list only if the ID is not already present or if it's changed
+                ' Every item is listed again, since the list is cleared below; newIds holds those
+                ' that are new or changed.
+                newItems.Add(ViewModel)
                 If Not existingIds.Contains(ViewModel.ID) OrElse ShouldUpdateItem(ViewModel) Then
-                    newItems.Add(ViewModel)
                     newIds.Add(ViewModel.ID)
                 End If
             Next
@@ -506,7 +507,7 @@ Partial Public Class MainWindow
 
                 ' Hiding both synced and unprocessed keeps only sessions that are unsynced and
                 ' processed. Hiding synced only keeps unsynced sessions. Hiding neither keeps
-                ' everything. Hiding only unprocessed matches no branch, so nothing is added.
+                ' everything. Hiding only unprocessed keeps processed sessions.
                 If _HideSyncedPolledSessoins AndAlso _HideUnprocessedSessions Then
                     If Not viewModel.IsSynced AndAlso viewModel.IsProcessed Then
                         _ArchivedPollsListItemViewModels.Add(viewModel)
@@ -517,6 +518,10 @@ Partial Public Class MainWindow
                     End If
                 ElseIf Not _HideSyncedPolledSessoins AndAlso Not _HideUnprocessedSessions Then
                     _ArchivedPollsListItemViewModels.Add(viewModel)
+                ElseIf Not _HideSyncedPolledSessoins AndAlso _HideUnprocessedSessions Then
+                    If viewModel.IsProcessed Then
+                        _ArchivedPollsListItemViewModels.Add(viewModel)
+                    End If
                 End If
                 ' The ordinal advances for filtered-out sessions too, so the shown list can have
                 ' gaps in its ordinals.
