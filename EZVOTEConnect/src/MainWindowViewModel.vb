@@ -1631,10 +1631,11 @@ Public Class MainWindowViewModel
                 ElseIf SelectedBase.BaseType = "ProVote" Then
                     ' ProVote bases are addressed by port address. They receive both the base
                     ' properties and the five polling group flags.
-                    HardwarePollingManagerObj.SetBaseProperties(SelectedBase.PortAddress, BaseIdSetting, SelectedBase.BaseAddress, SelectedBase.rfPower, SelectedBase.KeyIDMin, SelectedBase.KeyIDMax)
-                    HardwarePollingManagerObj.SetPollingGroups(SelectedBase.PortAddress, group1, group2, group3, group4, group5)
-                    RaiseEvent DisplayToastMessage("Polling Groups modified successfully", "Success", 3000)
-                    SelectedBase.BaseID = BaseIdSetting
+                    If HardwarePollingManagerObj.SetBaseProperties(SelectedBase.PortAddress, BaseIdSetting, SelectedBase.BaseAddress, SelectedBase.rfPower, SelectedBase.KeyIDMin, SelectedBase.KeyIDMax) Then
+                        HardwarePollingManagerObj.SetPollingGroups(SelectedBase.PortAddress, group1, group2, group3, group4, group5)
+                        RaiseEvent DisplayToastMessage("Polling Groups modified successfully", "Success", 3000)
+                        SelectedBase.BaseID = BaseIdSetting
+                    End If
                 ElseIf SelectedBase.BaseType = "Enjoy" Then
                     SelectedBase.KeyIDMax = KeyIDMax
                     SelectedBase.KeyIDMin = KeyIDMin
@@ -1754,7 +1755,7 @@ Public Class MainWindowViewModel
             ' is queued there at background priority. The selection below can happen before the
             ' queued add runs, so SelectedBase may briefly hold a base that is not yet in
             ' DetectedBases.
-            Application.Current.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, Sub() DetectedBases.Add(NewBaseInfo))
+            Application.Current.Dispatcher.BeginInvoke(Windows.Threading.DispatcherPriority.Background, Sub() If Not DetectedBases.Any(Function(b) b.BaseID = NewBaseInfo.BaseID) Then DetectedBases.Add(NewBaseInfo))
 
             AreBasesConnected = True
             SettingsBaseConnectedMsg = BASE_CONNECTED_MSG
@@ -1842,6 +1843,8 @@ Public Class MainWindowViewModel
             ' The list is cleared only after DisconnectAll returns. If DisconnectAll throws, the
             ' list and the connection state stay as they were.
             DetectedBases.Clear()
+            _SelectedBase = Nothing
+            NotifyPropertyChanged(NameOf(SelectedBase))
             AreBasesConnected = False
             SettingsBaseConnectedMsg = BASE_DISCONNECTED_MSG
         Catch ex As Exception
