@@ -48,6 +48,7 @@ Public Class NotificationHubProxy
         _connection = New HubConnectionBuilder() _
             .WithUrl(_hubURL) _
             .Build()
+        AddHandler _connection.Closed, AddressOf OnHubConnectionClosed
 
         ' Handle incoming notifications
         _connection.On(Of List(Of SentNotificationDetailsGetViewModel))("NotificationsReceived",
@@ -62,6 +63,7 @@ Public Class NotificationHubProxy
 
     Private Function OnHubConnectionClosed(arg As Exception) As Task
         _isConnected = False
+        Return Task.CompletedTask
     End Function
 
 
@@ -202,6 +204,7 @@ Public Class NotificationHubProxy
             _isDisposed = True
             _isConnected = False
             ClearCachedNotifications()
+            RemoveHandler _connection.Closed, AddressOf OnHubConnectionClosed
             Await _connection.DisposeAsync()
         Catch ex As Exception
             HandleException(ex)
