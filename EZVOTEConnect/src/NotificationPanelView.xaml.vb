@@ -41,6 +41,8 @@ Public Class NotificationPanelView
             ' The button is hidden only once the last item is gone.
             If CType(sender, ItemCollection).Count <= 0 Then
                 NotificationExanpderBtn.Visibility = 2
+            ElseIf NotificationPanel.Visibility = Visibility.Collapsed Then
+                NotificationExanpderBtn.Content = CType(NotificationPanel.Items.Count, String) & " Notification" & If(NotificationPanel.Items.Count > 1, "s", "") & " ▼"
             End If
         ElseIf e.Action = NotifyCollectionChangedAction.Reset Then
             ' Reset returns to the XAML's initial state: panel expanded, button hidden, label
