@@ -86,8 +86,8 @@ Public Class NotificationsManager
     Private Sub TakeActionOnNotificationMetadata(newNotifications As List(Of SentNotificationDetailsGetViewModel))
         For Each notification In newNotifications
             If notification.ActionTypeId = 2 AndAlso notification.MetaData IsNot Nothing AndAlso notification.MetaData.Any Then
-                Dim message = notification.MetaData.First(Function(data) data.MetaDataKey = "Message")
-                If Not String.IsNullOrEmpty(message.MetaDataValue) Then
+                Dim message = notification.MetaData.FirstOrDefault(Function(data) data.MetaDataKey = "Message")
+                If message IsNot Nothing AndAlso Not String.IsNullOrEmpty(message.MetaDataValue) Then
                     If message.MetaDataValue = "Template Sync Required" Then
                         'Find the template.id and block on the client for that id
                         Dim templateIdData = notification.MetaData.FirstOrDefault(Function(data) data.MetaDataKey = "TemplateId")
