@@ -310,7 +310,8 @@ Partial Public Class AppScreen
             VotingGrid.VotingGridElectionAppUserControl.ApplyVotingGridSidebarSettings(sideBarSetting)
             If VotingGrid.VotingGridElectionAppUserControl.RowCount <> MyElectionAppUserControl._CurrentQuestionGridSettings.Rows Then
                 VotingGrid.VotingGridElectionAppUserControl.RowCount = MyElectionAppUserControl._CurrentQuestionGridSettings.Rows
-            Else
+            End If
+            If VotingGrid.VotingGridElectionAppUserControl.ColumnCount <> MyElectionAppUserControl._CurrentQuestionGridSettings.Cols Then
                 VotingGrid.VotingGridElectionAppUserControl.ColumnCount = MyElectionAppUserControl._CurrentQuestionGridSettings.Cols
             End If
 
@@ -350,7 +351,7 @@ Partial Public Class AppScreen
             MyElectionAppUserControl.SessionName = MyElectionMainAppUserControl.TownVoteSessionName
             MyElectionAppUserControl.CurrentGridType = VotingGridTypeEnum.AnswersGrid
             Dim answers As List(Of ElectionAnswer) = GetAnswersForSpeakerQueue()
-            MyActiveElectionAppUserControl.SetAnswers(answers, True)
+            MyElectionAppUserControl.SetAnswers(answers, True)
             ' The speaker queue is always a single-choice vote: multi-vote is off, and at most one
             ' vote is allowed with no repeats.
             Dim multiVoteSettings As MultiVoteSettings = New MultiVoteSettings With {.IsEnabled = False, .AllowRepeatSelection = False, .MaxVotes = 1, .IsFixedVotesRequired = False}
