@@ -266,7 +266,7 @@ Public Class ParticipantValidationManager
             End If
             ' With no tag expression, the prefix and postfix are empty, so only the content of the
             ' whole tag is checked.
-            If keypadTag.Substring(0, employeeTagPrefixLength).Equals(_EmployeeTagPrefix, StringComparison.OrdinalIgnoreCase) AndAlso keypadTag.Substring(keypadTag.Length - employeeTagPostfixLength, employeeTagPostfixLength).Equals(_EmployeeTagPostfix, StringComparison.OrdinalIgnoreCase) AndAlso IsTagContentValid(tempVal, errorMessage) Then
+            If keypadTag.Substring(0, employeeTagPrefixLength).Equals(_EmployeeTagPrefix, StringComparison.OrdinalIgnoreCase) AndAlso keypadTag.Substring(keypadTag.Length - employeeTagPostfixLength, employeeTagPostfixLength).Equals(_EmployeeTagPostfix, StringComparison.OrdinalIgnoreCase) AndAlso ((_AllowEmptyKeypadTag AndAlso tempVal.Length = 0) OrElse IsTagContentValid(tempVal, errorMessage)) Then
                 retVal = True
                 errorMessage = String.Empty
             Else
@@ -288,8 +288,8 @@ Public Class ParticipantValidationManager
                 errorMessage = "A duplicate value exists. Please enter a unique Keypad SN"
                 Return retVal
             End If
-            ' With no keypad expression, any non-blank SN that is not a duplicate passes.
-            If String.IsNullOrWhiteSpace(_KeypadValidationExpression) AndAlso Not String.IsNullOrWhiteSpace(keypadId) Then
+            ' With no keypad expression, any SN that passed the blank check and is not a duplicate passes.
+            If String.IsNullOrWhiteSpace(_KeypadValidationExpression) Then
                 retVal = True
                 errorMessage = String.Empty
             Else
