@@ -447,6 +447,10 @@ Partial Public Class AppScreen
         End Try
 
     End Sub
+    Private Sub MobilePollingSlideShowSetupControlLoaded(sender As Object, e As RoutedEventArgs)
+        RemoveHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf MobilePollingSlideShowSetupControlLoaded
+        InitializeMobilePollingSlideShowSetup()
+    End Sub
     Private Sub MobileVotingOpenMessageChanged(customPrompt As String)
         Try
             ' The guard allows the message to change before a template is loaded, without
@@ -612,8 +616,8 @@ Partial Public Class AppScreen
                 If MobilePollingSlideShowSetupControl.IsLoaded Then
                     InitializeMobilePollingSlideShowSetup()
                 Else
-                    RemoveHandler MobilePollingSlideShowSetupControl.Loaded, Sub() InitializeMobilePollingSlideShowSetup()
-                    AddHandler MobilePollingSlideShowSetupControl.Loaded, Sub() InitializeMobilePollingSlideShowSetup()
+                    RemoveHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf MobilePollingSlideShowSetupControlLoaded
+                    AddHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf MobilePollingSlideShowSetupControlLoaded
                 End If
             End If
         Catch ex As Exception
