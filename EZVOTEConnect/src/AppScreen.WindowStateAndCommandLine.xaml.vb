@@ -224,6 +224,7 @@ Partial Public Class AppScreen
                             End If
                     End Select
                 Next
+                Return True
             End If
         Catch ex As Exception
             HandleException(ex, "InterpretCommandLineParameters")
