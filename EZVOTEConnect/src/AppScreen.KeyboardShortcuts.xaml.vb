@@ -51,7 +51,7 @@ Partial Public Class AppScreen
                     filteredSlide = topicFilters(0)
                 End If
 
-                If Me._ActivePollingSession.Polls.Count > 0 Then
+                If filteredSlide IsNot Nothing AndAlso Me._ActivePollingSession.Polls.Count > 0 Then
                     Dim filteredPollResponses = Me._MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CStr(CommonComponents.MyLocalCredential.WebAppID), Me._ActivePollingSession.SessionKey, filteredSlide.PollOrdinal, Slide.ResponseCollectionTypeEnumeration.Official, False)
                     Me._ActiveFilterSlidePollOrdinal = filteredSlide.PollOrdinal
 
@@ -300,17 +300,17 @@ Partial Public Class AppScreen
                 Case Is = Key.Escape
                     eventCase = "ToggleSettingScreenForProjector"
                 Case Is = Key.P, Key.W
-                    If Keyboard.Modifiers = System.Windows.Forms.Keys.Control Then
+                    If Keyboard.Modifiers = ModifierKeys.Control Then
                         eventCase = "HandleElectionKeyDown"
                     End If
                 ' Ctrl+A, Ctrl+G, Ctrl+T and Ctrl+C are dispatched here directly, and the caller
                 ' receives "none".
                 Case Is = Key.A, Key.G, Key.T
-                    If Keyboard.Modifiers = System.Windows.Forms.Keys.Control Then
+                    If Keyboard.Modifiers = ModifierKeys.Control Then
                         MyElectionAppUserControl.HandleKeyDown(e, "")
                     End If
                 Case Is = Key.C
-                    If Keyboard.Modifiers = System.Windows.Forms.Keys.Control Then
+                    If Keyboard.Modifiers = ModifierKeys.Control Then
                         Me.VotingGrid.VotingGridElectionAppUserControl.HandleKeyDown(e, "")
                     End If
                 Case Is = Key.Space
@@ -320,7 +320,7 @@ Partial Public Class AppScreen
         ElseIf Not IsProjectorViewEnabled Then
             ' Outside the projector view, every Ctrl combination goes straight to the election
             ' control.
-            If Keyboard.Modifiers = System.Windows.Forms.Keys.Control Then
+            If Keyboard.Modifiers = ModifierKeys.Control Then
                 MyElectionAppUserControl.HandleKeyDown(e, "")
                 Return eventCase
             End If
