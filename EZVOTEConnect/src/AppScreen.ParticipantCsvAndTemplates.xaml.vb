@@ -341,9 +341,12 @@ Partial Public Class AppScreen
 
             If targetPptxFilePath <> "" Then
                 Dim myPptxConvertor = New PPTXConvertor.PPTXSlideToImageFileConvertor
-                myPptxConvertor.SetFileName(targetPptxFilePath)
-                myPptxConvertor.CreateImageFilesFromSlides(targetFolderPath, True)
-                myPptxConvertor.ClosePPTProcessSafely()
+                Try
+                    myPptxConvertor.SetFileName(targetPptxFilePath)
+                    myPptxConvertor.CreateImageFilesFromSlides(targetFolderPath, True)
+                Finally
+                    myPptxConvertor.ClosePPTProcessSafely()
+                End Try
             End If
 
         Catch ex As Exception
