@@ -500,6 +500,7 @@ Partial Class AppScreen
             Else
                 _PresenterViewModelObj.ShowParticipantsGrid = True
                 SetParticipantsItemsSource()
+                tbNoParticipantExists.Visibility = Visibility.Collapsed
             End If
         Catch ex As Exception
             HandleException(ex, "ReviewPLButton_Click")
