@@ -255,6 +255,7 @@ Public Class PresenterViewModel
         End Get
         Set(ByVal value As String)
             _AllowedCharactersInTag = value
+            NotifyPropertyChanged()
         End Set
     End Property
 
