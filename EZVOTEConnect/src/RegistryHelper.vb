@@ -62,6 +62,7 @@ Public Class RegistryHelper
             'EZ-VOTE already exists; just enable it
             SetSubKeyValues(regKey, "LoadBehavior", 3, RegistryValueKind.DWord)
         End If
+        If regKey IsNot Nothing Then regKey.Close()
     End Sub
 
     ''' <summary>
