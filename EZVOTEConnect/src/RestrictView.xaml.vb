@@ -314,10 +314,27 @@ Partial Public Class AppScreen
     End Sub
     Private Sub AddItemToElectionParticipantList()
         Try
-            Dim participantViewModel As New ParticipantViewModel()
+            Dim errorMessage As String = ""
             ' Pads with leading zeros to _LengthOfParticipantKey, e.g. length 6 turns "123" into
             ' "000123"; longer input is kept whole.
-            participantViewModel.ParticipantKey = Me.ElectionParticipantKeypadIDTextBox.Text.PadLeft(_LengthOfParticipantKey, "0"c)
+            Dim paddedKey As String = Me.ElectionParticipantKeypadIDTextBox.Text.PadLeft(_LengthOfParticipantKey, "0"c)
+            ' The validation text of the participant list view is not shown in this view, so a
+            ' refused entry is reported in a message box. The tag is optional here.
+            If paddedKey.TrimStart("0"c).Trim() = "" Then
+                MsgBox("Please enter a keypad ID.")
+                Return
+            End If
+            If IsKeypadAlreadyPresent(paddedKey) Then
+                MsgBox("This keypad ID is already in the list.")
+                Return
+            End If
+            If Me.ElectionParticipantTagTextBox.Text <> "" AndAlso Not IsValidKeypadTag(Me.ElectionParticipantTagTextBox.Text, errorMessage) Then
+                MsgBox(errorMessage)
+                Return
+            End If
+
+            Dim participantViewModel As New ParticipantViewModel()
+            participantViewModel.ParticipantKey = paddedKey
             participantViewModel.ParticipantTag = Me.ElectionParticipantTagTextBox.Text
             ' Only the display copy is upper-cased; ParticipantKey keeps the typed case.
             participantViewModel.DisplayParticipantKey = participantViewModel.ParticipantKey.ToUpper()
