@@ -481,7 +481,7 @@ Partial Public Class AppScreen
                         responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll2Slide.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
                         Dim answerCountList2 As New BindingList(Of Integer)
-                        For Each sAnswer As Answer In poll1Slide.Question.Answers
+                        For Each sAnswer As Answer In poll2Slide.Question.Answers
                             answerCountList2.Add(0)
                         Next
 
