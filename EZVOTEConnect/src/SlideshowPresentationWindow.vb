@@ -688,6 +688,7 @@ Partial Public Class AppScreen
 
                     For Each pollingSlide In pollingSlides
                         For Each t In TeamScores
+                            If t.ParticipantKeys Is Nothing OrElse t.ParticipantKeys.Count = 0 Then Continue For
                             ' Counts are limited to this team's participant keys, so each team is
                             ' scored on its own members' responses only.
                             Dim pollingSlideAnswersCounts = _MyLocalPollService.CalculatePollResponsesPerAnswerFromDataStore(MyLocalCredential, _ActivePollingSession.SessionKey, pollingSlide.PollOrdinal, t.ParticipantKeys)
