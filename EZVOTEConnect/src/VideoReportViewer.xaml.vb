@@ -36,7 +36,7 @@ Public Class VideoReportViewer
 
     Private Sub UpdateOverlayTimer_Handled(sender As Object, e As Timers.ElapsedEventArgs)
         Try
-            UpdateOverlay(_UpdateTimerTick)
+            Dispatcher.Invoke(New Action(Sub() UpdateOverlay(_UpdateTimerTick)))
             ' The tick advances a fixed 1000 ms per Elapsed event rather than reading the playback
             ' position. Keys run 0, 1000, 2000 and are plotted at 0, 1 and 2 seconds.
             _UpdateTimerTick += 1000
@@ -104,7 +104,7 @@ Public Class VideoReportViewer
                 timelineOverlayObj.IncrementGroupVotesCount(response.GroupName)
             Next
         Catch ex As Exception
-
+            HandleException(ex)
         End Try
     End Sub
 
