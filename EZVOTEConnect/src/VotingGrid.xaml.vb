@@ -54,6 +54,7 @@ Partial Public Class AppScreen
             ' and queues a refocus of the first participant's name box.
             Dim dpd As System.ComponentModel.DependencyPropertyDescriptor = System.ComponentModel.DependencyPropertyDescriptor.FromProperty(ItemsControl.ItemsSourceProperty, GetType(DataGrid))
             If dpd IsNot Nothing Then
+                dpd.RemoveValueChanged(hicParticipants, AddressOf ParticipantsItemSource_PropertyChanged)
                 dpd.AddValueChanged(hicParticipants, AddressOf ParticipantsItemSource_PropertyChanged)
             End If
         Catch ex As Exception
