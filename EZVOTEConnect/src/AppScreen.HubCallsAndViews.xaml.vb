@@ -116,6 +116,7 @@ Partial Public Class AppScreen
                     currentParticipant.ParticipantKey = participantViewModel.ParticipantKey
                     currentParticipant.Tag = participantViewModel.ParticipantTag
                     _NumberOfParticipantRegistrationsStarted += 1
+                    RegisterParticipantToActivePollingSession(currentParticipant)
                 Next
             End If
         Catch ex As Exception
@@ -438,10 +439,10 @@ Partial Public Class AppScreen
         Try
             'If we are in election mode then force the OperatorPanel to close
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
-                OperatorPanel.OnlineSession = False
                 Me.VotingGrid.ForceClose = True
                 VotingGrid.Close()
                 If OperatorPanel IsNot Nothing Then
+                    OperatorPanel.OnlineSession = False
                     OperatorPanel.forceClosing = True
                     OperatorPanel.Close()
                 End If
