@@ -650,8 +650,8 @@ Partial Public Class AppScreen
                         Else
                             ' Removing before adding keeps exactly one Loaded handler when this
                             ' branch runs more than once before the control loads.
-                            RemoveHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf InitializeMobilePollingSlideShowSetup
-                            AddHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf InitializeMobilePollingSlideShowSetup
+                            RemoveHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf MobilePollingSlideShowSetupControlLoaded
+                            AddHandler MobilePollingSlideShowSetupControl.Loaded, AddressOf MobilePollingSlideShowSetupControlLoaded
                         End If
                         SlideShowSetupView.Visibility = Visibility.Collapsed
                         StartOnlinePollingSession()
@@ -681,7 +681,7 @@ Partial Public Class AppScreen
                 CloudAuthenticate(CommonComponents.MyLockboxManager.GetMostRecentAccessKey, CommonComponents.MyLockboxManager.GetMostRecentPassword)
             End If
 
-            Dim targetTemplate As Session = _MyLocalPollService.GetTemplateSession(CommonComponents.MyCloudCredential, targetTemplateSessionKey)
+            Dim targetTemplate As Session = _MyLocalPollService.GetTemplateSession(CommonComponents.MyLocalCredential, targetTemplateSessionKey)
 
             For Each metadataKVP As MetadataKeyValuePair In targetTemplate.MetadataKeyValuePairs
                 ' VB string equality treats Nothing as equal to String.Empty, so values that are
