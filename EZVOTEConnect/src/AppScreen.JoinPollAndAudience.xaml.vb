@@ -179,6 +179,7 @@ Partial Public Class AppScreen
                     _IsConnectedToCloudVoteHub = False
                     ' The flag stays False and nothing calls back in, so the next join attempt
                     ' tries the hub connection again.
+                    HideLongOperationPopup()
                     MsgBox("Running in OFF-LINE ONLY mode.  Unable to connect to web service.")
                 End If
             ElseIf Not _IsJoinedToPollingSession Then
@@ -246,7 +247,7 @@ Partial Public Class AppScreen
                         targetBackgroundStyleControlEnum = SlideShowSetupControl.Enums.BackgroundStyleEnumeration.SolidWhite
                 End Select
 
-                _ActivePollingSessionHeader.AudienceView.BackgroundStyle = targetBackgroundStyleEnum
+                If Not _ActivePollingSessionHeader Is Nothing Then _ActivePollingSessionHeader.AudienceView.BackgroundStyle = targetBackgroundStyleEnum
                 AnywherePollingSlideShowSetupControl.GeneralSettings.SetBackgroundStyle(targetBackgroundStyleControlEnum)
 
                 Dim targetGraphTypeEnum As PollModels.AudienceView.GraphTypeEnumeration = PollModels.AudienceView.GraphTypeEnumeration.Bar
@@ -288,7 +289,7 @@ Partial Public Class AppScreen
                         End If
                 End Select
 
-                _ActivePollingSessionHeader.AudienceView.GraphType = targetGraphTypeEnum
+                If Not _ActivePollingSessionHeader Is Nothing Then _ActivePollingSessionHeader.AudienceView.GraphType = targetGraphTypeEnum
                 AnywherePollingSlideShowSetupControl.PollingResultsSettings.SetChartType(targetChartTypeEnum)
 
                 Dim targetResponseSummaryViewTypeEnum As PollModels.AudienceView.ResponseSummaryViewTypeEnumeration = PollModels.AudienceView.ResponseSummaryViewTypeEnumeration.Percent
@@ -303,11 +304,11 @@ Partial Public Class AppScreen
                         targetResponseSummaryViewTypeEnum = PollModels.AudienceView.ResponseSummaryViewTypeEnumeration.Percent
                         targetChartValueTypeEnum = SlideShowSetupControl.Enums.ChartValueTypeEnumeration.Percent
                     Case Else
-                        targetResponseSummaryViewTypeEnum = PollModels.AudienceView.ResponseSummaryViewTypeEnumeration.Numbers
+                        targetResponseSummaryViewTypeEnum = PollModels.AudienceView.ResponseSummaryViewTypeEnumeration.Percent
                         targetChartValueTypeEnum = SlideShowSetupControl.Enums.ChartValueTypeEnumeration.Percent
                 End Select
 
-                _ActivePollingSessionHeader.AudienceView.ResponseSummaryViewType = targetResponseSummaryViewTypeEnum
+                If Not _ActivePollingSessionHeader Is Nothing Then _ActivePollingSessionHeader.AudienceView.ResponseSummaryViewType = targetResponseSummaryViewTypeEnum
                 AnywherePollingSlideShowSetupControl.PollingResultsSettings.SetChartValueType(targetChartValueTypeEnum)
 
 
@@ -347,9 +348,11 @@ Partial Public Class AppScreen
                 End Select
                 ' The answer count is marked Global. The default count and the active slide's
                 ' count get the same value, so the presenter settings and the current slide agree.
-                _ActivePollingSessionHeader.PresenterView.AnswerCountType = PollModels.PresenterView.AnswerCountTypeEnumeration.[Global]
-                _ActivePollingSessionHeader.PresenterView.DefaultAnswerCount = myNumberOfSlideAnswers
-                _ActivePollingSessionHeader.ActivePollSlideAnswerCount = myNumberOfSlideAnswers
+                If Not _ActivePollingSessionHeader Is Nothing Then
+                    _ActivePollingSessionHeader.PresenterView.AnswerCountType = PollModels.PresenterView.AnswerCountTypeEnumeration.[Global]
+                    _ActivePollingSessionHeader.PresenterView.DefaultAnswerCount = myNumberOfSlideAnswers
+                    _ActivePollingSessionHeader.ActivePollSlideAnswerCount = myNumberOfSlideAnswers
+                End If
                 AnywherePollingSlideShowSetupControl.PollingInfoSettings.SetNumberOfAnswers(myNumberOfSlideAnswersEnum)
             End If
             ' The audience and operator refresh and the auto-open all read the header, so they are
