@@ -345,10 +345,17 @@ Partial Public Class AppScreen
                     _participantDict(response.ParticipantKey).Add(response.SelectedAnswerOrdinal)
                 Next
 
+                PopulateVotingGrid(_participantDict)
+
                 ' BeginInvoke queues the message and does not wait for it.
                 Me.Dispatcher.BeginInvoke(Sub()
                                               ResumeSessionOpeningPollMsg.Visibility = Windows.Visibility.Visible
                                           End Sub)
+
+                ResumeSessionActionState = ResumeSessionActionState.None
+                SetResumeFlag(False)
+                HideLongOperationPopup()
+                ResetResumePopUpBody()
 
             Else
                 ' For any other status the resume is complete: the state and flags are cleared on
