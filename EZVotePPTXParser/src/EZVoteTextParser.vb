@@ -410,7 +410,7 @@ Friend Class EZVoteTextParser
             Case "Pie"
                 chartType = "Pie"
             Case "Doughnut"
-                chartType = "Doughnut "
+                chartType = "Doughnut"
         End Select
         Return chartType
     End Function
