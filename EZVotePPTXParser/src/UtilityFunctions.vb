@@ -15,9 +15,9 @@ Public Class UtilityFunctions
             End Using
 
         Catch ex As Exception
-            ' Any extraction or read failure returns an empty string, which looks the same as
-            ' an empty entry.
-            Return String.Empty
+            ' Any extraction or read failure is passed on to the caller, so it is not mistaken
+            ' for an empty entry.
+            Throw
         End Try
     End Function
 
