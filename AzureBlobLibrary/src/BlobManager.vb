@@ -298,6 +298,7 @@ Public Class BlobManager
                 TargetBlob.SetMetadata()
             End If
         Catch ex As Exception
+            Throw New Exception("UploadAnyFileToAnyBlob(" & SourceFileFullPathAndName & "," & DestinationRootContainer & "," & DestinationBlobFullPathAndNameRelativeToRootContainer & ",,) ", ex)
         End Try
     End Sub
 
@@ -343,7 +344,7 @@ Public Class BlobManager
         Try
             FunctionName = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name & "." & System.Reflection.MethodBase.GetCurrentMethod.Name
             LocalRootFolder = NormalizeToUseBlobFolderDelimiter(LocalRootFolder)
-            If LocalRootFolder.Substring(LocalRootFolder.Length - 1, 1) = BlobFolderDelimiter Then
+            If LocalRootFolder <> "" AndAlso LocalRootFolder.Substring(LocalRootFolder.Length - 1, 1) = BlobFolderDelimiter Then
                 LocalRootFolder = LocalRootFolder.Substring(0, LocalRootFolder.Length - 1)
             End If
             AzurePathRelativeToRoot = NormalizeToUseBlobFolderDelimiter(AzurePathRelativeToRoot)
@@ -614,7 +615,7 @@ Public Class BlobManager
                 If BlobHead.BlobFileName.Trim = "" Then
                     MoveBlobFiles(SourceAzurePathRelativeToRoot.TrimEnd(BlobFolderDelimiter) & BlobFolderDelimiter & BlobHead.BlobName, DestinationAzurePathRelativeToRoot.TrimEnd(BlobFolderDelimiter) & BlobFolderDelimiter & BlobHead.BlobName, AzureRootContainer)
                 Else
-                    MoveBlobFile(BlobHead.BlobFileName, BlobHead.BlobFileName, BlobHead.BlobPathRelativeToRoot, DestinationAzurePathRelativeToRoot)
+                    MoveBlobFile(BlobHead.BlobFileName, BlobHead.BlobFileName, BlobHead.BlobPathRelativeToRoot, DestinationAzurePathRelativeToRoot, AzureRootContainer)
                 End If
             Next
         Catch scex As Microsoft.WindowsAzure.StorageClient.StorageClientException
@@ -645,7 +646,7 @@ Public Class BlobManager
                 If BlobHead.BlobFileName.Trim = "" Then
                     CopyBlobFiles(SourceAzurePathRelativeToRoot.TrimEnd(BlobFolderDelimiter) & BlobFolderDelimiter & BlobHead.BlobName, DestinationAzurePathRelativeToRoot.TrimEnd(BlobFolderDelimiter) & BlobFolderDelimiter & BlobHead.BlobName, AzureRootContainer)
                 Else
-                    CopyBlobFile(BlobHead.BlobFileName, BlobHead.BlobFileName, BlobHead.BlobPathRelativeToRoot, DestinationAzurePathRelativeToRoot)
+                    CopyBlobFile(BlobHead.BlobFileName, BlobHead.BlobFileName, BlobHead.BlobPathRelativeToRoot, DestinationAzurePathRelativeToRoot, AzureRootContainer)
                 End If
             Next
         Catch scex As Microsoft.WindowsAzure.StorageClient.StorageClientException
