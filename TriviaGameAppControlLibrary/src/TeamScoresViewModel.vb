@@ -172,6 +172,13 @@ Public Class TeamScoresViewModel
                     NewTeamScoreViewModel.ScoreBarWidthAnimationWayPoint3 = OverallBarContainerWidth * PercentIncrement
                 End If
 
+                ' With no score above zero there is nothing to scale against, so the bar stays empty.
+                If OverallBarValue = 0.0# Then
+                    NewTeamScoreViewModel.ScoreBarWidthAnimationWayPoint1 = MinOverallBarWidth
+                    NewTeamScoreViewModel.ScoreBarWidthAnimationWayPoint2 = MinOverallBarWidth
+                    NewTeamScoreViewModel.ScoreBarWidthAnimationWayPoint3 = MinOverallBarWidth
+                End If
+
                 Me.TeamScoreViewModels.Add(NewTeamScoreViewModel)
             Next
 
