@@ -86,7 +86,7 @@ Public Class AllDataResultsReport
                 End If
             Next
 
-            ExcelSheet.Range("A6").EntireRow.Font.Bold = True
+            ExcelSheet.Range("A" & iHeaderRow).EntireRow.Font.Bold = True
             iRow = iRow + 1
             If blnIsParticipant Then
                 Dim kpstr = New List(Of String)
@@ -172,6 +172,7 @@ Public Class AllDataResultsReport
                     iRow += 1
                 Next
 
+                If lstCellData.Count > 0 Then
                 Dim iFirstRow As Integer = lstCellData.Min(Function(c) c.Row)
                 Dim iLastRow As Integer = lstCellData.Max(Function(c) c.Row)
                 Dim iFirstColumn As Integer = lstCellData.Min(Function(c) c.Column)
@@ -194,6 +195,7 @@ Public Class AllDataResultsReport
                 Dim lastCell As Range = ExcelSheet.Cells(iLastRow, iLastColumn)
                 '' set value of this range
                 ExcelSheet.Range(firstCell, lastCell).Value2 = objValue
+                End If
 
             End If
 
