@@ -157,7 +157,7 @@ Partial Public Class CompareResponsesReport
                     q_resp_answers = GetQuestionResponses(objCurrQ.QuestionOrdinal)
                     intResponsesCounted = q_resp_answers.Count
 
-                    ' Each question keeps only responses that are absent from the other
+                    ' Each question keeps only responses that are also present in the other
                     ' question's list. QuestionRespCount picks the other list: 1 compares
                     ' against the second question, 2 against the first.
                     If ComparingResponses_IgnoreSingleVoters Then
@@ -165,9 +165,9 @@ Partial Public Class CompareResponsesReport
                         Dim qr2 As List(Of String) = GetQuestionResponses(objQList(1).QuestionOrdinal)
 
                         If QuestionRespCount > 1 Then
-                            q_resp_answers.RemoveAll(Function(value) qr1.Contains(value))
+                            q_resp_answers.RemoveAll(Function(value) Not qr1.Contains(value))
                         Else
-                            q_resp_answers.RemoveAll(Function(value) qr2.Contains(value))
+                            q_resp_answers.RemoveAll(Function(value) Not qr2.Contains(value))
                         End If
                         intResponsesCounted = q_resp_answers.Count
                         ' Filtering can leave no responses, so the divisor is held at 1 to
@@ -438,9 +438,9 @@ Partial Public Class CompareResponsesReport
                     intRow += 1
 
 
-                    ' This takes the text between the first and second "." and needs at least
-                    ' one "." in the second question's text.
-                    Dim secondQuestionText As String = objQList(1).QuestionText.Split(".")(1)
+                    ' This takes the text between the first and second ".", or the whole
+                    ' second question's text when it has no ".".
+                    Dim secondQuestionText As String = objQList(1).QuestionText.Split(".")(Math.Min(1, objQList(1).QuestionText.Split(".").Length - 1))
 
                     ' The "Vs" line and the second title appear only when this text differs
                     ' from the first question's full text.
