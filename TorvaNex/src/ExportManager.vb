@@ -340,7 +340,7 @@ Public Class ExportManager
             _Value = _Descriptor.Values.FirstOrDefault(Function(val) val.Equals(KeyVal))
             ' Values under one descriptor stay distinct; a value already present leaves the list
             ' as it is.
-            If Not String.IsNullOrEmpty(_Value) Then
+            If _Value IsNot Nothing Then
                 'Update
                 _Value = KeyVal
             Else
