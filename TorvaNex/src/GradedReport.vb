@@ -109,8 +109,8 @@ Public Class GradedReport
                 ExcelSheet.Cells(row, colQuestion) = "Points"
             End If
 
-            ExcelSheet.Range("A6").EntireRow.Font.Bold = True
-            ExcelSheet.Range("A6").EntireRow.HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
+            ExcelSheet.Range("A" & row).EntireRow.Font.Bold = True
+            ExcelSheet.Range("A" & row).EntireRow.HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
             ExcelSheet.Range(row & ":" & colQuestion).EntireColumn.AutoFit()
             '----------Table Columns End ----------------
             row = row + 1
@@ -146,7 +146,7 @@ Public Class GradedReport
                     Dim targetParticipant As Participant = lstParticipant.FirstOrDefault(Function(p) p.KeypadSerialNumber = par.KeypadSerialNumber And p.TargetKeyValuePair.Any(Function(k) k.Key.Equals(Descrp.Name, StringComparison.CurrentCultureIgnoreCase)))
                     keypadSerialNumber = If(targetParticipant Is Nothing,
                                             String.Empty,
-                                            targetParticipant.TargetKeyValuePair.FirstOrDefault(Function(kp) kp.Key = Descrp.Name).Value)
+                                            targetParticipant.TargetKeyValuePair.FirstOrDefault(Function(kp) kp.Key.Equals(Descrp.Name, StringComparison.CurrentCultureIgnoreCase)).Value)
                     ExcelSheet.Cells(row, col) = keypadSerialNumber
 
                 Next
@@ -167,7 +167,7 @@ Public Class GradedReport
                                 Dim answer = lstAnswers.FirstOrDefault(Function(ans) ans.AnswerOrdinal = r.AnswerOrdinal And ans.QuestionOrdinal = Question.QuestionOrdinal)
                                 ' Several choices are joined with commas, and correct ones are
                                 ' suffixed " c", as in "2 c,4".
-                                lstAnswerResponse.Add(CStr(r.AnswerOrdinal) & If(answer.IsCorrectAnswer = True, " c", ""))
+                                lstAnswerResponse.Add(CStr(r.AnswerOrdinal) & If(answer IsNot Nothing AndAlso answer.IsCorrectAnswer = True, " c", ""))
                             End If
                         Next
                     Next
