@@ -536,13 +536,16 @@ Public MustInherit Class ReportClass
             ' gives "AA". With more than one letter only the last letter is stepped, so "AB" gives
             ' "AC". Any character at or above "Z", lowercase included, counts as "Z". An empty
             ' string returns empty, and a Nothing argument is caught and also returns empty.
+            ' A last letter at "Z" carries into the letters before it, so "AZ" gives "BA".
             For CharIndex As Integer = 0 To CellString.ToCharArray.Length - 1
                 Dim MyChar As Char = CellString.ToCharArray(CharIndex, 1)(0)
                 If (Asc(MyChar) >= Asc("Z")) Then
                     If (CellString.ToCharArray.Length = 1) Then
                         MyStr += "AA"
+                    ElseIf (CharIndex = CellString.ToCharArray.Length - 1) Then
+                        MyStr = GetNextCellString(MyStr) + "A"
                     Else
-                        MyStr += "A"
+                        MyStr += MyChar
                     End If
                 Else
                     If (CellString.ToCharArray.Length = 1) Then
@@ -610,7 +613,9 @@ Public MustInherit Class ReportClass
                 ' Any value other than exactly "VERTICAL" gives landscape.
                 If (ExcelReportLayout = "VERTICAL") Then
                     .Orientation = XlPageOrientation.xlPortrait
+                    .Zoom = False
                     .FitToPagesWide = 1
+                    .FitToPagesTall = False
                 Else
                     .Orientation = XlPageOrientation.xlLandscape
                 End If
@@ -628,7 +633,11 @@ Public MustInherit Class ReportClass
     ''' GenerateWordReport.
     ''' </summary>
     Private Sub WordApplicationObject_Quit() Handles WordApplicationObject.Quit
-        ReportsDocObject.ActiveWindow.View.Type = WdViewType.wdNormalView
+        Try
+            ReportsDocObject.ActiveWindow.View.Type = WdViewType.wdNormalView
+        Catch ex As System.Runtime.InteropServices.COMException
+            ' The document may already be closed when Word quits.
+        End Try
     End Sub
 
     Private Function GetInstalledPrintersCount() As Integer

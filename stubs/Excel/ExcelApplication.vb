@@ -261,6 +261,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property Zoom As Object = 100
         Public Property Orientation As XlPageOrientation = XlPageOrientation.xlPortrait
         Public Property FitToPagesWide As Object = 1
+        Public Property FitToPagesTall As Object = 1
     End Class
 
     Public Class Graphic
