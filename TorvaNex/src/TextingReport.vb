@@ -126,7 +126,7 @@ Public Class TextingReport
                             SwitchExcelSheet(1)
                         End If
 
-                        Row_Cnt = 1
+                        Row_Cnt = Row_Cnt + 1
 
                         If Not sld Is Nothing Then
                             Dim SlideTitle As String = String.Empty
@@ -271,7 +271,7 @@ Public Class TextingReport
             ' The report is shown only after every slide has been written.
             ShowReport()
         Finally
-            If Me.ExportFileFormat.Equals(IExportManager.ExportFileTypeEnumeration.Xlsx) Then
+            If Me.ExportFileFormat.Equals(IExportManager.ExportFileTypeEnumeration.Xlsx) AndAlso Me.ExcelSheet IsNot Nothing Then
                 Me.ExcelSheet.Application.ScreenUpdating = True
             End If
 
