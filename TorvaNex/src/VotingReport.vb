@@ -58,7 +58,7 @@ Public Class VotingReport
             Dim columnCount As Integer = 0
             ' Without participants the grid has no descriptor or weight columns, and its keypads
             ' come from the responses instead.
-            If IsNothing(lstParticipant) Or lstParticipant.Count < 1 Then
+            If IsNothing(lstParticipant) OrElse lstParticipant.Count < 1 Then
                 isConnected = False
             End If
             CreateExcelSheet()
@@ -169,7 +169,7 @@ Public Class VotingReport
                 i = i + 1
                 columnIndex += 1
             Next
-            ExcelSheet.Range("A6").EntireRow.Font.Bold = True
+            ExcelSheet.Range("A" & topicHeaderRow).EntireRow.Font.Bold = True
             'Fill In Excel File
             topicHeaderRow = topicHeaderRow + 1
             If isConnected Then
@@ -371,7 +371,7 @@ Public Class VotingReport
             Next
 
             If q.IsVotingTopic Then
-                If topicVotingRule.IgnoreNonVoters Then
+                If If(topicVotingRule?.IgnoreNonVoters, False) Then
                     ' The last answer is left out of the adjusted shares. With three answers
                     ' tallied 6, 3, 1 and Count3rdAnswerVote off, the total is 6 + 3 = 9, so
                     ' answer 1 scores 66.67% instead of 60%.
@@ -586,7 +586,7 @@ Public Class VotingReport
             ' responded. Otherwise counted totals use every participant.
             If votingReportSetting.ShowWeightedResult Then
                 ' In this case, make total weight of all participants
-                total = If(If(topicRule?.IgnoreNonVoters, False), topicResult.Sum, GetTotalVotersWeight(ordinal, isVotingTopic))
+                total = If(If(topicRule?.IgnoreNonVoters, False), topicResult.Sum, GetTotalVotersWeight(ordinal, False))
 
             Else
                 ' total participants should be displayed
