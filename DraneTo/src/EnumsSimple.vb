@@ -157,8 +157,8 @@ Public NotInheritable Class EnumsSimple
 
     Friend Enum ParsingState As Integer
         IDLE = 0
-        READING = 0
-        PARSING = 0
+        READING = 1
+        PARSING = 2
     End Enum
 
     ''' <summary>
