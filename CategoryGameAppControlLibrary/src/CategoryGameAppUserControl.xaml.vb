@@ -290,7 +290,6 @@ Partial Public Class CategoryGameAppUserControl
 
     Private Sub InvokeNextState()
         'Leave no state undecided
-        CurrentStateSecondsRemaining = CurrentStateDuration
         CurrentState = NextState
         HideMessage()
         Select Case CurrentState
@@ -426,8 +425,10 @@ Partial Public Class CategoryGameAppUserControl
                 NextState = StateEnumeration.CloseApp
                 UserHasConfirmedExitApp = True
         End Select
-        'Make demo mode indicator disappear
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        ' The remaining time starts from the duration of the state just entered.
+        CurrentStateSecondsRemaining = CurrentStateDuration
+        'Make demo mode indicator disappear outside demo mode
+        If MyHardwarePollingManager.DemoMode = False Then DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
     End Sub
 
 #Region "Setup Session"
@@ -636,8 +637,8 @@ Partial Public Class CategoryGameAppUserControl
                 End If
         End Select
 
-        'Make demo mode indicator disappear
-        DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
+        'Make demo mode indicator disappear outside demo mode
+        If MyHardwarePollingManager.DemoMode = False Then DemoModeIndicatorElement.Visibility = Windows.Visibility.Collapsed
 
         'handle key designation to be sure it doesn't go through to controls
         'for now, just go ahead and set handled true...
@@ -947,10 +948,9 @@ Partial Public Class CategoryGameAppUserControl
             If ClickResult = MsgBoxResult.Ok Then
                 Dim TemplateFileName As String = String.Empty
                 Dim OutputFileName As String = String.Empty
-                ' hh is the 12-hour clock. Two launches in the same minute, or twelve hours apart
-                ' at the same minute, give the same name, and CopyFile without overwrite then
-                ' throws into the Catch.
-                Dim RightNow As String = Now.ToString("yyyy_MMM_dd@hh_mm")
+                ' HH is the 24-hour clock and the stamp runs to seconds, so each launch gets its
+                ' own file name.
+                Dim RightNow As String = Now.ToString("yyyy_MMM_dd@HH_mm_ss")
                 Select Case MyGameAppViewModel.GameBoardStyle
                     Case GameBoardStyle.GameBoardStyleEnumeration._3x3
                         TemplateFileName = "Resources\3x3EZCategoryTemplate.pptx"
@@ -1717,6 +1717,7 @@ Partial Public Class CategoryGameAppUserControl
             ' The keypad poll is sized to this slide's answer count.
             Dim OpenedPollHeader As HardwarePollingManager.PollHeader = MyHardwarePollingManager.OpenPolling(MyPollingSlide.Question.Answers.Count)
             RaiseEvent PollingSessionStarted(OpenedPollHeader)
+            OpenPolling = True
             ' This is checked before CurrentState is overwritten with OpenPolling a few lines
             ' down. That order is what lets PollTeamSlide get the team polling view.
             If CurrentState = StateEnumeration.PollTeamQuestion Then
