@@ -173,7 +173,6 @@ Public Class Team : Implements INotifyPropertyChanged
         Set(ByVal Value As String)
 
             _ScoreAsString = Value
-            OnPropertyChanged("ScoreAsString")
 
             Select Case _ScoreAsString.Length
                 Case 0
@@ -187,6 +186,7 @@ Public Class Team : Implements INotifyPropertyChanged
                 Case 4
                     _ScoreAsString = "0" & _ScoreAsString
             End Select
+            OnPropertyChanged("ScoreAsString")
 
             ' The columns are read from the end, so they always take the last five characters,
             ' whatever the length.
@@ -241,7 +241,7 @@ Public Class Team : Implements INotifyPropertyChanged
 #Region "--- PROPERTY: Score10sColumn ---"
 
     ' PROPERTY: Score10sColumn
-    Private _Score10sColumn As String = "'"
+    Private _Score10sColumn As String = String.Empty
     Public Property Score10sColumn() As String
         Get
             Return _Score10sColumn
