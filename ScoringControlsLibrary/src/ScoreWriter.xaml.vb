@@ -188,7 +188,7 @@ Public Class ScoreWriter
         End Set
     End Property
 
-    Private _BarVisibility As Visibility = Visibility.Collapsed
+    Private _BarVisibility As Visibility = Visibility.Visible
     Public Property BarVisibility As Visibility
         Get
             Return _BarVisibility
