@@ -204,9 +204,9 @@ Public Class Ticker : Implements INotifyPropertyChanged
         Try
             Select Case CounterType
                 Case CounterTypeEnumeration.Linear
-                    ' work not required
+                    MilliSecondsLeftToCompute = DurationInSeconds * 1000
                 Case CounterTypeEnumeration.Random
-                    ' Only Random mode reloads the countdown. With 5 seconds and 100 ms ticks,
+                    ' Both modes reload the countdown. With 5 seconds and 100 ms ticks,
                     ' ticks 1 to 49 show random values and tick 50 shows the final value.
                     MilliSecondsLeftToCompute = DurationInSeconds * 1000
             End Select
