@@ -57,6 +57,9 @@ Public Class TextItemOccurenceSummary
                 NewTextItemOccurence.PercentOccurences = NewTextItemOccurence.AbsoluteOccurrences / (totTextItemOccurences)
                 Me.TextItemOccurences.Add(NewTextItemOccurence)
             End If
+            For i As Integer = 0 To Me.TextItemOccurences.Count - 1
+                Me.TextItemOccurences(i).PercentOccurences = Me.TextItemOccurences(i).AbsoluteOccurrences / (totTextItemOccurences)
+            Next
 
         Catch ex As Exception
             ' Exceptions are handed off and the method returns normally, possibly with the tally
