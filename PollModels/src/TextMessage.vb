@@ -186,12 +186,12 @@ Public Class TextMessage
             Dim totalTextItemsList As String()
             If MaxTextItemsToReturn > 0 Then
                 ' The count caps the array length, and the last element holds the unsplit rest: "a
-                ' b c d" with 2 gives "a" and "b c d".
-                totalTextItemsList = Text.Split(" ".ToCharArray(), MaxTextItemsToReturn)
+                ' b c d" with 2 gives "a" and "b|c|d".
+                totalTextItemsList = TextWithDelimiters.Split(newDelimiter.ToCharArray(), MaxTextItemsToReturn)
             Else
-                ' Zero or less means no limit. Consecutive spaces yield empty items, and empty
+                ' Zero or less means no limit. Consecutive separators yield empty items, and empty
                 ' Text yields one empty item.
-                totalTextItemsList = Text.Split(" ".ToCharArray())
+                totalTextItemsList = TextWithDelimiters.Split(newDelimiter.ToCharArray())
             End If
 
             If totalTextItemsList IsNot Nothing Then
