@@ -2,7 +2,7 @@ Public NotInheritable Class Config
 
     Private Shared _sessionID As String = String.Empty
     Private Shared _logTarget As Enums.Target = Enums.Target.Text
-    Private Shared _logDirectoryPath As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.CodeBase)
+    Private Shared _logDirectoryPath As String = IO.Path.GetDirectoryName(New System.Uri(System.Reflection.Assembly.GetExecutingAssembly.CodeBase).LocalPath)
 
     Friend Shared Property SessionID() As String
         Get
