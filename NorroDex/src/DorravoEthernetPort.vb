@@ -111,6 +111,10 @@ Friend Class DorravoEthernetPort
         End Get
         Set(value As Integer)
             _portNumber = value
+            If objDTOBaseProps IsNot Nothing Then
+                objDTOBaseProps.PortNumber = value
+                objPortManager = New EthernetPortManager(objDTOBaseProps)
+            End If
         End Set
     End Property
 
@@ -161,7 +165,7 @@ Friend Class DorravoEthernetPort
         objDTOBaseProps = New DTOEthernetBaseProperties
         objDTOBaseProps.IPAddress = IPAddress
         ' This copies the port number in effect at construction, which is 2101 here. Setting
-        ' PortNumber later does not reach the port manager.
+        ' PortNumber later rebuilds the port manager with the new port.
         objDTOBaseProps.PortNumber = PortNumber
         objPortManager = New EthernetPortManager(objDTOBaseProps)
         AddToList()
