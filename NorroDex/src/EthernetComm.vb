@@ -50,6 +50,11 @@ Friend Class EthernetComm
     End Sub
 
     Public Sub Disconnect()
+        If tmrCheckData IsNot Nothing Then
+            RemoveHandler tmrCheckData.Elapsed, AddressOf DataArrival
+            tmrCheckData.Stop()
+            tmrCheckData.Dispose()
+        End If
         MyTcpClient.Close()
     End Sub
 
