@@ -64,7 +64,9 @@ Friend NotInheritable Class Logging
     End Sub
 
     Private Shared Sub WriteTextLog(ByVal message As String, ByVal LogType As Enums.LogType)
-        LoadConfigurator()
+        SyncLock (TextLog)
+            LoadConfigurator()
+        End SyncLock
         ' An empty directory path drops text messages silently.
         If Not Config.LogDirectoryPath.Equals(String.Empty) Then
             SyncLock (TextLog)
