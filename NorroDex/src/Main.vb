@@ -9,6 +9,7 @@ Module Main
         Dim ConnectState = objDorravoSerialPort.Connect()
         If ConnectState = False Then
             Console.WriteLine("Connection error")
+            Return
         End If
         ' These setters only store values locally; nothing is sent to the base.
         objDorravoSerialPort.BaseID = 1
