@@ -1069,6 +1069,7 @@ Partial Class MyVote : Implements IBase
         choices.Options = maxOption
         choices.ModifyMode = modifyMode
         choices.OptionsMode = optionMode
+        choices.SecrecyMode = secracyMode
         choices.OptionalN = optionalN
         choices.StartMode = startMode
         _isQuestionTypeSet = True
