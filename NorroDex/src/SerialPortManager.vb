@@ -20,6 +20,7 @@ Friend Class SerialPortManager
     ' *****************************************************************************
     Private objSerialPortManager As SerialPortComm
     Private tParseMessage As Thread
+    Private parseWorkerActive As Boolean
 
     ''' <summary>
     ''' Chunks wait here until the worker thread takes them. Every access is under SyncLock on this
@@ -46,8 +47,8 @@ Friend Class SerialPortManager
     ''' </summary>
     Dim tempGRaiseVoteEventsFlag = True
     ''' <summary>
-    ''' Stays 0 until SendSessionKeypadOptions sets it. Until then, a keypad option passes only if
-    ''' its byte minus 48 is 0 or less.
+    ''' Stays 0 until SendSessionKeypadOptions sets it. Until then, only the option byte "0" (48)
+    ''' passes.
     ''' </summary>
     Private _maxValidAnswerNumber As Integer
 
@@ -81,17 +82,22 @@ Friend Class SerialPortManager
         ' Outputs   : None
         '----------------------------------------------------------
         If inputStream IsNot Nothing Then
+            Dim startWorker As Boolean = False
             SyncLock parsingQueue
                 ' While vote events are off, received chunks are dropped here and never reach the
                 ' parser.
                 If gRaiseVoteEventsFlag Then
                     parsingQueue.AddLast(inputStream)
                 End If
+                If Not parseWorkerActive Then
+                    parseWorkerActive = True
+                    startWorker = True
+                End If
             End SyncLock
 
             ' A finished Thread cannot be restarted, so a fresh one is created once the previous
-            ' worker has stopped or been aborted.
-            If tParseMessage Is Nothing OrElse tParseMessage.ThreadState = Threading.ThreadState.Stopped OrElse tParseMessage.ThreadState = Threading.ThreadState.Aborted OrElse tParseMessage.ThreadState = Threading.ThreadState.AbortRequested Then
+            ' worker has given up the queue.
+            If startWorker Then
                 tParseMessage = New Thread(New ThreadStart(AddressOf Me.ThreadProcessBuffer))
                 tParseMessage.Start()
             End If
@@ -243,7 +249,7 @@ Friend Class SerialPortManager
             Case 9
                 tempBitmask = 6 'To pull in binary - 00000110
             Case 10
-                tempBitmask = 2 'To pull in binary - 00000010
+                tempBitmask = 4 'To pull in binary - 00000100
             Case Else
                 tempBitmask = 7
         End Select
@@ -283,13 +289,17 @@ Friend Class SerialPortManager
                 ' Exit If nothing in parsing queue
                 SyncLock parsingQueue
                     ' Exit Do inside SyncLock still releases the lock.
-                    If parsingQueue.Count = 0 Then Exit Do
+                    If parsingQueue.Count = 0 Then
+                        parseWorkerActive = False
+                        Exit Do
+                    End If
                 End SyncLock
 
                 ' Exit If Voting FLag is RESET
                 If Not gRaiseVoteEventsFlag Then
                     SyncLock parsingQueue
                         parsingQueue.Clear()
+                        parseWorkerActive = False
                     End SyncLock
                     Exit Do
                 End If
@@ -323,6 +333,9 @@ Friend Class SerialPortManager
                         If gRaiseVoteEventsFlag Then
                             ProcessBuffer()
                         Else
+                            SyncLock parsingQueue
+                                parseWorkerActive = False
+                            End SyncLock
                             Exit Do
                         End If
                     End If
@@ -336,6 +349,9 @@ Friend Class SerialPortManager
 
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - Exception: " & ex.Message, "Details: " & ex.StackTrace, Enums.LogType.Errors)
 
+            SyncLock parsingQueue
+                parseWorkerActive = False
+            End SyncLock
             Throw ex
         End Try
     End Sub
@@ -348,7 +364,6 @@ Friend Class SerialPortManager
         Dim rt As Boolean
         Dim DoneFlag As Boolean
         Dim i As Integer
-        Dim DoneParse As Boolean = False
         DoneFlag = False
 
         While Not DoneFlag
@@ -391,16 +406,11 @@ Friend Class SerialPortManager
                         ' The next message starts right after the completed one, so its bytes are
                         ' no longer kept for compaction.
                         ParsingFirst = ParsingCurrent        ' This will update the start of the buffer to next message
-                        If gRaiseVoteEventsFlag Then
-                            If objPayload._messageTypeCode = Enums.MessageTypeCodes.KeypadResponseData Then
-                                ' Only keypad responses are raised inside the loop. Any other
-                                ' message type is raised once after the loop, from the payload as
-                                ' it stands then.
-                                RaiseMessageReceivedEvent()
-                            End If
+                        If gRaiseVoteEventsFlag OrElse objPayload._messageTypeCode <> Enums.MessageTypeCodes.KeypadResponseData Then
+                            ' Every completed message is raised here, while the payload still
+                            ' holds it; keypad responses only while vote events are on.
+                            RaiseMessageReceivedEvent()
                         End If
-
-                        DoneParse = True
                     ' =================================================
                     Case Enums.MessageStatusCodes.MessageInvalid
                         ' =================================================
@@ -462,17 +472,12 @@ Friend Class SerialPortManager
                 ParsingFirst = 1
                 ' i equals ll + 1 here, and both ParsingLast and ParsingCurrent are derived from
                 ' it.
-                ParsingLast = i
+                ParsingLast = i - 1
                 ParsingCurrent = ParsingLast + 1
                 DoneFlag = True
 
             End If
         End While
-
-        ' This Event SHOULD BE RAISED
-        If DoneParse AndAlso objPayload._messageTypeCode <> Enums.MessageTypeCodes.KeypadResponseData Then
-            RaiseMessageReceivedEvent()
-        End If
     End Sub
 
     ''' <summary>
@@ -543,10 +548,10 @@ Friend Class SerialPortManager
                     'Convert ASCII code into actual number. 
                     Dim truAns As Integer = SelectedOption - 48
 
-                    ' The option byte is ASCII, so '3' (51) becomes 3. Only the upper bound is
-                    ' checked here, while the zero byte was excluded above. The keypad ID is group
+                    ' The option byte is ASCII, so '3' (51) becomes 3. A byte below '0' is dropped,
+                    ' while '0' passes (the caller reads it as answer 10). The keypad ID is group
                     ' * 100 + address, so group 2, address 15 gives 215.
-                    If truAns <= _maxValidAnswerNumber Then
+                    If truAns >= 0 AndAlso truAns <= _maxValidAnswerNumber Then
                         ' The event gets Config.SessionID as its first argument and the raw ASCII
                         ' option byte, not truAns.
                         RaiseEvent OnKeypadResponse(Config.SessionID,
