@@ -494,16 +494,16 @@ Public MustInherit Class GenericDataStore
     End Function
 
     Public Function IsDataAvailable(location As String, fileName As String) As Boolean
-        ' Unlike the serialize methods, the path is used as given without
+        ' Like the serialize methods, the path is passed through
         ' ScrubbedForUseAsPathValue. File.Exists returns False rather than throwing on an
         ' invalid or missing path.
-        Return File.Exists(location & fileName)
+        Return File.Exists(ScrubbedForUseAsPathValue(location & fileName))
     End Function
 
     Public Sub RemoveData(location As String, fileName As String)
-        ' Path used as given, not scrubbed. File.Delete does nothing if the file is absent,
+        ' Path scrubbed as in the serialize methods. File.Delete does nothing if the file is absent,
         ' but throws if the folder does not exist.
-        File.Delete(location & fileName)
+        File.Delete(ScrubbedForUseAsPathValue(location & fileName))
     End Sub
 
     ''' <summary>
