@@ -610,7 +610,7 @@ Public Class FileSystemRepository
         ' by absolute address. The folder may have been path to a new location, so we no must search for materials 
         ' rather than reference the absolute path
         Dim targetFolder As String = SessionsDataStoreRootFolderName() + DataStorePathDelimiter + DataStoreSessionFolderName(targetSubscriptionKey, targetAppID, targetSessionKey, PollModels.Session.SessionTypeEnumeration.PollingSession, state) + DataStorePathDelimiter + "Rsp/"
-        Dim targetFileNamePattern As String = DataStoreParticipantFileNamePrefix + targetResponse.ParticipantKey.PadLeft(7, "0"c) + "*"
+        Dim targetFileNamePattern As String = DataStoreParticipantFileNamePrefix + If(targetResponse.ParticipantKey, "0000000").PadLeft(7, "0"c) + "*"
 
         Dim targetFilePaths() As String = Directory.GetFiles(targetFolder, targetFileNamePattern, SearchOption.AllDirectories)
         Dim targetFileName As String = ResponseToDataStoreFileName(targetResponse)
@@ -747,6 +747,7 @@ Public Class FileSystemRepository
         Dim Formatter As BinaryFormatter = Nothing
         Dim OriginalFilePath As String = ScrubbedForUseAsPathValue(TargetFilePath) + ".backup"
         Dim ExceptionDetail = String.Empty
+        Dim BackupCreated As Boolean = False
 
         TargetFilePath = ScrubbedForUseAsPathValue(TargetFilePath)
 
@@ -771,6 +772,7 @@ Public Class FileSystemRepository
             If File.Exists(TargetFilePath) Then
                 Try
                     File.Move(TargetFilePath, OriginalFilePath)
+                    BackupCreated = True
                 Catch ex As Exception
                     Throw New Exception("[File.Move()] ", ex)
                 End Try
@@ -802,6 +804,7 @@ Public Class FileSystemRepository
             End Using
 
         Catch ex As Exception
+            If BackupCreated AndAlso File.Exists(TargetFilePath) Then File.Delete(TargetFilePath)
             Dim TargetMessage As String = "Problem trying to SerializeSessionToFile(). "
             If IsNothing(Formatter) Then
                 Throw New Exception(TargetMessage + "[File.Create()] ", ex)
@@ -844,7 +847,7 @@ Public Class FileSystemRepository
 
 
                     Catch ex As Exception
-                        ' Intentional
+                        Throw New Exception("[BinaryFormatter.Deserialize()] ", ex)
                     Finally
                         Try
                             TargetFile.Close()
