@@ -62,10 +62,10 @@ Public Class MultiVoteDataManager
                 Dim CurrentMultiVoteSlide As MultiVoteSlide = MultiVoteDataStoreObj.MultiVoteResponses(SlideOrdinal)
                 Dim responses As Dictionary(Of String, List(Of Response)) = CurrentMultiVoteSlide.ResponseCollection
                 If (responses.ContainsKey(KeypaId)) Then
-                    ' -1 means no per-participant limit. Further answers are stored only when
+                    ' -1 means no per-participant limit. A repeated answer is stored only when
                     ' repeat selection is allowed.
                     If (CurrentMultiVoteSlide.NumberOfResponsesPerKeypad = -1) Then 'Unlimited responses
-                        If (CurrentMultiVoteSlide.AllowRepeatSelection) Then
+                        If (CurrentMultiVoteSlide.AllowRepeatSelection OrElse Not (isRepeatSelection(receivedResponse, responses))) Then
                             CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
                             LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                             Result = True
