@@ -58,8 +58,8 @@ Public Class SingleVoteDataManager
             Dim votesContainer As Dictionary(Of String, Response) = slide.ResponseCollection
             ' A repeat vote is replaced only when the slide keeps the most recent response and the
             ' caller allows overwriting; otherwise the earlier answer stays and False is returned.
-            If votesContainer.ContainsKey(ParticipantKey) AndAlso slide.UseMostRecentResponse Then
-                If IsOverwrite Then
+            If votesContainer.ContainsKey(ParticipantKey) Then
+                If IsOverwrite AndAlso slide.UseMostRecentResponse Then
                     ' The stored response is replaced even when the answer is unchanged, but only
                     ' a changed answer is logged.
                     If Not votesContainer(ParticipantKey).SelectedAnswerOrdinal = receivedResponse.SelectedAnswerOrdinal Then
