@@ -242,7 +242,8 @@ Public Class LiteDBRepository
                 ' Unchanged ones are skipped, and unknown ones are upserted.
                 If currentParticipant.Any Then
                     If currentParticipant.Any(Function(p) p.Weight <> targetParticipant.Weight) Then 'weight has changed
-                        repo.Insert(targetParticipant)
+                        targetParticipant.Id = currentParticipant.First().Id
+                        repo.Upsert(targetParticipant)
                     End If
                 Else
                     repo.Upsert(targetParticipant)
