@@ -178,7 +178,7 @@ Public Class ReportsDataStore
 
         Try
 
-            Results = ReportsDataStore_SubscriptionAppFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID) & DataStoreAppFolderNamePrefix & DataStoreDashboardSubFolderName
+            Results = ReportsDataStore_SubscriptionAppFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID) & DataStorePathDelimiter & DataStoreDashboardSubFolderName
 
 
         Catch ex As Exception
@@ -378,9 +378,11 @@ Public Class ReportsDataStore
         Try
 
             ReportStream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            BinaryFormatter = New BinaryFormatter
-            BinaryFormatter.Serialize(ReportStream, TargetReport)
-            ReportStream.Close()
+            Using ReportStream
+                BinaryFormatter = New BinaryFormatter
+                BinaryFormatter.Serialize(ReportStream, TargetReport)
+                ReportStream.Close()
+            End Using
 
         Catch ex As Exception
             Throw New Exception("Unable to store Report. [SerializeParticipantResponseSummaryReportToFile()] ", ex)
@@ -398,9 +400,11 @@ Public Class ReportsDataStore
             If IO.File.Exists(TargetFileName) Then
 
                 ReportStream = IO.File.OpenRead(TargetFileName)
-                BinaryFormatter = New BinaryFormatter
-                Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ParticipantResponseSummaryReport)
-                ReportStream.Close()
+                Using ReportStream
+                    BinaryFormatter = New BinaryFormatter
+                    Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ParticipantResponseSummaryReport)
+                    ReportStream.Close()
+                End Using
 
             End If
 
@@ -517,9 +521,11 @@ Public Class ReportsDataStore
         Try
 
             ReportStream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            BinaryFormatter = New BinaryFormatter
-            BinaryFormatter.Serialize(ReportStream, TargetReport)
-            ReportStream.Close()
+            Using ReportStream
+                BinaryFormatter = New BinaryFormatter
+                BinaryFormatter.Serialize(ReportStream, TargetReport)
+                ReportStream.Close()
+            End Using
 
         Catch ex As Exception
             Throw New Exception("Unable to store Report. [SerializeResponsesPerAnswerReportToFile()] ", ex)
@@ -537,9 +543,11 @@ Public Class ReportsDataStore
             If IO.File.Exists(TargetFileName) Then
 
                 ReportStream = IO.File.OpenRead(TargetFileName)
-                BinaryFormatter = New BinaryFormatter
-                Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ResponsesPerAnswerReport)
-                ReportStream.Close()
+                Using ReportStream
+                    BinaryFormatter = New BinaryFormatter
+                    Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ResponsesPerAnswerReport)
+                    ReportStream.Close()
+                End Using
 
             End If
 
@@ -657,9 +665,11 @@ Public Class ReportsDataStore
         Try
 
             ReportStream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            BinaryFormatter = New BinaryFormatter
-            BinaryFormatter.Serialize(ReportStream, TargetReport)
-            ReportStream.Close()
+            Using ReportStream
+                BinaryFormatter = New BinaryFormatter
+                BinaryFormatter.Serialize(ReportStream, TargetReport)
+                ReportStream.Close()
+            End Using
 
         Catch ex As Exception
             Throw New Exception("Unable to store Report. [SerializeQuestionComparisonReportToFile()] ", ex)
@@ -677,9 +687,11 @@ Public Class ReportsDataStore
             If IO.File.Exists(TargetFileName) Then
 
                 ReportStream = IO.File.OpenRead(TargetFileName)
-                BinaryFormatter = New BinaryFormatter
-                Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.QuestionComparisonReport)
-                ReportStream.Close()
+                Using ReportStream
+                    BinaryFormatter = New BinaryFormatter
+                    Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.QuestionComparisonReport)
+                    ReportStream.Close()
+                End Using
 
             End If
 
@@ -795,9 +807,11 @@ Public Class ReportsDataStore
         Try
 
             ReportStream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            BinaryFormatter = New BinaryFormatter
-            BinaryFormatter.Serialize(ReportStream, TargetReport)
-            ReportStream.Close()
+            Using ReportStream
+                BinaryFormatter = New BinaryFormatter
+                BinaryFormatter.Serialize(ReportStream, TargetReport)
+                ReportStream.Close()
+            End Using
 
         Catch ex As Exception
             Throw New Exception("Unable to store Report. [SerializeSessionComparisonReportToFile()] ", ex)
@@ -815,9 +829,11 @@ Public Class ReportsDataStore
             If IO.File.Exists(TargetFileName) Then
 
                 ReportStream = IO.File.OpenRead(TargetFileName)
-                BinaryFormatter = New BinaryFormatter
-                Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.SessionComparisonReport)
-                ReportStream.Close()
+                Using ReportStream
+                    BinaryFormatter = New BinaryFormatter
+                    Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.SessionComparisonReport)
+                    ReportStream.Close()
+                End Using
 
             End If
 
@@ -933,9 +949,11 @@ Public Class ReportsDataStore
         Try
 
             ReportStream = IO.File.Create(ScrubbedForUseAsPathValue(TargetFilePath))
-            BinaryFormatter = New BinaryFormatter
-            BinaryFormatter.Serialize(ReportStream, TargetReport)
-            ReportStream.Close()
+            Using ReportStream
+                BinaryFormatter = New BinaryFormatter
+                BinaryFormatter.Serialize(ReportStream, TargetReport)
+                ReportStream.Close()
+            End Using
 
         Catch ex As Exception
             Throw New Exception("Unable to store Report. [SerializeMasterQuestionMergeReportToFile()] ", ex)
@@ -953,9 +971,11 @@ Public Class ReportsDataStore
             If IO.File.Exists(TargetFileName) Then
 
                 ReportStream = IO.File.OpenRead(TargetFileName)
-                BinaryFormatter = New BinaryFormatter
-                Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.MasterQuestionMergeReport)
-                ReportStream.Close()
+                Using ReportStream
+                    BinaryFormatter = New BinaryFormatter
+                    Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.MasterQuestionMergeReport)
+                    ReportStream.Close()
+                End Using
 
             End If
 
