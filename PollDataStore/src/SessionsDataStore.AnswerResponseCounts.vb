@@ -152,7 +152,7 @@ Partial Public Class SessionsDataStore
                 ' only the file name.
                 ParticipantFile = ParticipantResponseFile.Substring(ParticipantResponsePath.Length + 1)
 
-                Dim ParticipantResponse As Response
+                Dim ParticipantResponse As Response = CType(New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(New MemoryStream(File.ReadAllBytes(ParticipantResponseFile))), Response)
 
                 ' A null TargetParticipantKeys throws here, and the handler returns the zeros.
                 If TargetParticipantKeys.Contains(ParticipantResponse.ParticipantKey) Then
@@ -468,7 +468,7 @@ Partial Public Class SessionsDataStore
 
                 ParticipantFile = ParticipantResponseFile.Substring(ParticipantResponsePath.Length + 1)
 
-                Dim ParticipantResponse As Response
+                Dim ParticipantResponse As Response = CType(New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(New MemoryStream(File.ReadAllBytes(ParticipantResponseFile))), Response)
 
                 ' The answer filter runs before any key checks, so CurrParticipant tracks only
                 ' keys already added for this answer.
