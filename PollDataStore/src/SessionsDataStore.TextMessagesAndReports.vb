@@ -3,9 +3,11 @@ Option Explicit On
 Option Infer Off
 
 Imports System
+Imports System.Collections.Generic
 Imports System.Collections.Specialized
 Imports System.ComponentModel
 Imports System.IO
+Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 
 Imports PollModels
@@ -154,6 +156,7 @@ Partial Public Class SessionsDataStore
             If File.Exists(TargetFileName) Then
                 Using Stream As Stream = File.OpenRead(TargetFileName)
                     Dim Serializer As New BinaryFormatter
+                    Serializer.Binder = New TextMessageSerializationBinder
                     ResultTextMessage = CType(Serializer.Deserialize(Stream), PollModels.TextMessage)
                 End Using
             End If
@@ -162,6 +165,33 @@ Partial Public Class SessionsDataStore
         End Try
         DeserializeTextMessageFromFile = ResultTextMessage
     End Function
+
+    Private Class TextMessageSerializationBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim ResolvedType As Type = Type.GetType(typeName & ", " & assemblyName, False)
+            If ResolvedType Is Nothing OrElse Not IsPermittedType(ResolvedType) Then
+                Throw New SerializationException("Type not permitted in TextMessage file: " & typeName)
+            End If
+            Return ResolvedType
+        End Function
+
+        Private Shared Function IsPermittedType(ByVal TargetType As Type) As Boolean
+            If TargetType.IsArray Then Return IsPermittedType(TargetType.GetElementType())
+            If TargetType.IsGenericType Then
+                Dim Definition As Type = TargetType.GetGenericTypeDefinition()
+                If Definition IsNot GetType(List(Of )) AndAlso Definition IsNot GetType(BindingList(Of )) AndAlso Definition IsNot GetType(Nullable(Of )) Then Return False
+                For Each Argument As Type In TargetType.GetGenericArguments()
+                    If Not IsPermittedType(Argument) Then Return False
+                Next
+                Return True
+            End If
+            Return TargetType.Assembly Is GetType(PollModels.TextMessage).Assembly OrElse TargetType.IsPrimitive OrElse TargetType.IsEnum OrElse
+                TargetType Is GetType(String) OrElse TargetType Is GetType(DateTime) OrElse TargetType Is GetType(Decimal) OrElse
+                TargetType Is GetType(TimeSpan) OrElse TargetType Is GetType(Guid)
+        End Function
+    End Class
 
     Private Function TextMessageHeaderToMetaData(ByVal TargetTextMessageHeader As TextMessageHeader) As NameValueCollection
         Dim ResultNameValueCollection As New NameValueCollection
