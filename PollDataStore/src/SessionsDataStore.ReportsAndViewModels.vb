@@ -407,7 +407,7 @@ Partial Public Class SessionsDataStore
         End If
 
         Dim pollQuestion = sessionData.Slides.
-            Where(Function(x) x.Ordinal.Equals(polledSlide.PollOrdinal)).FirstOrDefault.Question
+            Where(Function(x) x.SlideOrdinal.Equals(polledSlide.SlideOrdinal)).FirstOrDefault.Question
         Dim responses = New BindingList(Of Response)(GetPollResponsesFromLocalDataStore(TargetSubscriptionKey, TargetAppID, TargetSessionKey, polledSlide.PollOrdinal,
                                                                                         responseCollection, False, State))
 
