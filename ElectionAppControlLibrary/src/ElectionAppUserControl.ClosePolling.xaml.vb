@@ -208,7 +208,7 @@ Partial Public Class ElectionAppUserControl
                     _GroupVoteSummaryViewModel.Count3rdAnswerVote = Count3rdAnswerVote
 
                     'set voting rule for the gridtype responses
-                    _GroupVoteSummaryViewModel.CurrentTopicVotingRule = New VotingRule() With {.Rule = GetSelectedVotingRuleType(), .IgnoreNonVoters = CurrentTopicVotingRule.IgnoreNonVoters, .DefinedPassPercentag = CurrentTopicVotingRule.DefinedPassPercentag, .IsCustomSubRulePercent = CurrentTopicVotingRule.IsCustomSubRulePercent}
+                    _GroupVoteSummaryViewModel.CurrentTopicVotingRule = New VotingRule() With {.Rule = GetSelectedVotingRuleType(), .IgnoreNonVoters = CurrentTopicVotingRule.IgnoreNonVoters, .DefinedPassPercentag = GetUserDefinedPassPercentage(), .IsCustomSubRulePercent = If(CurrentTopicVotingRule.Rule = VotingRuleEnum.SessionRule AndAlso _SessionVotingRule IsNot Nothing, _SessionVotingRule.IsCustomSubRulePercent, CurrentTopicVotingRule.IsCustomSubRulePercent)}
 
                     _GroupVoteSummaryViewModel.ShowSummary(ParticipantGroupsDic, StatusText)
 

@@ -212,7 +212,7 @@ Partial Public Class ElectionAppUserControl
                 ' onlineVoteLock, so any other holder of that lock cannot interleave between them.
                 ' Local persistence runs after the lock is released.
                 SyncLock onlineVoteLock
-                    If Me.CurrentMultiVoteSettings.IsEnabled Then
+                    If Me.CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
                         For Each r As PollModels.Response In newResponses
                             ' The VoteOverwrite rule of the current question is applied to every
                             ' response in this batch.

@@ -262,7 +262,7 @@ Partial Public Class ElectionAppUserControl
                 ' CurrentMultiVoteSettings.IsEnabled decides which manager receives the responses.
                 ' Readers choose with the same flag, so changing it mid-session switches which
                 ' store is read.
-                If CurrentMultiVoteSettings.IsEnabled Then
+                If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
                     For Each _previousRes In _PreviousPollingResponses
                         MyMultiVoteDataManager.AddResponse(_ActivePollSlideOrdinal, _previousRes, QuestionViewModel.currentQuestion.VotingRule.VoteOverwrite, False, "")
                     Next
@@ -321,7 +321,7 @@ Partial Public Class ElectionAppUserControl
                                         .RecordedDateTime = Now}
         Dim responseSnapshot As List(Of Response) = Nothing
         SyncLock onlineVoteLock
-            If CurrentMultiVoteSettings.IsEnabled Then
+            If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
                 MyMultiVoteDataManager.AddResponse(_ActivePollSlideOrdinal, newRes, QuestionViewModel.currentQuestion.VotingRule.VoteOverwrite, False, "")
             Else
                 MySingleVoteDataManager.AddResponse(_ActivePollSlideOrdinal, newRes, QuestionViewModel.currentQuestion.VotingRule.VoteOverwrite, "")
@@ -439,7 +439,7 @@ Partial Public Class ElectionAppUserControl
 
     Private Function GetResponsesSnapshotForLocalPersistence() As List(Of Response)
         Dim responses As List(Of Response)
-        If CurrentMultiVoteSettings.IsEnabled Then
+        If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
             responses = MyMultiVoteDataManager.GetResponses(_ActivePollSlideOrdinal)
         Else
             responses = MySingleVoteDataManager.GetResponses(_ActivePollSlideOrdinal)

@@ -259,7 +259,7 @@ Partial Public Class ElectionAppUserControl
 
         SyncLock onlineVoteLock
 
-            If CurrentMultiVoteSettings.IsEnabled = True Then
+            If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled = True Then
 
                 participantResponse = MyMultiVoteDataManager.GetResponses(_ActivePollSlideOrdinal).FirstOrDefault(Function(x) x.KeypadID = keypadSerialNumber)
 

@@ -454,7 +454,7 @@ Partial Public Class ElectionAppUserControl
 
     End Sub
     Public Sub ResetCurrentPollingSession()
-        If CurrentMultiVoteSettings.IsEnabled Then
+        If CurrentMultiVoteSettings IsNot Nothing AndAlso CurrentMultiVoteSettings.IsEnabled Then
             ' The stored responses for the active slide are cleared in the manager that matches
             ' the current vote mode, then the hardware responses and both displays.
             MyMultiVoteDataManager.ClearResponses(_ActivePollSlideOrdinal)

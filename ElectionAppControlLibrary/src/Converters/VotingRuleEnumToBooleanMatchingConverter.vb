@@ -37,7 +37,7 @@ Public Class VotingRuleEnumToBooleanMatchingConverter
         ' Unchecking returns Nothing. The parameter must name a member of targetType, or
         ' Enum.Parse throws.
         If boolValue Then
-            Return [Enum].Parse(targetType, stringParameter)
+            Return [Enum].Parse(targetType, stringParameter, True)
         End If
 
         Return Nothing
