@@ -427,10 +427,11 @@ Partial Public Class MainWindow
                 _Loger.LogException("GetCloudActiveTemplatesDictionary", ex)
             End Try
             For Each templateInfo In templatesInfo
-                activeTemplates.Add(templateInfo.TemplateId, New MelreTor.ViewModels.Template.TemplateGetInfoViewModel With {.TemplateId = templateInfo.TemplateId, .LastModifiedDate = templateInfo.LastModifiedDate, .TemplateName = templateInfo.TemplateName})
+                activeTemplates(templateInfo.TemplateId) = New MelreTor.ViewModels.Template.TemplateGetInfoViewModel With {.TemplateId = templateInfo.TemplateId, .LastModifiedDate = templateInfo.LastModifiedDate, .TemplateName = templateInfo.TemplateName}
             Next
         Catch ex As Exception
             HandleException("GetCloudActiveTemplatesDictionary", ex)
+            Throw
         End Try
         Return activeTemplates
     End Function
