@@ -205,8 +205,8 @@ Public NotInheritable Class Enums
 
     Friend Enum ParsingState
         IDLE = 0
-        READING = 0
-        PARSING = 0
+        READING = 1
+        PARSING = 2
     End Enum
 
     Public Enum SignInMode

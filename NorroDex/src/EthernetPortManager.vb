@@ -94,7 +94,7 @@ Friend Class EthernetPortManager
             Case 9
                 maskB = 6
             Case 10
-                maskB = 2
+                maskB = 4
             Case Else
                 maskB = 7
         End Select
@@ -137,10 +137,10 @@ Friend Class EthernetPortManager
             Case Enums.MessageTypeCodes.KeypadResponseData
                 If Not gRaiseVoteEventsFlag Then Return
                 ' As on a serial base: keypad ID = group * 100 + address, the option byte is ASCII and
-                ' an answer above the maximum valid answer number is dropped.
+                ' an answer above the maximum valid answer number or a byte below '0' is dropped.
                 Dim keypadID As Integer = CInt(p.Byte(Enums.PayloadByte.KeypadResponseData_KeypadGroup)) * 100 + p.Byte(Enums.PayloadByte.KeypadResponseData_KeypadAddress)
                 Dim selectedOption As Integer = p.Byte(Enums.PayloadByte.KeypadResponseData_SelectedOption)
-                If selectedOption <> 0 AndAlso selectedOption - 48 <= _maxValidAnswerNumber Then
+                If selectedOption >= 48 AndAlso selectedOption - 48 <= _maxValidAnswerNumber Then
                     RaiseEvent OnKeypadResponse(Config.SessionID,
                                                 p.Byte(Enums.PayloadByte.KeypadResponseData_BaseID),
                                                 p.Byte(Enums.PayloadByte.KeypadResponseData_BaseAddress),
