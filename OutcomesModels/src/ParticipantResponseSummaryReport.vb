@@ -6,6 +6,7 @@
 Public Class ParticipantResponseSummaryReport
     Implements System.ComponentModel.INotifyPropertyChanged
 
+    <NonSerialized()> _
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
     Sub OnPropertyChanged(ByVal PropertyName As String)
         RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(PropertyName))

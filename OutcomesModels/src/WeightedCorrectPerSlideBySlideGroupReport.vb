@@ -128,6 +128,7 @@
     ''' <summary>
     ''' Implementation of the INotifyPropertyChanged interface
     ''' </summary>
+    <NonSerialized()> _
     Public Event PropertyChanged As ComponentModel.PropertyChangedEventHandler Implements ComponentModel.INotifyPropertyChanged.PropertyChanged
 
     ''' <summary>

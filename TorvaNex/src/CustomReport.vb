@@ -305,7 +305,7 @@ Public Class CustomReport
             End If
         Else
             If CommonVariableDeclaration.votingReportSetting.ShowWeightedResult Then
-                result = If(topicRule?.IgnoreNonVoters, topicResult.Sum(), GetTotalVotersWeight(ordinal, isVotingTopic))
+                result = If(topicRule?.IgnoreNonVoters, topicResult.Sum(), GetTotalVotersWeight(ordinal, False))
             Else
                 ' Voters counted from the responses when non-voters are ignored, otherwise every
                 ' participant.

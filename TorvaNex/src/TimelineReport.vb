@@ -108,7 +108,7 @@ Public Class TimelineReport
                 End If
             Next
 
-            ExcelSheet.Range("A6").EntireRow.Font.Bold = True     '' 03-08-2017  ' bold first row .. labels
+            ExcelSheet.Range("A" & recordCounter).EntireRow.Font.Bold = True     '' 03-08-2017  ' bold first row .. labels
 
             recordCounter = recordCounter + 1
             Dim totalRowcount As Integer
