@@ -383,6 +383,7 @@ Partial Public Class ScholarGameAppUserControl
             ' The hardware poll is opened with the answer count of the slide being polled.
             Dim TempPollHeader = MyHardwarePollingManager.OpenPolling(MyPollingSlide.Question.Answers.Count)
             RaiseEvent PollingSessionStarted(TempPollHeader)
+            success = True
             ' CurrentState is read here before it is overwritten below. Moving the state change
             ' above this line would always pick PollingView.
             If CurrentState = StateEnumeration.PollTeamQuestion Then

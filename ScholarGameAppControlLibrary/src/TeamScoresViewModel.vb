@@ -168,6 +168,13 @@ Public Class TeamScoresViewModel
                     TeamScoreViewModel.ScoreBarWidthAnimationWayPoint3 = TotalPixelWidth * PercentOfTotalPixelWidth
                 End If
 
+                ' With no score above zero there is nothing to scale against, so the bar stays empty.
+                If HighestScore = 0 Then
+                    TeamScoreViewModel.ScoreBarWidthAnimationWayPoint1 = 0
+                    TeamScoreViewModel.ScoreBarWidthAnimationWayPoint2 = 0
+                    TeamScoreViewModel.ScoreBarWidthAnimationWayPoint3 = 0
+                End If
+
                 TeamScoreViewModels.Add(TeamScoreViewModel)
                 TeamOrdinal += 1
                 ' This is updated on every pass, so it always equals the number of teams loaded so

@@ -152,10 +152,9 @@ Partial Public Class TriviaGameAppUserControl
                       "2. When your slides are just as you want them, save the presentation (remember the name/location), and close PowerPoint." & ControlChars.NewLine & ControlChars.NewLine &
                       "You will then return here to import that presentation (Load Questions step).", MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
 
-                ' hh is a 12-hour clock with no AM/PM marker, and MMM follows the current culture.
-                ' Two copies made at the same minute, or twelve hours apart, get the same name.
-                ' CopyFile without overwrite then throws, and the Catch below handles it.
-                TimeStamp = Now.ToString("yyyy_MMM_dd@hh_mm")
+                ' HH is the 24-hour clock and the stamp runs to seconds, so each copy gets its own
+                ' name. MMM follows the current culture.
+                TimeStamp = Now.ToString("yyyy_MMM_dd@HH_mm_ss")
                 Select Case MyGameAppViewModel.GameBoardStyle
                     Case GameBoardStyle.GameBoardStyleEnumeration._3x3
                         ' This is a relative path, so it resolves against the process's current
