@@ -13,6 +13,8 @@ Public Class PollingInfo
     Implements INotifyPropertyChanged
 
     Private _slideShowViewerControl As SlideShowViewerControl = Nothing
+    ' The banner transform in place when the latest hide animation started.
+    Private _hidingTransform As Transform = Nothing
 
     Public Sub New(ByRef slideViewer As SlideShowViewerControl)
         ' Every member dereferences this reference, including each Catch block that calls
@@ -300,6 +302,7 @@ Public Class PollingInfo
                         ' Once the fade ends the banner is collapsed, and Opacity stays held
                         ' at 0 until the next Show starts a new opacity animation.
                         AddHandler OpacityTransition.Completed, AddressOf HidePollingInfoViewAnim_Completed
+                        _hidingTransform = _slideShowViewerControl.PollingInfoView.RenderTransform
                         _slideShowViewerControl.PollingInfoView.BeginAnimation(UIElement.OpacityProperty, OpacityTransition)
                     End If
                 Case Enums.MessageTransitionEnumeration.FromTop
@@ -319,6 +322,7 @@ Public Class PollingInfo
                         YTransition.EasingFunction = _slideShowViewerControl.GetEasingFunction()
                         Dim Transform As TranslateTransform = New TranslateTransform()
                         _slideShowViewerControl.PollingInfoView.RenderTransform = Transform
+                        _hidingTransform = Transform
                         ' The Y animation alone collapses the banner when it completes. The
                         ' opacity animation below has no Completed handler.
                         RemoveHandler YTransition.Completed, AddressOf HidePollingInfoViewAnim_Completed
@@ -352,6 +356,7 @@ Public Class PollingInfo
                         YTransition.EasingFunction = _slideShowViewerControl.GetEasingFunction()
                         Dim Transform As TranslateTransform = New TranslateTransform()
                         _slideShowViewerControl.PollingInfoView.RenderTransform = Transform
+                        _hidingTransform = Transform
                         RemoveHandler YTransition.Completed, AddressOf HidePollingInfoViewAnim_Completed
                         AddHandler YTransition.Completed, AddressOf HidePollingInfoViewAnim_Completed
                         Transform.BeginAnimation(TranslateTransform.YProperty, YTransition)
@@ -402,7 +407,9 @@ Public Class PollingInfo
     ''' </summary>
     Private Sub HidePollingInfoViewAnim_Completed(sender As Object, e As EventArgs)
         Try
-            _slideShowViewerControl.PollingInfoView.Visibility = Visibility.Collapsed
+            If _slideShowViewerControl.PollingInfoView.RenderTransform Is _hidingTransform Then
+                _slideShowViewerControl.PollingInfoView.Visibility = Visibility.Collapsed
+            End If
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.PollingInfo.HidePollingInfoViewAnim_Completed()", ex)
         End Try
