@@ -23,4 +23,15 @@ Public Class HomeSettingsTests
         settings.KeyIDMax = "100"
         Assert.True(settings.UpdateBaseKeypadRangeCommand.CanExecute(Nothing))
     End Sub
+
+    <Fact>
+    Public Sub NoBaseStaysSelectedOnceTheBasesAreDisconnected()
+        Dim settings As New MainWindowViewModel()
+        settings.SelectedBase = New BaseInfo With {.BaseID = 3, .BaseType = "MyVote"}
+
+        ' Closing the settings view disconnects every base; the next detection selects afresh.
+        settings.OnClosingSettingsViewAsync().Wait()
+
+        Assert.Null(settings.SelectedBase)
+    End Sub
 End Class

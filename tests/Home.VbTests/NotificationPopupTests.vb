@@ -58,4 +58,18 @@ Public Class NotificationPopupTests
         Assert.All(actions, Sub(action) Assert.Equal(EZVOTEConnect.DorravoCloudVoteEnums.NotificationAction.SyncTemplates, action))
     End Sub
 
+    <Fact>
+    Public Sub ATemplateNoticeWhoseMetadataHasNoMessageIsStillKeptAndShown()
+        Dim manager As New EZVOTEConnect.NotificationsManager()
+        Dim shown As New List(Of EZVOTEConnect.SentNotificationDetailsGetViewModel)
+        AddHandler manager.NotificationsReceived, Sub(notices) shown.AddRange(notices)
+        Dim sent As New EZVOTEConnect.SentNotificationDetailsGetViewModel With {.SentNotificationId = 8, .NotificationId = 80, .Title = "Templates changed", .ActionTypeId = 2,
+                                                                               .MetaData = New List(Of EZVOTEConnect.NotificationMetaDataGetViewModel) From {New EZVOTEConnect.NotificationMetaDataGetViewModel With {.MetaDataKey = "TemplateId", .MetaDataValue = "12"}}}
+
+        manager.OnNotificationsReceived(New List(Of EZVOTEConnect.SentNotificationDetailsGetViewModel) From {sent})
+
+        Assert.Same(sent, Assert.Single(manager.Notifications))
+        Assert.Same(sent, Assert.Single(shown))
+    End Sub
+
 End Class

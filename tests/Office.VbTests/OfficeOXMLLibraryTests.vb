@@ -40,6 +40,30 @@ Public Class OfficeOXMLLibraryTests
     End Sub
 
     <Fact>
+    Public Sub SectionsAreReadFromADeckWithAnotherPresentationExtension()
+        Dim folder = TestFiles.NewTempFolder()
+        Dim deckPath = TestFiles.WriteDeck(Path.Combine(folder, "Guides.pptx"), {
+            New TestFiles.DeckSlide With {.Title = "Capital of Italy?", .Items = {"[CORRECT] Rome", "Milan"}}}, "#Category: Geography")
+        ' Current editors also store drawing guides in the presentation's extension list.
+        Using zip = System.IO.Compression.ZipFile.Open(deckPath, System.IO.Compression.ZipArchiveMode.Update)
+            Dim entry = zip.GetEntry("ppt/presentation.xml")
+            Dim xml As String
+            Using reader As New StreamReader(entry.Open())
+                xml = reader.ReadToEnd()
+            End Using
+            entry.Delete()
+            Using writer As New StreamWriter(zip.CreateEntry("ppt/presentation.xml").Open())
+                writer.Write(xml.Replace("<p:extLst>", "<p:extLst><p:ext uri=""{EFAFB233-063F-42B5-8137-9DF3F51BA10A}""><p15:sldGuideLst xmlns:p15=""http://schemas.microsoft.com/office/powerpoint/2012/main""/></p:ext>"))
+            End Using
+        End Using
+        Dim importer As New ImportedSession With {.ImportedSessionType = ImportedSession.ImportedSessionTypeEnumeration.QA_Trivia, .ImportFolderName = folder}
+
+        importer.ImportSessionFromPowerPoint(deckPath)
+
+        Assert.Equal({"Capital of Italy?"}, importer.ImportedQuestionGroups.Single().ImportedQuestions.Select(Function(q) q.QuestionText))
+    End Sub
+
+    <Fact>
     Public Sub WordResponseSummaryHoldsEachQuestionWithItsChartDataTeamsAndTexts()
         Dim folder = TestFiles.NewTempFolder()
         Dim imagePath = Path.Combine(folder, "Slide1.JPG")

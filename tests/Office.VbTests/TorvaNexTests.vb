@@ -67,4 +67,26 @@ Public Class TorvaNexTests
         Assert.Contains("Keypad Serial Number,Tag,00:00:01,00:00:02,00:00:03,2) Clear?,3) Comments", csvLines)
         Assert.Contains("K1,ANN,,1,,Yes,Good", csvLines)
     End Sub
+
+    <Fact>
+    Public Sub AllDataExportOfASessionWithOnlyATextingSlideListsItsTexts()
+        TestFiles.NewTempFolder()
+        Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
+        If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+
+        Dim exporter As New ExportManager
+        exporter.Initialize(IExportManager.ExportTypeEnumeration.AllData)
+        exporter.SetExportFileType(IExportManager.ExportFileTypeEnumeration.CSV)
+        exporter.SetPresentationName("Feedback")
+        exporter.SetPollStartedDateTime(New Date(2026, 3, 1, 10, 0, 0))
+        exporter.SetMetaData("")
+        exporter.SetTextingSlideTitle(1, "Comments")
+        exporter.SetTextingSlideText(1, "K1", New Date(2026, 3, 1, 10, 5, 0), "Good")
+        exporter.SetParticipant(1, "K1", 1D)
+        exporter.Export()
+
+        Dim csvLines = File.ReadAllLines(Directory.GetFiles(reportsFolder, "*.csv").Single())
+        Assert.Contains(csvLines, Function(line) line.EndsWith(",1) Comments"))
+        Assert.Contains(csvLines, Function(line) line.StartsWith("K1,") AndAlso line.EndsWith(",Good"))
+    End Sub
 End Class

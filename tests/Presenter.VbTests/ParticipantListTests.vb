@@ -58,4 +58,18 @@ Public Class ParticipantListTests
         Assert.False(validator.IsValidKeypadId("200"))
         Assert.False(validator.IsValidKeypadId("100"))
     End Sub
+
+    <Fact>
+    Public Sub WhenEmptyValuesAreAllowedABlankTagAndABlankKeypadIdPass()
+        Dim validator As New ParticipantValidationManager With {
+            .AllowEmptyKeypadTag = True, .AllowedCharactersInTag = "an_",
+            .Participants = New ObservableCollection(Of ParticipantViewModel) From {Participant("100", "Ann")}}
+
+        Dim message As String = Nothing
+        Assert.True(validator.IsValidKeypadTag("", False, message))
+        Assert.Equal(String.Empty, message)
+        Assert.True(validator.IsValidKeypadId("", False, message))
+        ' The allowed characters still apply to a tag that is not blank.
+        Assert.False(validator.IsValidKeypadTag("A b", False, message))
+    End Sub
 End Class
