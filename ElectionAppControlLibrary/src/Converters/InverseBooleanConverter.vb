@@ -4,15 +4,15 @@ Imports System.Windows.Data
 
 Namespace Converters
 ''' <summary>
-''' Maps a Boolean to TrueValue or FalseValue, which are Visible and Collapsed by default and can be
+''' Maps a Boolean to TrueValue or FalseValue, which are Collapsed and Visible by default and can be
 ''' set in XAML.
 ''' </summary>
 Public Class InverseBooleanConverter
     Implements IValueConverter
 
-    Public Property TrueValue As System.Windows.Visibility = System.Windows.Visibility.Visible
+    Public Property TrueValue As System.Windows.Visibility = System.Windows.Visibility.Collapsed
 
-    Public Property FalseValue As System.Windows.Visibility = System.Windows.Visibility.Collapsed
+    Public Property FalseValue As System.Windows.Visibility = System.Windows.Visibility.Visible
 
     Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
         ' Non-Boolean input, including null, gives Nothing.
