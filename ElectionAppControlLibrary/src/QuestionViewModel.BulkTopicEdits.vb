@@ -97,17 +97,14 @@ Partial Public Class QuestionViewModel
     Public Sub UpdateSelectedTopics()
         Dim firstSelectedTopic = _questionList.FirstOrDefault(Function(x) x.IsSelected)
         If firstSelectedTopic IsNot Nothing Then
+            ' A selected topic that is being polled stops the bulk edit with the same -1
+            ' signal.
             If _questionList.Any(Function(x) x.IsSelected And x.PollingInProgress) Then
                 RaiseEvent QuestionDeleteSelectedConfirmationEvent(-1)
                 Return
             End If
             For Each q As ElectionQuestion In _questionList
-                ' A selected topic that is being polled stops the bulk edit with the same -1
-                ' signal.
-                If q.IsSelected And q.PollingInProgress Then
-                    RaiseEvent QuestionDeleteSelectedConfirmationEvent(-1)
-                    Return
-                ElseIf q.IsSelected Then
+                If q.IsSelected Then
                     ' The first selected topic sets the group. NoGrid and ParticipantsGrid form
                     ' one group and AnswersGrid the other. The first topic from the other group
                     ' raises a confirmation and returns before the editor opens.

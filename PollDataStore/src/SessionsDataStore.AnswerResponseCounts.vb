@@ -10,6 +10,15 @@ Imports AzureBlobLibrary
 Partial Public Class SessionsDataStore
     Inherits GenericDataStore
 
+    ''' <summary>
+    ''' Reads one response file, which FileSystemRepository writes with a BinaryFormatter.
+    ''' </summary>
+    Private Function DeserializeResponseFromFile(TargetFileName As String) As Response
+        Using ResponseStream As Stream = File.OpenRead(TargetFileName)
+            Return CType(New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(ResponseStream), Response)
+        End Using
+    End Function
+
 
     ''' <summary>
     ''' Lists the keys of participants who picked one answer on one slide of the active live
@@ -152,7 +161,7 @@ Partial Public Class SessionsDataStore
                 ' only the file name.
                 ParticipantFile = ParticipantResponseFile.Substring(ParticipantResponsePath.Length + 1)
 
-                Dim ParticipantResponse As Response = CType(New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(New MemoryStream(File.ReadAllBytes(ParticipantResponseFile))), Response)
+                Dim ParticipantResponse As Response = DeserializeResponseFromFile(ParticipantResponseFile)
 
                 ' A null TargetParticipantKeys throws here, and the handler returns the zeros.
                 If TargetParticipantKeys.Contains(ParticipantResponse.ParticipantKey) Then
@@ -468,7 +477,7 @@ Partial Public Class SessionsDataStore
 
                 ParticipantFile = ParticipantResponseFile.Substring(ParticipantResponsePath.Length + 1)
 
-                Dim ParticipantResponse As Response = CType(New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(New MemoryStream(File.ReadAllBytes(ParticipantResponseFile))), Response)
+                Dim ParticipantResponse As Response = DeserializeResponseFromFile(ParticipantResponseFile)
 
                 ' The answer filter runs before any key checks, so CurrParticipant tracks only
                 ' keys already added for this answer.

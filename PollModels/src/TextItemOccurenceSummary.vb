@@ -47,16 +47,14 @@ Public Class TextItemOccurenceSummary
 
             If isTextItemInList Then
                 Me.TextItemOccurences(targetTextItemIndex).AbsoluteOccurrences += 1
-                ' "/" is floating-point division, so the ratio is not truncated; it is stored as
-                ' Single.
-                Me.TextItemOccurences(targetTextItemIndex).PercentOccurences = Me.TextItemOccurences(targetTextItemIndex).AbsoluteOccurrences / (totTextItemOccurences)
             Else
                 Dim NewTextItemOccurence As New TextItemOccurence
                 NewTextItemOccurence.TextItem = TargetTextItem
                 NewTextItemOccurence.AbsoluteOccurrences += 1
-                NewTextItemOccurence.PercentOccurences = NewTextItemOccurence.AbsoluteOccurrences / (totTextItemOccurences)
                 Me.TextItemOccurences.Add(NewTextItemOccurence)
             End If
+            ' "/" is floating-point division, so the ratio is not truncated; it is stored as
+            ' Single.
             For i As Integer = 0 To Me.TextItemOccurences.Count - 1
                 Me.TextItemOccurences(i).PercentOccurences = Me.TextItemOccurences(i).AbsoluteOccurrences / (totTextItemOccurences)
             Next

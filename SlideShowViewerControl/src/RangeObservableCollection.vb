@@ -52,8 +52,6 @@ Public Class RangeObservableCollection(Of T)
     End Sub
 
     Protected Overrides Sub ClearItems()
-        ' The items are copied before clearing.
-        Dim removedItems As List(Of T) = New List(Of T)(Me)
         ' The base clear already raises a Reset event. The Reset event below follows it, so
         ' handlers see both.
         MyBase.ClearItems()

@@ -440,7 +440,8 @@ Partial Public Class CompareResponsesReport
 
                     ' This takes the text between the first and second ".", or the whole
                     ' second question's text when it has no ".".
-                    Dim secondQuestionText As String = objQList(1).QuestionText.Split(".")(Math.Min(1, objQList(1).QuestionText.Split(".").Length - 1))
+                    Dim secondQuestionParts As String() = objQList(1).QuestionText.Split(".")
+                    Dim secondQuestionText As String = secondQuestionParts(Math.Min(1, secondQuestionParts.Length - 1))
 
                     ' The "Vs" line and the second title appear only when this text differs
                     ' from the first question's full text.
