@@ -265,9 +265,9 @@ Partial Public Class SessionsDataStore
 				If Not String.IsNullOrEmpty(item.SlideImageURL) Then
 					arr = item.SlideImageURL.Split("/"c)
 					' The local name is "Slide" plus the last URL segment up to the first "?".
-					' The URL therefore needs a query string, or Substring gets -1 and throws.
+					' A URL with no query string keeps its whole last segment.
 					' Slides whose URLs share a last segment write to the same file.
-					client.DownloadFile(New Uri(item.SlideImageURL), downloadTempPath & "Slide" & arr(arr.Count - 1).Substring(0, arr(arr.Count - 1).IndexOf("?")))
+					client.DownloadFile(New Uri(item.SlideImageURL), downloadTempPath & "Slide" & arr(arr.Count - 1).Split("?"c)(0))
 				End If
 			Next
 		End Using
@@ -282,10 +282,10 @@ Partial Public Class SessionsDataStore
 			For Each item As Slide In templateSession.Slides
 				If Not String.IsNullOrEmpty(item.SlideVideoUrl) Then
 					arr = item.SlideVideoUrl.Split("/"c)
-					' Same naming rule as the slide images: the URL must contain "?".
+					' Same naming rule as the slide images.
 					' downloadTempPath must end with a delimiter because it is joined by plain
 					' concatenation.
-					client.DownloadFile(New Uri(item.SlideVideoUrl), downloadTempPath & "Slide" & arr(arr.Count - 1).Substring(0, arr(arr.Count - 1).IndexOf("?")))
+					client.DownloadFile(New Uri(item.SlideVideoUrl), downloadTempPath & "Slide" & arr(arr.Count - 1).Split("?"c)(0))
 				End If
 			Next
 		End Using
@@ -300,8 +300,8 @@ Partial Public Class SessionsDataStore
 			For Each item As Slide In templateSession.Slides
 				If Not String.IsNullOrEmpty(item.SlideAudioUrl) Then
 					arr = item.SlideAudioUrl.Split("/"c)
-					' Same naming rule as the slide images: the URL must contain "?".
-					client.DownloadFile(New Uri(item.SlideAudioUrl), downloadTempPath & "Slide" & arr(arr.Count - 1).Substring(0, arr(arr.Count - 1).IndexOf("?")))
+					' Same naming rule as the slide images.
+					client.DownloadFile(New Uri(item.SlideAudioUrl), downloadTempPath & "Slide" & arr(arr.Count - 1).Split("?"c)(0))
 				End If
 			Next
 		End Using
