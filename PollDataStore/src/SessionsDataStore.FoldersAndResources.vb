@@ -448,7 +448,7 @@ Partial Public Class SessionsDataStore
 		Try
 			If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
 				Try
-					MyMediaManager.GetAssetPublishUrlUsingAssetName(TargetAssetName)
+					actualURL = MyMediaManager.GetAssetPublishUrlUsingAssetName(TargetAssetName)
 				Catch iex As Exception
 
 				End Try
