@@ -211,11 +211,11 @@ Partial Public Class SessionsDataStore
 
             Select Case TargetSessionType
                 Case Session.SessionTypeEnumeration.MasterSession
-                    SourceRootPath.Replace(DataStorePollingSessionFolderName, DataStoreMasterSessionArchiveFolderName)
+                    SourceRootPath = SourceRootPath.Replace(DataStorePollingSessionFolderName, DataStoreMasterSessionArchiveFolderName)
                 Case Session.SessionTypeEnumeration.TemplateSession
-                    SourceRootPath.Replace(DataStoreTemplateSessionFolderName, DataStoreArchivedTemplateSessionFolderName)
+                    SourceRootPath = SourceRootPath.Replace(DataStoreTemplateSessionFolderName, DataStoreArchivedTemplateSessionFolderName)
                 Case Session.SessionTypeEnumeration.PollingSession
-                    SourceRootPath.Replace(DataStorePollingSessionFolderName, DataStoreArchivedPollingSessionFolderName)
+                    SourceRootPath = SourceRootPath.Replace(DataStorePollingSessionFolderName, DataStoreArchivedPollingSessionFolderName)
             End Select
 
             ' DeleteAllContents removes every file and subfolder under the computed folder without
@@ -376,9 +376,9 @@ Partial Public Class SessionsDataStore
     Public Function DownloadResourceFileFromCloudDataStore(ByVal TargetSubscriptionKey As String, ByVal TargetAppID As String,
                                                      ByVal TargetSessionKey As String, ByVal TargetResourceType As ResourceTypeEnumeration) As String
         Dim Values As String = ""
-        ' Any resource type other than PollingSummaryFile keeps this initial value into the
-        ' download call.
-        Dim TargetResourceFileName As String = "'"
+        ' Any resource type other than PollingSummaryFile keeps this empty initial value and is
+        ' rejected before the download call.
+        Dim TargetResourceFileName As String = ""
         Try
             Select Case TargetResourceType
                 Case ResourceTypeEnumeration.PollingSummaryFile
