@@ -43,6 +43,14 @@ Public Class Theme
             WinnersBackgroundVideoSource = ThemeFolderPath & "WinnersBackground.wmv"
             SlideScoresRevealingSoundSource = ThemeFolderPath & SlideScoresRevealingSoundFileName
             SlideScoresRevealedSoundSource = ThemeFolderPath & SlideScoresRevealedSoundFileName
+            OnPropertyChanged("MousePointerCursor")
+            OnPropertyChanged("LeaderboardRevealingSoundSource")
+            OnPropertyChanged("LeaderboardRevealedSoundSource")
+            OnPropertyChanged("Winners1SoundSource")
+            OnPropertyChanged("Winners2SoundSource")
+            OnPropertyChanged("SlideRevealingSoundSource")
+            OnPropertyChanged("CountdownSoundSource")
+            OnPropertyChanged("ResultsRevealingSoundSource")
         End Set
     End Property
     Private _ThemeFolderPath As String = String.Empty
@@ -168,6 +176,13 @@ Public Class Theme
         Set(value As Boolean)
             _SoundsEnabled = value
             OnPropertyChanged("SoundsEnabled")
+            OnPropertyChanged("SlideScoresRevealingSoundSource")
+            OnPropertyChanged("SlideScoresRevealedSoundSource")
+            OnPropertyChanged("LeaderboardRevealingSoundSource")
+            OnPropertyChanged("LeaderboardRevealedSoundSource")
+            OnPropertyChanged("Winners1SoundSource")
+            OnPropertyChanged("Winners2SoundSource")
+            OnPropertyChanged("CountdownSoundSource")
         End Set
     End Property
     Private _SoundsEnabled As Boolean = True
