@@ -120,9 +120,12 @@ Partial Public Class PollServiceTests
             client.AuthenticateSessionAdminUsingAccessKey("sync@example.org", "pw")
             Dim image = Path.Combine(TempRoot, "1.JPG")
             File.WriteAllText(image, "slide")
+            ' A slide URL with no query string keeps its whole last segment as the file name.
+            File.WriteAllText(Path.Combine(TempRoot, "2.JPG"), "second")
             Dim question As New QuestionViewModel With {.Text = "Approve?", .Answers = New List(Of AnswerViewModel) From {New AnswerViewModel With {.AnswerOrdinal = 1, .AnswerText = "Yes"}}}
             Dim templateId = client.UploadTemplate(New TemplateUploadViewModel With {.TemplateName = "Synced",
-                .Slides = New List(Of SlideViewModel) From {New SlideViewModel With {.SlideOrdinal = 1, .URL = New Uri(image).AbsoluteUri & "?v=1", .Questions = New List(Of QuestionViewModel) From {question}}}})
+                .Slides = New List(Of SlideViewModel) From {New SlideViewModel With {.SlideOrdinal = 1, .URL = New Uri(image).AbsoluteUri & "?v=1", .Questions = New List(Of QuestionViewModel) From {question}},
+                    New SlideViewModel With {.SlideOrdinal = 2, .URL = New Uri(Path.Combine(TempRoot, "2.JPG")).AbsoluteUri}}})
 
             ' MainWindow.TemplateSync DownloadActiveTemplates, for each template the cloud lists.
             Dim cloudService As New PollService(Repository, "teststorage", "key", GenericDataStore.DataStoreLocationEnumeration.Cloud, "v1", True)
@@ -132,6 +135,7 @@ Partial Public Class PollServiceTests
 
             Assert.Equal({CStr(templateId)}, LocalService.GetSessionHeaders(Credential, Session.SessionTypeEnumeration.TemplateSession).Select(Function(h) h.SessionKey))
             Assert.Equal("slide", File.ReadAllText(LocalService.GetTemplateSessionResourcesFolderAbsolutePath(Credential, CStr(templateId), "\") & "\Slide1.JPG"))
+            Assert.Equal("second", File.ReadAllText(LocalService.GetTemplateSessionResourcesFolderAbsolutePath(Credential, CStr(templateId), "\") & "\Slide2.JPG"))
         End Using
     End Sub
 End Class
