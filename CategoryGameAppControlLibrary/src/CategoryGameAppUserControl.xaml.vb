@@ -346,7 +346,6 @@ Partial Public Class CategoryGameAppUserControl
             ' DefaultCountdownValue, and digit keys change both through SetCountdownValue.
             Case StateEnumeration.StartCountdown
                 CurrentStateDuration = MyCountdownViewModel.DefaultCountdownValue
-                CurrentStateSecondsRemaining = CurrentStateDuration
                 NextState = StateEnumeration.EndCountdown
                 ShowCountdown()
                 ShowPresenterMessage("")

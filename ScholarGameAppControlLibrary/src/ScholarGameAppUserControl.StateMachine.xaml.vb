@@ -317,11 +317,10 @@ Partial Public Class ScholarGameAppUserControl
 
             Case StateEnumeration.StartCountdown
 
-                ' The countdown length comes from the countdown view model. Remaining is reset
-                ' here so that the tick counter and the view model's countdown start from the same
-                ' number, and EndCountdown follows once it runs out.
+                ' The countdown length comes from the countdown view model. Remaining is set from
+                ' it after the Select, so that the tick counter and the view model's countdown
+                ' start from the same number, and EndCountdown follows once it runs out.
                 CurrentStateDuration = MyCountdownViewModel.DefaultCountdownValue
-                CurrentStateSecondsRemaining = CurrentStateDuration
                 NextState = StateEnumeration.EndCountdown
 
                 ShowCountdown()

@@ -203,9 +203,7 @@ Public Class Ticker : Implements INotifyPropertyChanged
     Public Sub BeginTicking()
         Try
             Select Case CounterType
-                Case CounterTypeEnumeration.Linear
-                    MilliSecondsLeftToCompute = DurationInSeconds * 1000
-                Case CounterTypeEnumeration.Random
+                Case CounterTypeEnumeration.Linear, CounterTypeEnumeration.Random
                     ' Both modes reload the countdown. With 5 seconds and 100 ms ticks,
                     ' ticks 1 to 49 show random values and tick 50 shows the final value.
                     MilliSecondsLeftToCompute = DurationInSeconds * 1000

@@ -247,10 +247,9 @@ Partial Public Class TriviaGameAppUserControl
                 End If
 
             Case StateEnumeration.StartCountdown
-                ' The remaining seconds start from the countdown's own length, so the countdown
-                ' gets its full length.
+                ' The countdown's own length is the state's duration, so the remaining seconds
+                ' set after the Select give the countdown its full length.
                 CurrentStateDuration = MyCountdownViewModel.DefaultCountdownValue
-                CurrentStateSecondsRemaining = CurrentStateDuration
                 NextState = StateEnumeration.EndCountdown
 
                 ShowCountdown()
