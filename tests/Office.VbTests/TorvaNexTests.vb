@@ -1,11 +1,17 @@
 Imports TorvaNex
 
 Public Class TorvaNexTests
-    <Fact>
-    Public Sub ResultsByQuestionExportsAsCsvInTheReportsFolder()
+    ' The folder ExportManager writes its reports to, emptied in a new temp root.
+    Private Shared Function EmptyReportsFolder() As String
         TestFiles.NewTempFolder()
         Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
         If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+        Return reportsFolder
+    End Function
+
+    <Fact>
+    Public Sub ResultsByQuestionExportsAsCsvInTheReportsFolder()
+        Dim reportsFolder = EmptyReportsFolder()
 
         ' The calls 028 makes for a results-by-question export.
         Dim exporter As New ExportManager
@@ -40,9 +46,7 @@ Public Class TorvaNexTests
 
     <Fact>
     Public Sub TimelineExportWritesEachKeypadsTagAndTextUnderTheirHeaders()
-        TestFiles.NewTempFolder()
-        Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
-        If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+        Dim reportsFolder = EmptyReportsFolder()
 
         ' The calls 028 makes for a timeline export: a 3-second timeline poll, then a plain poll.
         Dim exporter As New ExportManager
@@ -70,9 +74,7 @@ Public Class TorvaNexTests
 
     <Fact>
     Public Sub AllDataExportOfASessionWithOnlyATextingSlideListsItsTexts()
-        TestFiles.NewTempFolder()
-        Dim reportsFolder = Path.Combine(TestFiles.AppDataFolder, "Dorravo", "EZ-VOTE Connect", "Reports")
-        If Directory.Exists(reportsFolder) Then Directory.Delete(reportsFolder, True)
+        Dim reportsFolder = EmptyReportsFolder()
 
         Dim exporter As New ExportManager
         exporter.Initialize(IExportManager.ExportTypeEnumeration.AllData)
