@@ -19,8 +19,7 @@ Public Class MultiVoteDataManager
             ' An existing slide keeps its settings, and False is returned. False is also returned
             ' on any exception.
             If Not (MultiVoteDataStoreObj.MultiVoteResponses.ContainsKey(Slideordinal)) Then
-                Dim _tmp As MultiVoteSlide = New MultiVoteSlide(TotalNumberOfReponsesPerKeypad, AllowRepetSelection, MaxResponseType, vtOverwrite)
-                MultiVoteDataStoreObj.MultiVoteResponses.Add(Slideordinal, _tmp)
+                MultiVoteDataStoreObj.MultiVoteResponses.Add(Slideordinal, New MultiVoteSlide(TotalNumberOfReponsesPerKeypad, AllowRepetSelection, MaxResponseType, vtOverwrite))
                 InvalidateAnswerCountCache()
                 Return True
             End If
@@ -39,14 +38,14 @@ Public Class MultiVoteDataManager
     End Sub
 
     Public Function GetSlide(ByVal Slideordinal As Integer) As MultiVoteSlide
-        Dim _tmp As MultiVoteSlide = Nothing
+        Dim Result As MultiVoteSlide = Nothing
         Try
             If (MultiVoteDataStoreObj.MultiVoteResponses.ContainsKey(Slideordinal)) Then
-                _tmp = MultiVoteDataStoreObj.MultiVoteResponses(Slideordinal)
+                Result = MultiVoteDataStoreObj.MultiVoteResponses(Slideordinal)
             End If
         Catch ex As Exception
         End Try
-        Return _tmp
+        Return Result
     End Function
 
     ''' <summary>
@@ -57,16 +56,16 @@ Public Class MultiVoteDataManager
     Public Function AddResponse(ByVal SlideOrdinal As Integer, ByVal receivedResponse As Response, Optional ByVal IsOverwrite As Boolean = True, Optional ByVal IsOnlinePolling As Boolean = False, Optional ByVal LogSuffix As String = "") As Boolean
         Dim Result As Boolean
         Try
-            Dim KeypaId As String = receivedResponse.ParticipantKey
+            Dim ParticipantKey As String = receivedResponse.ParticipantKey
             If (MultiVoteDataStoreObj.MultiVoteResponses.ContainsKey(SlideOrdinal)) Then
                 Dim CurrentMultiVoteSlide As MultiVoteSlide = MultiVoteDataStoreObj.MultiVoteResponses(SlideOrdinal)
                 Dim responses As Dictionary(Of String, List(Of Response)) = CurrentMultiVoteSlide.ResponseCollection
-                If (responses.ContainsKey(KeypaId)) Then
+                If (responses.ContainsKey(ParticipantKey)) Then
                     ' -1 means no per-participant limit. A repeated answer is stored only when
                     ' repeat selection is allowed.
                     If (CurrentMultiVoteSlide.NumberOfResponsesPerKeypad = -1) Then 'Unlimited responses
                         If (CurrentMultiVoteSlide.AllowRepeatSelection OrElse Not (isRepeatSelection(receivedResponse, responses))) Then
-                            CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                            CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                             LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                             Result = True
                             ResponseAdded = Result
@@ -75,27 +74,27 @@ Public Class MultiVoteDataManager
                         ' At 0, a further answer is stored only if this participant has not
                         ' already chosen it.
                         If (Not isRepeatSelection(receivedResponse, responses)) Then
-                            CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                            CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                             LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                             Result = True
                             ResponseAdded = Result
                         End If
-                    ElseIf (responses(KeypaId).Count < (CurrentMultiVoteSlide.NumberOfResponsesPerKeypad)) Then 'Only exact number of responses per keypad
+                    ElseIf (responses(ParticipantKey).Count < (CurrentMultiVoteSlide.NumberOfResponsesPerKeypad)) Then 'Only exact number of responses per keypad
                         If (CurrentMultiVoteSlide.AllowRepeatSelection OrElse Not (isRepeatSelection(receivedResponse, responses))) Then
                             If (IsOverwrite) Then
-                                CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                                CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                                 LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                                 Result = True
                                 ResponseAdded = Result
                             Else
-                                CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                                CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                                 LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                                 Result = True
                                 ResponseAdded = Result
                             End If
                         Else
                             If CurrentMultiVoteSlide.AllowRepeatSelection Then
-                                CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                                CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                                 LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                                 Result = True
                                 ResponseAdded = Result
@@ -106,15 +105,15 @@ Public Class MultiVoteDataManager
                     ElseIf (Not IsOnlinePolling AndAlso (CurrentMultiVoteSlide.AllowRepeatSelection OrElse Not (isRepeatSelection(receivedResponse, responses)))) Then 'This logic should match the logic in the other overwrite condition above
                         If (IsOverwrite) Then
                             'This condition is in use if not online polling (QA polling only)
-                            Dim existingResponse As Response = CurrentMultiVoteSlide.ResponseCollection(KeypaId).First
+                            Dim existingResponse As Response = CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).First
                             ' The remove/receive pair is logged only when the answer actually
                             ' changes. Re-sending the same answer swaps the entry silently.
                             If (existingResponse.SelectedAnswerOrdinal <> receivedResponse.SelectedAnswerOrdinal) Then
                                 LogInformation("ResponseRemoved()", " Answer Ordinal : -" & existingResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & existingResponse.KeypadID & LogSuffix)
                                 LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
                             End If
-                            CurrentMultiVoteSlide.ResponseCollection(KeypaId).Remove(existingResponse)
-                            CurrentMultiVoteSlide.ResponseCollection(KeypaId).Add(receivedResponse)
+                            CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Remove(existingResponse)
+                            CurrentMultiVoteSlide.ResponseCollection(ParticipantKey).Add(receivedResponse)
                             Result = True
                             ResponseAdded = Result
                         Else
@@ -127,7 +126,7 @@ Public Class MultiVoteDataManager
                     ' A participant's first answer is always stored, whatever the per-keypad limit
                     ' or repeat setting.
                     LogInformation("ResponseReceived()", " Answer Ordinal : " & receivedResponse.SelectedAnswerOrdinal & vbTab & ", Participant Key : " & receivedResponse.KeypadID & LogSuffix)
-                    responses.Add(KeypaId, New List(Of Response) From {receivedResponse})
+                    responses.Add(ParticipantKey, New List(Of Response) From {receivedResponse})
                     Result = True
                     ResponseAdded = Result
                 End If
@@ -180,9 +179,9 @@ Public Class MultiVoteDataManager
         Try
             Dim dataStore As Dictionary(Of String, MultiVoteSlide) = MultiVoteDataStoreObj.MultiVoteResponses
             If dataStore.ContainsKey(slideOrdinal) Then
-                Dim AnswerCount As Dictionary(Of String, List(Of Response)) = dataStore(slideOrdinal).ResponseCollection
+                Dim responseCollection As Dictionary(Of String, List(Of Response)) = dataStore(slideOrdinal).ResponseCollection
                 ' This is a new flattened list, so changing it does not affect stored responses.
-                Return AnswerCount.SelectMany(Function(res) res.Value).ToList()
+                Return responseCollection.SelectMany(Function(res) res.Value).ToList()
             End If
         Catch ex As Exception
         End Try

@@ -37,8 +37,7 @@ Public Class SingleVoteDataManager
     ''' </summary>
     Public Function AddSlide(ByVal slideordinal As Integer, ByVal useMostRecentResponse As Boolean, ByVal vtOverwrite As Boolean) As Boolean
         If Not SlideDictionary.ContainsKey(slideordinal) Then
-            Dim slide As New SingleVoteSlide(slideordinal, useMostRecentResponse, vtOverwrite)
-            SlideDictionary.Add(slideordinal, slide)
+            SlideDictionary.Add(slideordinal, New SingleVoteSlide(slideordinal, useMostRecentResponse, vtOverwrite))
             Return True
         End If
         Return False
