@@ -574,7 +574,7 @@ Public Class ReportsDataStore
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 UploadFileToCloudDataStore(ReportToDataStoreFileName(TargetReport),
                                                        ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID),
-                                           ReportHeaderToMetaData(CType(TargetReport, OutcomesModels.ReportBase).ToReportHeader()))
+                                           ReportHeaderToMetaData(TargetReport.ToReportHeader()))
             End If
 
 
@@ -625,7 +625,7 @@ Public Class ReportsDataStore
                 ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID)
 
             If Not My.Computer.FileSystem.DirectoryExists(DataStoreLocation) Then My.Computer.FileSystem.CreateDirectory(DataStoreLocation)
-            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(CType(TargetReport, OutcomesModels.ReportBase).ReportKey)
+            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(TargetReport.ReportKey)
 
             SerializeQuestionComparisonReportToFile(TargetReport, DataStoreFile)
 
@@ -716,7 +716,7 @@ Public Class ReportsDataStore
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 UploadFileToCloudDataStore(ReportToDataStoreFileName(TargetReport),
                                                        ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID),
-                                           ReportHeaderToMetaData(CType(TargetReport, OutcomesModels.ReportBase).ToReportHeader()))
+                                           ReportHeaderToMetaData(TargetReport.ToReportHeader()))
             End If
 
 
@@ -767,7 +767,7 @@ Public Class ReportsDataStore
                 ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID)
 
             If Not My.Computer.FileSystem.DirectoryExists(DataStoreLocation) Then My.Computer.FileSystem.CreateDirectory(DataStoreLocation)
-            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(CType(TargetReport, OutcomesModels.ReportBase).ReportKey)
+            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(TargetReport.ReportKey)
 
             SerializeSessionComparisonReportToFile(TargetReport, DataStoreFile)
 
@@ -858,7 +858,7 @@ Public Class ReportsDataStore
             If DataStoreLocation = DataStoreLocationEnumeration.Cloud Then
                 UploadFileToCloudDataStore(ReportToDataStoreFileName(TargetReport),
                                                        ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID),
-                                           ReportHeaderToMetaData(CType(TargetReport, OutcomesModels.ReportBase).ToReportHeader()))
+                                           ReportHeaderToMetaData(TargetReport.ToReportHeader()))
             End If
 
 
@@ -909,7 +909,7 @@ Public Class ReportsDataStore
                 ReportsDataStore_SubscriptionAppReportsFolderNameRelativeToRoot(TargetSubscriptionKey, TargetAppID)
 
             If Not My.Computer.FileSystem.DirectoryExists(DataStoreLocation) Then My.Computer.FileSystem.CreateDirectory(DataStoreLocation)
-            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(CType(TargetReport, OutcomesModels.ReportBase).ReportKey)
+            DataStoreFile = DataStoreLocation & DataStorePathDelimiter & ReportKeyToDataStoreFileName(TargetReport.ReportKey)
 
             SerializeMasterQuestionMergeReportToFile(TargetReport, DataStoreFile)
 
