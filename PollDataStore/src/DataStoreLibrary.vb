@@ -261,8 +261,8 @@ Public MustInherit Class GenericDataStore
     ''' Always throws. Code after a Try that calls this runs only on success, and the original
     ''' exception is kept as InnerException.
     ''' </summary>
-    Friend Sub HandleException(ByVal Message As String, ByVal TargetExceptoin As Exception)
-        Throw New Exception(Message, TargetExceptoin)
+    Friend Sub HandleException(ByVal Message As String, ByVal TargetException As Exception)
+        Throw New Exception(Message, TargetException)
     End Sub
     '------
 

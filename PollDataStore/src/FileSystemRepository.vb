@@ -206,7 +206,7 @@ Public Class FileSystemRepository
             If My.Computer.FileSystem.DirectoryExists(SessionsFolder) Then
 
                 For Each NewSessionFolderName In My.Computer.FileSystem.GetDirectories(SessionsFolder)
-                    NewSessionFolderName = NormailizeFolderDelimiters(NewSessionFolderName)
+                    NewSessionFolderName = NormalizeFolderDelimiters(NewSessionFolderName)
 
                     NewSessionElement = NewSessionFolderName.Substring(NewSessionFolderName.LastIndexOf(DataStorePathDelimiter) + DataStorePathDelimiter.Length + Len(DataStoreSessionFolderNamePrefix))
 
@@ -321,7 +321,7 @@ Public Class FileSystemRepository
             If My.Computer.FileSystem.DirectoryExists(SessionsHome) Then
                 For Each NewSessionFolderName In My.Computer.FileSystem.GetDirectories(SessionsHome)
 
-                    NewSessionFolderName = NormailizeFolderDelimiters(NewSessionFolderName)
+                    NewSessionFolderName = NormalizeFolderDelimiters(NewSessionFolderName)
 
                     LastFolderName = NewSessionFolderName.Substring(NewSessionFolderName.LastIndexOf(DataStorePathDelimiter) + DataStorePathDelimiter.Length + Len(DataStoreSessionFolderNamePrefix))
                     LastFileName = DataStoreSessionFileNamePrefix + LastFolderName + "." + DataStoreFileExtension
@@ -1092,8 +1092,8 @@ Public Class FileSystemRepository
 
     End Sub
 
-    Friend Sub HandleException(Message As String, TargetExceptoin As Exception)
-        Throw New Exception(Message, TargetExceptoin)
+    Friend Sub HandleException(Message As String, TargetException As Exception)
+        Throw New Exception(Message, TargetException)
     End Sub
 
     Private Sub CreateDirectoryPath(path As String)
@@ -1131,12 +1131,12 @@ Public Class FileSystemRepository
 
     End Function
 
-    Private Function NormailizeFolderDelimiters(TargetPathValue As String) As String
-        NormailizeFolderDelimiters = String.Empty
+    Private Function NormalizeFolderDelimiters(TargetPathValue As String) As String
+        NormalizeFolderDelimiters = String.Empty
 
         Try
             Dim BackSlash As String = "\"
-            NormailizeFolderDelimiters = TargetPathValue.Replace(BackSlash, DataStorePathDelimiter)
+            NormalizeFolderDelimiters = TargetPathValue.Replace(BackSlash, DataStorePathDelimiter)
 
         Catch ex As Exception
             Throw New Exception("Problem encountered normailzing path's delimiter: " + TargetPathValue, ex)

@@ -47,7 +47,7 @@ Partial Public Class SessionsDataStore
                             If pollSession.SyncStatus = Session.SyncStatusEnumeration.None Then
 
                                 '-- The local session should behave like a polledDataVM for backward compatibility
-                                polledDataViewModel = GetPolledDataViewModeFromLocalStore(TargetSubscriptionId, TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state)
+                                polledDataViewModel = GetPolledDataViewModelFromLocalStore(TargetSubscriptionId, TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state)
                                 polledDataViewModel.SessionName = pollSession.SessionName
                                 ' A non-numeric PollingDataId throws here while SyncStatus is
                                 ' still None, so nothing is saved.
@@ -60,7 +60,7 @@ Partial Public Class SessionsDataStore
                                 ' tests match the same case. The template must be uploaded first,
                                 ' because the polling data carries its id.
                                 If templateId = Nothing Or templateId = 0 Then
-                                    polledDataViewModel.TemplateId = _CloudVoteAPIClientObj.UploadTemplate(GetTemplateViewModeFromLocalStoreUsingPollSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state))
+                                    polledDataViewModel.TemplateId = _CloudVoteAPIClientObj.UploadTemplate(GetTemplateViewModelFromLocalStoreUsingPollSession(TargetSubscriptionKey, TargetAppID, TargetSessionKey, pollSession, state))
                                 End If
 
                                 ' When the template upload returns 0 or less, the polling data is
@@ -402,7 +402,7 @@ Partial Public Class SessionsDataStore
 
                 '-- download remaining assets
                 DownloadSlideImages(templateSession, responseFolderTEMP)
-                DownloadSlideVidoes(templateSession, responseFolderTEMP)
+                DownloadSlideVideos(templateSession, responseFolderTEMP)
                 DownloadSlideAudios(templateSession, responseFolderTEMP)
 
                 '-- all good so we can move to the right folder

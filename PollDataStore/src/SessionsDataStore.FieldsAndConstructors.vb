@@ -151,7 +151,7 @@ Partial Public Class SessionsDataStore
 
 #Region "ViewModel Conversion"
 
-	Private Function GetPolledDataViewModeFromLocalStore(targetSubscriptionId As Integer, targetSubscriptionKey As String, targetAppID As String, targetSessionKey As String, sessionData As Session, state As Session.SessionState) As PolledDataViewModel
+	Private Function GetPolledDataViewModelFromLocalStore(targetSubscriptionId As Integer, targetSubscriptionKey As String, targetAppID As String, targetSessionKey As String, sessionData As Session, state As Session.SessionState) As PolledDataViewModel
 		Dim polledData As PolledDataViewModel
 
 		polledData = New PolledDataViewModel
@@ -196,7 +196,7 @@ Partial Public Class SessionsDataStore
 		Return polledData
 	End Function
 
-	Private Function GetTemplateViewModeFromLocalStoreUsingPollSession(targetSubscriptionKey As String, targetAppID As String, targetSessionKey As String, sessionData As Session, state As Session.SessionState) As TemplateUploadViewModel
+	Private Function GetTemplateViewModelFromLocalStoreUsingPollSession(targetSubscriptionKey As String, targetAppID As String, targetSessionKey As String, sessionData As Session, state As Session.SessionState) As TemplateUploadViewModel
 		Dim templateSession As TemplateUploadViewModel = New TemplateUploadViewModel
 		If sessionData IsNot Nothing Then
 			templateSession.TemplateName = sessionData.SessionName
@@ -235,7 +235,7 @@ Partial Public Class SessionsDataStore
 	''' Only the opposite slash is replaced. With "/" as the delimiter, "a\b/c" becomes "a/b/c".
 	''' A Nothing path throws a wrapped exception.
 	''' </summary>
-	Private Function NormailizeFolderDelimiters(TargetPathValue As String) As String
+	Private Function NormalizeFolderDelimiters(TargetPathValue As String) As String
 		Dim normalizedPath As String = String.Empty
 
 		Try
@@ -273,7 +273,7 @@ Partial Public Class SessionsDataStore
 		End Using
 	End Sub
 
-	Private Sub DownloadSlideVidoes(ByRef templateSession As Session, downloadTempPath As String)
+	Private Sub DownloadSlideVideos(ByRef templateSession As Session, downloadTempPath As String)
 		' create the folder if not exists
 		CreateDirectoryPath(downloadTempPath)
 

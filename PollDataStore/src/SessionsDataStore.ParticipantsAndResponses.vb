@@ -262,14 +262,14 @@ Partial Public Class SessionsDataStore
     Public Function GetPollResponsesCountFromCloud(pollingDataid As Integer) As Integer
 
         Dim responseCount As Integer = 0
-        Dim pollingDataDetaisl As PollingDataDetailsViewModel
+        Dim pollingDataDetails As PollingDataDetailsViewModel
         Try
             '  Get the polling data details from API
-            pollingDataDetaisl = _CloudVoteAPIClientObj.GetPollingDataDetails(pollingDataid)
+            pollingDataDetails = _CloudVoteAPIClientObj.GetPollingDataDetails(pollingDataid)
             ' This sums response counts across all polled slides, so slides with 4, 0 and 7
             ' responses give 11. If the API call or a slide fails, the sum reached so far is
             ' returned, which is 0 when the call itself fails.
-            For Each slideDetail As PolledSlideDetailViewModel In pollingDataDetaisl.PolledSlides
+            For Each slideDetail As PolledSlideDetailViewModel In pollingDataDetails.PolledSlides
                 responseCount = responseCount + slideDetail.ParticipantsResponse.Count
             Next
         Catch ex As Exception

@@ -381,7 +381,7 @@ Partial Public Class SessionsDataStore
             RootSessionFolderName &= GetSessionFolderName(TargetSessionType, State)
             If My.Computer.FileSystem.DirectoryExists(RootSessionFolderName) Then
                 For Each SessionFolder As String In My.Computer.FileSystem.GetDirectories(RootSessionFolderName)
-                    SessionFolder = NormailizeFolderDelimiters(SessionFolder)
+                    SessionFolder = NormalizeFolderDelimiters(SessionFolder)
                     ' The key is whatever follows the last delimiter, after skipping the prefix
                     ' length. A folder ending in the prefix plus "000123" gives "000123". A folder
                     ' name shorter than the prefix makes Substring throw, and that ends the loop
