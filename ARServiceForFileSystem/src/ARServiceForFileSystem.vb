@@ -52,8 +52,8 @@ Public Class ARServiceForFileSystem
         End Try
     End Sub
 
-    Private Sub HandleException(Message As String, TargetExceptoin As Exception)
-        Throw New Exception(Message, TargetExceptoin)
+    Private Sub HandleException(Message As String, TargetException As Exception)
+        Throw New Exception(Message, TargetException)
     End Sub
 
     Private Function GetLicensingAppID(TargetAssemblyName As String) As AppCenterServiceProxy.AppIdentifier.AppIDEnumeration
@@ -590,12 +590,12 @@ Public Class ARServiceForFileSystem
         Try
             'create a collection to hold a participant key collection for each possible answer
             Dim MyAnswerResponseParticipantKeysCollection As New BindingList(Of AnswerResponseParticipantKeys)
-            Dim AnswerResponseParticipantKeyss As AnswerResponseParticipantKeys
+            Dim MyAnswerResponseParticipantKeys As AnswerResponseParticipantKeys
             'initialize the collection for a maximum of 10 possible answers
             For MyAnswerOrdinal As Integer = 1 To 10
-                AnswerResponseParticipantKeyss = New AnswerResponseParticipantKeys
-                AnswerResponseParticipantKeyss.AnswerOrdinal = MyAnswerOrdinal
-                MyAnswerResponseParticipantKeysCollection.Add(AnswerResponseParticipantKeyss)
+                MyAnswerResponseParticipantKeys = New AnswerResponseParticipantKeys
+                MyAnswerResponseParticipantKeys.AnswerOrdinal = MyAnswerOrdinal
+                MyAnswerResponseParticipantKeysCollection.Add(MyAnswerResponseParticipantKeys)
             Next
 
             'get all responses for this poll
@@ -607,8 +607,8 @@ Public Class ARServiceForFileSystem
             Next
 
             'move nonzero answer participant key collections to the result
-            For Each AnswerResponseParticipantKeyss In MyAnswerResponseParticipantKeysCollection
-                If AnswerResponseParticipantKeyss.ParticipantKeys.Count > 0 Then MyResult.AnswerResponseParticipantKeysList.Add(AnswerResponseParticipantKeyss)
+            For Each MyAnswerResponseParticipantKeys In MyAnswerResponseParticipantKeysCollection
+                If MyAnswerResponseParticipantKeys.ParticipantKeys.Count > 0 Then MyResult.AnswerResponseParticipantKeysList.Add(MyAnswerResponseParticipantKeys)
             Next
         Catch ex As Exception
             HandleException("GetQuestionAnswerResponseParticipantKeys()", ex)
@@ -627,12 +627,12 @@ Public Class ARServiceForFileSystem
         Try
             'create a collection to hold a response collection for each possible answer
             Dim MyAnswerResponsesCollection As New BindingList(Of AnswerResponses)
-            Dim AnswerResponsess As AnswerResponses
+            Dim MyAnswerResponses As AnswerResponses
             'initialize the collection for a maximum of 10 possible answers
             For MyAnswerOrdinal As Integer = 1 To 10
-                AnswerResponsess = New AnswerResponses
-                AnswerResponsess.AnswerOrdinal = MyAnswerOrdinal
-                MyAnswerResponsesCollection.Add(AnswerResponsess)
+                MyAnswerResponses = New AnswerResponses
+                MyAnswerResponses.AnswerOrdinal = MyAnswerOrdinal
+                MyAnswerResponsesCollection.Add(MyAnswerResponses)
             Next
 
             'get all responses for this poll
@@ -644,8 +644,8 @@ Public Class ARServiceForFileSystem
             Next
 
             'move nonzero answer response collections to the result
-            For Each AnswerResponsess In MyAnswerResponsesCollection
-                If AnswerResponsess.Responses.Count > 0 Then MyResult.AnswerResponsesList.Add(AnswerResponsess)
+            For Each MyAnswerResponses In MyAnswerResponsesCollection
+                If MyAnswerResponses.Responses.Count > 0 Then MyResult.AnswerResponsesList.Add(MyAnswerResponses)
             Next
         Catch ex As Exception
             HandleException("GetQuestionAnswerResponses()", ex)
@@ -741,16 +741,16 @@ Public Class ARServiceForFileSystem
             Next
 
             'for all polls
-            For Each MyFilter As ARModels.Poll In MySession.Polls
+            For Each MyPoll As ARModels.Poll In MySession.Polls
                 'for all team filters
                 For Each MyTeamFilter As ARModels.Filter In MySession.TeamFilters
                     ' pull the team's answer response counts for this poll
-                    Dim MyQuestionAnswerResponseCounts As QuestionAnswerResponseCounts = GetQuestionAnswerResponseCounts(TargetSessionKey, MyFilter.PollOrdinal, True, MyTeamFilter.ParticipantKeys)
+                    Dim MyQuestionAnswerResponseCounts As QuestionAnswerResponseCounts = GetQuestionAnswerResponseCounts(TargetSessionKey, MyPoll.PollOrdinal, True, MyTeamFilter.ParticipantKeys)
 
                     'for all slides
                     For Each MySlide As ARModels.Slide In MySession.Slides
                         'if poll ordinal points to the needed slide
-                        If MySlide.PollOrdinal = MyFilter.PollOrdinal Then
+                        If MySlide.PollOrdinal = MyPoll.PollOrdinal Then
                             'tally points
                             MySlideScore = 0
 
@@ -764,7 +764,7 @@ Public Class ARServiceForFileSystem
                             'update the team's total score
                             MyTeamFilter.TeamTotalScore += MySlideScore
                             'the most recent poll's slide score is the team's last score
-                            If MyFilter.PollOrdinal = MySession.MostRecentPollOrdinal Then
+                            If MyPoll.PollOrdinal = MySession.MostRecentPollOrdinal Then
                                 MyTeamFilter.TeamLastScore = MySlideScore
                             End If
                         End If
@@ -783,10 +783,10 @@ Public Class ARServiceForFileSystem
         Try
             Dim MyQuestionAnswerResponseCounts As QuestionAnswerResponseCounts = GetQuestionAnswerResponseCounts(TargetSession.SessionKey, TargetSlide.PollOrdinal, True, TargetTeamFilter.ParticipantKeys)
             If MyQuestionAnswerResponseCounts.TotalResponseCount > 0 Then
-                For Each Response As AnswerResponseCount In MyQuestionAnswerResponseCounts.AnswerResponseCounts
-                    For Each Answer1 As ARModels.Answer In TargetSlide.Question.Answers
-                        If Answer1.AnswerOrdinal = Response.AnswerOrdinal Then
-                            MyScore += Answer1.AnswerPoints * (Response.ResponseCount / MyQuestionAnswerResponseCounts.TotalResponseCount())
+                For Each MyAnswerResponseCount As AnswerResponseCount In MyQuestionAnswerResponseCounts.AnswerResponseCounts
+                    For Each MyAnswer As ARModels.Answer In TargetSlide.Question.Answers
+                        If MyAnswer.AnswerOrdinal = MyAnswerResponseCount.AnswerOrdinal Then
+                            MyScore += MyAnswer.AnswerPoints * (MyAnswerResponseCount.ResponseCount / MyQuestionAnswerResponseCounts.TotalResponseCount())
                         End If
                     Next
                 Next
@@ -857,12 +857,12 @@ Public Class ARServiceForFileSystem
     Private Function ResponseDateTimeFromResponseFileName(TargetResponseFileName As String) As DateTime
 
         Try
-            Dim YearValue As String = TargetResponseFileName.Substring(TargetResponseFileName.IndexOf(ResponseFileName_TagForDate) + ResponseFileName_TagForDate.Length, ResponseFileName_LengthOfDate)
+            Dim DateValueText As String = TargetResponseFileName.Substring(TargetResponseFileName.IndexOf(ResponseFileName_TagForDate) + ResponseFileName_TagForDate.Length, ResponseFileName_LengthOfDate)
             Dim TimeValue As String = TargetResponseFileName.Substring(TargetResponseFileName.IndexOf(ResponseFileName_TagForTime) + ResponseFileName_TagForTime.Length, ResponseFileName_LengthOfTime)
 
-            Dim MyYear As String = YearValue.Substring(0, 4)
-            Dim MyMonth As String = YearValue.Substring(4, 2)
-            Dim MyDay As String = YearValue.Substring(6, 2)
+            Dim MyYear As String = DateValueText.Substring(0, 4)
+            Dim MyMonth As String = DateValueText.Substring(4, 2)
+            Dim MyDay As String = DateValueText.Substring(6, 2)
             Dim MyHour As String = TimeValue.Substring(0, 2)
             Dim MyMinute As String = TimeValue.Substring(2, 2)
             Dim MySecond As String = TimeValue.Substring(4, 2)
