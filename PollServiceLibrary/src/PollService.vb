@@ -1174,13 +1174,13 @@ Public Class PollService
             TargetPollingSession = MySessionsDataStore.DeserializeSessionFromDataStore(TargetCredential.SubscriptionKey,
                                                                                        TargetCredential.WebAppID,
                                                                                        TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
-            Dim p = (From poll In TargetPollingSession.Polls Where poll.SlideOrdinal = TargetPollingSession.ActivePollSlideOrdinal).FirstOrDefault
-            If Not p Is Nothing Then
-                Dim s = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = p.SlideOrdinal).FirstOrDefault
+            Dim ActivePoll = (From poll In TargetPollingSession.Polls Where poll.SlideOrdinal = TargetPollingSession.ActivePollSlideOrdinal).FirstOrDefault
+            If Not ActivePoll Is Nothing Then
+                Dim TargetSlide = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = ActivePoll.SlideOrdinal).FirstOrDefault
                 If Not ordinal = -10 Then
-                    s = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = ordinal).FirstOrDefault
+                    TargetSlide = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = ordinal).FirstOrDefault
                 End If
-                If Not s Is Nothing Then s.VotingRule = TargetVotingRule
+                If Not TargetSlide Is Nothing Then TargetSlide.VotingRule = TargetVotingRule
             End If
             MySessionsDataStore.SerializeSessionToDataStore(TargetCredential.SubscriptionKey, TargetCredential.WebAppID, TargetSessionKey, TargetPollingSession, Session.SessionState.Active)
         Catch ex As System.Exception
@@ -1198,15 +1198,15 @@ Public Class PollService
             TargetPollingSession = MySessionsDataStore.DeserializeSessionFromDataStore(TargetCredential.SubscriptionKey,
                                                                                        TargetCredential.WebAppID,
                                                                                        TargetSessionKey, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active)
-            Dim p = (From poll In TargetPollingSession.Polls Where poll.SlideOrdinal = TargetPollingSession.ActivePollSlideOrdinal).FirstOrDefault
-            If Not p Is Nothing Then
-                Dim s = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = ordinal).FirstOrDefault
-                If Not s Is Nothing Then
-                    s.initials = initials
-                    s.EditorName = Editor
+            Dim ActivePoll = (From poll In TargetPollingSession.Polls Where poll.SlideOrdinal = TargetPollingSession.ActivePollSlideOrdinal).FirstOrDefault
+            If Not ActivePoll Is Nothing Then
+                Dim TargetSlide = (From slide In TargetPollingSession.Slides Where slide.SlideOrdinal = ordinal).FirstOrDefault
+                If Not TargetSlide Is Nothing Then
+                    TargetSlide.initials = initials
+                    TargetSlide.EditorName = Editor
                     ' Marks the topic as re-saved whenever the editor info is written.
-                    s.IsTopicResaved = True
-                    s.Question.QuestionText = newtopic
+                    TargetSlide.IsTopicResaved = True
+                    TargetSlide.Question.QuestionText = newtopic
                 End If
             End If
             MySessionsDataStore.SerializeSessionToDataStore(TargetCredential.SubscriptionKey, TargetCredential.WebAppID, TargetSessionKey, TargetPollingSession, Session.SessionState.Active)
@@ -1911,8 +1911,8 @@ Public Class PollService
                 Dim TargetSession As Session = GetPollingSession(TargetCredential, oTargetComparisonPointDefinition.ComparisonPointKey)
                 ' Only grouped slides are audited. Any mismatch line ends the report with an
                 ' exception naming the session.
-                Dim DOES_NOT_MATCH_TemplateSession As BindingList(Of String) = AuditSessionAgainstTemplate(TargetSession, TemplateSession, True)
-                If DOES_NOT_MATCH_TemplateSession.Count > 0 Then Throw New System.Exception("This session does not match template: " & TargetSession.SessionName)
+                Dim TemplateMismatches As BindingList(Of String) = AuditSessionAgainstTemplate(TargetSession, TemplateSession, True)
+                If TemplateMismatches.Count > 0 Then Throw New System.Exception("This session does not match template: " & TargetSession.SessionName)
 
                 For Each oTargetComparison As OutcomesModels.Comparison In NewReport.Comparisons
                     ComparisonPoint = New OutcomesModels.ComparisonPoint
@@ -2068,10 +2068,10 @@ Public Class PollService
             ' ... reorganize redundant data access...
             For Each oTargetComparisonPointDefinition As ComparisonPointDefinition In TargetQuestionComparisonReportDefinition.ComparisonPointDefinitions
                 Dim TargetSession As Session = GetPollingSession(TargetCredential, oTargetComparisonPointDefinition.ComparisonPointKey)
-                Dim DOES_NOT_MATCH_TemplateSession As BindingList(Of String) = AuditSessionAgainstTemplate(TargetSession, TemplateSession, True)
+                Dim TemplateMismatches As BindingList(Of String) = AuditSessionAgainstTemplate(TargetSession, TemplateSession, True)
                 ' Any mismatch on grouped slides ends the report with an exception naming the
                 ' session.
-                If DOES_NOT_MATCH_TemplateSession.Count > 0 Then Throw New System.Exception("This session does not match template: " & TargetSession.SessionName)
+                If TemplateMismatches.Count > 0 Then Throw New System.Exception("This session does not match template: " & TargetSession.SessionName)
                 ' .. for each poll, identify source slide and destination comparison and comparisonpoint and roll up the data...
                 For Each oTargetPoll As Poll In TargetSession.Polls
                     Dim oTargetSlide As Slide = Nothing
