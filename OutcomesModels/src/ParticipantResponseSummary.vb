@@ -56,8 +56,8 @@ Public Class ParticipantResponseSummary
         Dim total As Integer = 0
 
         Try
-            For Each ARS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
-                If ARS.IsResponseRecorded Then
+            For Each PQRS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
+                If PQRS.IsResponseRecorded Then
                     total += 1
                 End If
             Next
@@ -76,9 +76,9 @@ Public Class ParticipantResponseSummary
         Dim total As Integer = 0
 
         Try
-            For Each ARS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
-                If ARS.IsResponseRecorded Then
-                    total += ARS.PointsForResponse
+            For Each PQRS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
+                If PQRS.IsResponseRecorded Then
+                    total += PQRS.PointsForResponse
                 End If
             Next
         Catch ex As Exception
@@ -96,9 +96,9 @@ Public Class ParticipantResponseSummary
         Dim total As Integer = 0
 
         Try
-            For Each ARS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
-                If ARS.IsResponseRecorded Then
-                    If ARS.IsResponseCorrect Then
+            For Each PQRS As ParticipantQuestionResponseSummary In _ParticipantQuestionResponseSummaries
+                If PQRS.IsResponseRecorded Then
+                    If PQRS.IsResponseCorrect Then
                         total += 1
                     End If
                 End If
