@@ -77,8 +77,8 @@ Public Class TextItemOccurenceSummary
             Dim TextItemOccurenceList As IOrderedEnumerable(Of TextItemOccurence) = Me._TextItemOccurences.Select(Function(MyTextItemOccurence) MyTextItemOccurence).OrderByDescending(Function(MyTextItemOccurence) MyTextItemOccurence.AbsoluteOccurrences)
             ' A count of zero or less gives an empty list. When fewer entries exist than
             ' requested, ElementAtOrDefault pads the result with Nothing.
-            For TextItemOccurencCounter As Integer = 1 To NumberOfTextItemOccurencesToReturn
-                ReturnTextItemOccurencesList.Add(TextItemOccurenceList.ElementAtOrDefault(TextItemOccurencCounter - 1))
+            For TextItemOccurenceCounter As Integer = 1 To NumberOfTextItemOccurencesToReturn
+                ReturnTextItemOccurencesList.Add(TextItemOccurenceList.ElementAtOrDefault(TextItemOccurenceCounter - 1))
             Next
         Catch ex As Exception
             Common.HandleException("TopTextItemOccurences()", ex)
