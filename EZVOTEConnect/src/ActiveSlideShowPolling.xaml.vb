@@ -133,9 +133,9 @@ Partial Public Class AppScreen
                 _LateComersViewModels.Clear()
             End If
             'step 1: get late comers
-            Dim lateComersKyepadSNs As IEnumerable(Of String) = GetLateComersKeypadSNs()
+            Dim lateComersKeypadSNs As IEnumerable(Of String) = GetLateComersKeypadSNs()
             ' Count enumerates the returned sequence.
-            If lateComersKyepadSNs IsNot Nothing AndAlso lateComersKyepadSNs.Count > 0 Then
+            If lateComersKeypadSNs IsNot Nothing AndAlso lateComersKeypadSNs.Count > 0 Then
                 'sport 2: get participants for the string of keypad SNs
                 'ParticipantViewModels has all in out time. Get sub colleciton
                 Dim dicLateComersInfo = New Dictionary(Of String, PollModels.Participant)
@@ -154,14 +154,14 @@ Partial Public Class AppScreen
                     'if show step by step is on
                     'and there is keypad without IDs
                     'latecomers are not allowed to remove.
-                    If lateComersKyepadSNs IsNot Nothing AndAlso lateComersKyepadSNs.Count > 0 Then
+                    If lateComersKeypadSNs IsNot Nothing AndAlso lateComersKeypadSNs.Count > 0 Then
                         ParticipantViewModel.AllowLateComerDeletionFlag = False
                     Else
                         ParticipantViewModel.AllowLateComerDeletionFlag = True
                     End If
                 End If
                 Dim singleParticipantViewModel As ParticipantViewModel = Nothing
-                For Each singleParticipantKeypadSN As String In lateComersKyepadSNs
+                For Each singleParticipantKeypadSN As String In lateComersKeypadSNs
                     singleParticipantViewModel = New ParticipantViewModel
                     singleParticipantViewModel.ParticipantKey = singleParticipantKeypadSN
                     ' Only the keypad SN passes through ReplaceFirstOccurrance. The prefix and

@@ -42,7 +42,7 @@ Partial Public Class AppScreen
         IsLastPollingSessionOnProjectorScreen = IsProjectorViewEnabled
 
         ' get online participants
-        Dim hybridPartipants As List(Of GridParticipant) = ElectionParticipantListViewModel.GetHybridParticipantList(GetOnlineRequiredColumnNames())
+        Dim hybridParticipants As List(Of GridParticipant) = ElectionParticipantListViewModel.GetHybridParticipantList(GetOnlineRequiredColumnNames())
         Dim _allowedGroups As List(Of String)
         ' questionIndex must be a valid position in QuestionList, or the lookup throws before any
         ' state is changed.
@@ -123,7 +123,7 @@ Partial Public Class AppScreen
         MyActiveElectionAppUserControl.BlockingEnabled = questionToOpen.BlockingEnabled
         MyActiveElectionAppUserControl.OfflineSupport = ElectionParticipantListViewModel.OfflineSupport
 
-        RefreshParticipants(hybridPartipants, True)
+        RefreshParticipants(hybridParticipants, True)
         setCurrentQuestionGridHandler(questionToOpen.GridSettings.Rows, questionToOpen.GridSettings.Cols)
 
         MyElectionMainAppUserControl.ElectionParticipantListViewModel.SortOnlineParticipantsOnStart()

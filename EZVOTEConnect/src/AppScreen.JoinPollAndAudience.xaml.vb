@@ -373,22 +373,22 @@ Partial Public Class AppScreen
     ''' </summary>
     Private Sub SetPleaseVotePosition()
         Try
-            Dim targetPleaseVoteNowPostionValue As SlideShowSetupControl.Enums.PleaseVoteNowPosition = Enums.PleaseVoteNowPosition.BelowGraph
+            Dim targetPleaseVoteNowPositionValue As SlideShowSetupControl.Enums.PleaseVoteNowPosition = Enums.PleaseVoteNowPosition.BelowGraph
             If Not _ActiveTemplateSession Is Nothing AndAlso Not _ActiveTemplateSession.TemplateSettings Is Nothing Then
-                targetPleaseVoteNowPostionValue = _ActiveTemplateSession.TemplateSettings.PleaseVoteNowPosition
+                targetPleaseVoteNowPositionValue = _ActiveTemplateSession.TemplateSettings.PleaseVoteNowPosition
             Else
                 Dim fetchedPleaseVoteNowPosition As String = MyLockboxManager.GetString("PleaseVoteNowPosition")
                 If Not String.IsNullOrWhiteSpace(fetchedPleaseVoteNowPosition) Then
-                    targetPleaseVoteNowPostionValue = fetchedPleaseVoteNowPosition
+                    targetPleaseVoteNowPositionValue = fetchedPleaseVoteNowPosition
                 End If
             End If
 
-            AnywherePollingSlideShowSetupControl.GeneralSettings.SetPleaseVoteNowPostion(targetPleaseVoteNowPostionValue)
-            MobilePollingSlideShowSetupControl.GeneralSettings.SetPleaseVoteNowPostion(targetPleaseVoteNowPostionValue)
+            AnywherePollingSlideShowSetupControl.GeneralSettings.SetPleaseVoteNowPostion(targetPleaseVoteNowPositionValue)
+            MobilePollingSlideShowSetupControl.GeneralSettings.SetPleaseVoteNowPostion(targetPleaseVoteNowPositionValue)
 
             ' The value is assigned across two different enumerations, so this only works while
             ' they share the same underlying numbers.
-            SlideShowViewerControlObj.PollingInfo.Location = targetPleaseVoteNowPostionValue
+            SlideShowViewerControlObj.PollingInfo.Location = targetPleaseVoteNowPositionValue
 
             ' Only the BelowGraph position slides down. Every other position uses the Transparent
             ' transition.

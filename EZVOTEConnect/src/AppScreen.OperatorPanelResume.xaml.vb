@@ -169,9 +169,9 @@ Partial Public Class AppScreen
 
 
         ' The same resume flag is set on every election control, so all views agree.
-        Dim ElectionAppUserControllList = GetAllElectionAppUserControls()
+        Dim ElectionAppUserControlList = GetAllElectionAppUserControls()
 
-        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControllList
+        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControlList
 
             appUserControl.ResumeSession = value
 
@@ -181,9 +181,9 @@ Partial Public Class AppScreen
     Private Sub SetPreviousPollingResponses(ByVal responses As List(Of Response))
 
         ' Every election control gets the same response list.
-        Dim ElectionAppUserControllList = GetAllElectionAppUserControls()
+        Dim ElectionAppUserControlList = GetAllElectionAppUserControls()
 
-        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControllList
+        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControlList
 
             appUserControl.SetPreviousPollingResponses(responses)
         Next
@@ -225,8 +225,8 @@ Partial Public Class AppScreen
         End If
 
         'SET Slide count
-        Dim ElectionAppUserControllList As List(Of ElectionAppUserControl)
-        ElectionAppUserControllList = GetAllElectionAppUserControls()
+        Dim ElectionAppUserControlList As List(Of ElectionAppUserControl)
+        ElectionAppUserControlList = GetAllElectionAppUserControls()
         Dim SlideCount As Integer = 0
 
         If isOnlineSession Then
@@ -243,7 +243,7 @@ Partial Public Class AppScreen
             End If
         End If
 
-        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControllList
+        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControlList
 
             appUserControl.SetPollingSession(session, CommonComponents.MyLocalCredential, SlideCount)
 
@@ -253,10 +253,10 @@ Partial Public Class AppScreen
 
     Public Sub SetDataManagers(ByRef singleVoteManager As PollDataStore.InMenoryDataManagement.SingleVoteDataManager,
                                ByRef multiVoteManager As PollDataStore.InMenoryDataManagement.MultiVoteDataManager)
-        Dim ElectionAppUserControllList As List(Of ElectionAppUserControl)
-        ElectionAppUserControllList = GetAllElectionAppUserControls()
+        Dim ElectionAppUserControlList As List(Of ElectionAppUserControl)
+        ElectionAppUserControlList = GetAllElectionAppUserControls()
         ' Both data managers are shared by every election control.
-        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControllList
+        For Each appUserControl As ElectionAppUserControl In ElectionAppUserControlList
             appUserControl.SetDataManagers(singleVoteManager, multiVoteManager)
         Next
     End Sub

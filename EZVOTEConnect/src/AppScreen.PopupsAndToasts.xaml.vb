@@ -292,10 +292,10 @@ Partial Class AppScreen
         Try
             Dim tempKey As String = String.Empty
             If _LateComersViewModels IsNot Nothing AndAlso _LateComersViewModels.Count > 0 Then
-                For Each paricipantVM As ParticipantViewModel In _LateComersViewModels
-                    tempKey = paricipantVM.ParticipantKey
-                    paricipantVM.ParticipantKey = paricipantVM.ParticipantTag
-                    paricipantVM.ParticipantTag = tempKey
+                For Each participantVM As ParticipantViewModel In _LateComersViewModels
+                    tempKey = participantVM.ParticipantKey
+                    participantVM.ParticipantKey = participantVM.ParticipantTag
+                    participantVM.ParticipantTag = tempKey
                 Next
             End If
         Catch ex As Exception

@@ -254,17 +254,17 @@ Partial Public Class AppScreen
 
     Private Sub DisplayCommandLineParameters()
 
-        Dim ArugumentSummary As String = String.Empty
+        Dim ArgumentSummary As String = String.Empty
 
         Try
             ' Enums joined with & appear as their numeric values. MsgBox blocks until it is
             ' dismissed.
-            ArugumentSummary = ArugumentSummary & vbCrLf & "SlideShowType=" & _SlideShowType
-            ArugumentSummary = ArugumentSummary & vbCrLf & "AudienceDeviceType=" & _AudienceDeviceType
-            ArugumentSummary = ArugumentSummary & vbCrLf & "SlideDeckSourceType=" & _SlideDeckSourceType
-            ArugumentSummary = ArugumentSummary & vbCrLf & "SlideDeckSource_TemplateSessionKey=" & _SlideDeckSource_TemplateSessionKey
+            ArgumentSummary = ArgumentSummary & vbCrLf & "SlideShowType=" & _SlideShowType
+            ArgumentSummary = ArgumentSummary & vbCrLf & "AudienceDeviceType=" & _AudienceDeviceType
+            ArgumentSummary = ArgumentSummary & vbCrLf & "SlideDeckSourceType=" & _SlideDeckSourceType
+            ArgumentSummary = ArgumentSummary & vbCrLf & "SlideDeckSource_TemplateSessionKey=" & _SlideDeckSource_TemplateSessionKey
 
-            MsgBox(ArugumentSummary)
+            MsgBox(ArgumentSummary)
         Catch ex As Exception
             HandleException(ex, "DisplayCommandLineParameters")
         End Try

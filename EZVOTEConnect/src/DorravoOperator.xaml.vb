@@ -37,7 +37,7 @@ Partial Public Class AppScreen
             IsLastPollingSessionOnProjectorScreen = IsProjectorViewEnabled
             ' The secondary rule is always fixed at 51 percent, AtLeast, with non-voters counted.
             ' Only the primary rule comes from the caller.
-            Dim SecondarVotinRule As VotingRule = New VotingRule With {
+            Dim SecondaryVotingRule As VotingRule = New VotingRule With {
                 .DefinedPassPercentag = 51,
                 .IgnoreNonVoters = False,
                 .Rule = ElectionAppUserControl.VotingRuleEnum.Custom
@@ -72,7 +72,7 @@ Partial Public Class AppScreen
 
             MyActiveElectionAppUserControl.SetCustomAnswerText(MyElectionMainAppUserControl.GetAnswerOptionSettings())
 
-            MyActiveElectionAppUserControl.SetVotingRules(SessionVotingRule, SecondarVotinRule)
+            MyActiveElectionAppUserControl.SetVotingRules(SessionVotingRule, SecondaryVotingRule)
             MyActiveElectionAppUserControl.CurrentMultiVoteSettings = New MultiVoteSettings
             MyActiveElectionAppUserControl.SetGridSettings(MyElectionMainAppUserControl.GetLastGridSettings(MyActiveElectionAppUserControl.CurrentGridType))
             MyActiveElectionAppUserControl.IsReviewing = False

@@ -576,17 +576,17 @@ Partial Public Class AppScreen
         _RefMainWindow.Hide()
     End Sub
 
-    Private Sub ApplyGridSettingsToAllEvent_Handler(gridSettings As ElectionAppControlLibrary.QuestionGridSettings, girdType As Object)
+    Private Sub ApplyGridSettingsToAllEvent_Handler(gridSettings As ElectionAppControlLibrary.QuestionGridSettings, gridType As Object)
 
         ' Standard grid settings are also copied to the Compact type, before being applied to the
         ' Standard type itself.
-        If girdType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid Then
+        If gridType = ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantsGrid Then
             MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid)
             _ElectionAppStateManager.GetTopicTypeGridSettings().UpdateGridSetting(ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum.ParticipantAnswersGrid, gridSettings)
         End If
 
-        MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, CType(girdType, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum))
-        _ElectionAppStateManager.GetTopicTypeGridSettings().UpdateGridSetting(CType(girdType, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum), gridSettings)
+        MyElectionMainAppUserControl.QuestionViewModel.ApplyGridSettingsToAll(gridSettings, CType(gridType, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum))
+        _ElectionAppStateManager.GetTopicTypeGridSettings().UpdateGridSetting(CType(gridType, ElectionAppControlLibrary.ElectionAppEnums.VotingGridTypeEnum), gridSettings)
 
     End Sub
 

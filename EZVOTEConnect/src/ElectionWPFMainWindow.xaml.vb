@@ -442,7 +442,7 @@ Partial Public Class AppScreen
         UpdateVotingGridyView()
     End Sub
 
-    Private Sub OfflineSupportUpdateEvent_Hanlder(_GlobalListMetaDataId As String)
+    Private Sub OfflineSupportUpdateEvent_Handler(_GlobalListMetaDataId As String)
         'if success mark Offline support true
         Dim GetManageParticipantsList = CommonComponents.CloudVoteApiClientObj.OfflineSupportValidate(_GlobalListMetaDataId)
         ' Only the third returned value is checked. Any text other than "Success" turns offline
@@ -457,7 +457,7 @@ Partial Public Class AppScreen
         End If
     End Sub
 
-    Private Sub SetCountdownSettingsEvent_Hanlder(_CountdownVM As ElectionAppControlLibrary.CountdownViewModel)
+    Private Sub SetCountdownSettingsEvent_Handler(_CountdownVM As ElectionAppControlLibrary.CountdownViewModel)
 
         ' Countdown settings go to every election control, so the operator and projector views
         ' stay in step.

@@ -249,8 +249,8 @@ Partial Public Class AppScreen
             AddHandler MyElectionMainAppUserControl.HandleExceptions, AddressOf HandleException
 
             'Speaker queue for a single vote
-            RemoveHandler MyElectionMainAppUserControl.SQStartBaseInitilization, AddressOf InitilizeSQElectionPolling
-            AddHandler MyElectionMainAppUserControl.SQStartBaseInitilization, AddressOf InitilizeSQElectionPolling
+            RemoveHandler MyElectionMainAppUserControl.SQStartBaseInitilization, AddressOf InitializeSQElectionPolling
+            AddHandler MyElectionMainAppUserControl.SQStartBaseInitilization, AddressOf InitializeSQElectionPolling
 
             RemoveHandler MyElectionMainAppUserControl.ClearAllSpeakerQueueResponses, AddressOf RemoveAllSpeakerQueueResponses
             AddHandler MyElectionMainAppUserControl.ClearAllSpeakerQueueResponses, AddressOf RemoveAllSpeakerQueueResponses
@@ -295,11 +295,11 @@ Partial Public Class AppScreen
             AddHandler MyElectionMainAppUserControl.SetSessionStateEvent, AddressOf SetSessionStateEvent_Handler
 
             'Offline support
-            RemoveHandler MyElectionMainAppUserControl.OfflineSupportUpdateEvent, AddressOf OfflineSupportUpdateEvent_Hanlder
-            AddHandler MyElectionMainAppUserControl.OfflineSupportUpdateEvent, AddressOf OfflineSupportUpdateEvent_Hanlder
+            RemoveHandler MyElectionMainAppUserControl.OfflineSupportUpdateEvent, AddressOf OfflineSupportUpdateEvent_Handler
+            AddHandler MyElectionMainAppUserControl.OfflineSupportUpdateEvent, AddressOf OfflineSupportUpdateEvent_Handler
 
-            RemoveHandler MyElectionMainAppUserControl.SetCountdownSettingsEvent, AddressOf SetCountdownSettingsEvent_Hanlder
-            AddHandler MyElectionMainAppUserControl.SetCountdownSettingsEvent, AddressOf SetCountdownSettingsEvent_Hanlder
+            RemoveHandler MyElectionMainAppUserControl.SetCountdownSettingsEvent, AddressOf SetCountdownSettingsEvent_Handler
+            AddHandler MyElectionMainAppUserControl.SetCountdownSettingsEvent, AddressOf SetCountdownSettingsEvent_Handler
 
             RemoveHandler MyElectionMainAppUserControl.OnSaveAnswerTextSettings, AddressOf SaveAnswerOptionSettings
             AddHandler MyElectionMainAppUserControl.OnSaveAnswerTextSettings, AddressOf SaveAnswerOptionSettings

@@ -417,7 +417,7 @@ Partial Public Class AppScreen
         Try
             ' Need to update my global list of metadata about the online participant group columns just sent to website
             Mouse.OverrideCursor = Nothing
-            Dim newtargetOnlineParticipantsManageCloumnsMetaData = CommonComponents.CloudVoteApiClientObj.GetGlobalListColumnInfo
+            Dim newtargetOnlineParticipantsManageColumnsMetaData = CommonComponents.CloudVoteApiClientObj.GetGlobalListColumnInfo
             If AppStateModel.PollingAppType = PollingAppType.ElectionsTownvote Then
 
                 MyElectionMainAppUserControl.OnlineSessionStarted(CommonComponents.MyCloudCredential.JoinAccessKey)

@@ -516,11 +516,11 @@ Partial Public Class AppScreen
 
         Try
 
-            Dim targetExlorerUrl As String = "https://www.polling-service.example/subscription"
+            Dim targetExplorerUrl As String = "https://www.polling-service.example/subscription"
 
             ' On .NET Framework, Process.Start with a URL goes through the shell and opens it in
             ' the default browser.
-            System.Diagnostics.Process.Start(targetExlorerUrl)
+            System.Diagnostics.Process.Start(targetExplorerUrl)
 
         Catch ex As Exception
             HandleException(ex, "LaunchCloudVotePolls()")

@@ -526,7 +526,7 @@ Partial Public Class AppScreen
             appControl.SetPollServiceObj(_MyLocalPollService)
         Next
     End Sub
-    Private Sub InitilizeSQElectionPolling()
+    Private Sub InitializeSQElectionPolling()
         Try
             ShowLongOperationPopup("InitializeHardware")
 

@@ -75,13 +75,13 @@ Partial Public Class AppScreen
                 SessionPollingQuestion.VotingRule.Rule = ElectionAppUserControl.VotingRuleEnum.SessionRule
             End If
             ' The same two clones go to every control, so these controls share the rule instances.
-            Dim tempSesstionRule = SessionVotingRule.Clone()
+            Dim tempSessionRule = SessionVotingRule.Clone()
             Dim tempTopicRule = SessionPollingQuestion.VotingRule.Clone()
-            OperatorPanelViewModel?.MyActiveElectionAppUserControl.SetVotingRules(tempSesstionRule, tempTopicRule)
-            OperatorPanel.ElectionAppUserControl.SetVotingRules(tempSesstionRule, tempTopicRule)
-            VotingGrid.VotingGridElectionAppUserControl.SetVotingRules(tempSesstionRule, tempTopicRule)
-            MyElectionAppUserControl.SetVotingRules(tempSesstionRule, tempTopicRule)
-            MyActiveElectionAppUserControl.SetVotingRules(tempSesstionRule, tempTopicRule)
+            OperatorPanelViewModel?.MyActiveElectionAppUserControl.SetVotingRules(tempSessionRule, tempTopicRule)
+            OperatorPanel.ElectionAppUserControl.SetVotingRules(tempSessionRule, tempTopicRule)
+            VotingGrid.VotingGridElectionAppUserControl.SetVotingRules(tempSessionRule, tempTopicRule)
+            MyElectionAppUserControl.SetVotingRules(tempSessionRule, tempTopicRule)
+            MyActiveElectionAppUserControl.SetVotingRules(tempSessionRule, tempTopicRule)
             Dim BlockedList As List(Of String)
             Dim AllowedList As List(Of String)
             ' Online sessions filter groups by the question's OnlineCategoryField. Offline
