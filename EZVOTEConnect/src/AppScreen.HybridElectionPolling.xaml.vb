@@ -265,7 +265,7 @@ Partial Public Class AppScreen
 
             ' The web view always gets three fixed answers: Yes, No and Abs, with ordinals 1, 2
             ' and 3. ResultStatus starts as "None" because no result exists yet.
-            Dim questionVM01 As New MelreTor.ViewModels.Template.QuestionViewModel With {
+            Dim topicViewModel As New MelreTor.ViewModels.Template.QuestionViewModel With {
                     .Text = questionToOpen.Title,
                     .Rule = questionToOpen.VotingRule.VotingRuleString,
                     .DefinedPassPercentage = questionToOpen.VotingRule.DefinedPassPercentageString,
@@ -290,7 +290,7 @@ Partial Public Class AppScreen
                        }
                }
 
-            OperatorPollHubProxy.UpdateTopicSettings(questionVM01)
+            OperatorPollHubProxy.UpdateTopicSettings(topicViewModel)
             OperatorPollHubProxy.UpdateGridCounters("0", "0", "0", "0")
         End If
 

@@ -394,7 +394,7 @@ Partial Public Class AppScreen
     ''' On an exception, the keys collected so far are returned.
     ''' </summary>
     Private Function DownloadTemplateSessionHeaders() As BindingList(Of String)
-        Dim templateSessionNotDraf As New BindingList(Of String)
+        Dim templateKeysMissingOnDevice As New BindingList(Of String)
         Dim templateSessionOnCloud As List(Of String)
         Try
             Dim eventDriveSessionHeaders As New BindingList(Of PollModels.SessionHeader)
@@ -409,13 +409,13 @@ Partial Public Class AppScreen
                     End If
                 Next
                 If Not templateSessionHeaderFound Then
-                    templateSessionNotDraf.Add(eachSessionHeader)
+                    templateKeysMissingOnDevice.Add(eachSessionHeader)
                 End If
             Next
         Catch ex As Exception
             HandleException(ex, "DownloadTemplateSessionHeaders")
         End Try
-        Return templateSessionNotDraf
+        Return templateKeysMissingOnDevice
     End Function
 #End Region
 #Region "Select Template / Playlist"

@@ -442,13 +442,13 @@ Partial Class AppScreen
         Try
             ' When any validation error is open, nothing is moved and no message is shown.
             If NoValidationErrorExists() Then
-                Dim objLc As ParticipantViewModel = Nothing
+                Dim lateComer As ParticipantViewModel = Nothing
                 ' Walks backward so that RemoveAt never shifts an index not yet visited. Late
                 ' comers are appended in reverse order: [A, B, C] is added as C, B, A.
                 For Ictr As Integer = _LateComersViewModels.Count - 1 To 0 Step -1
-                    objLc = _LateComersViewModels(Ictr)
+                    lateComer = _LateComersViewModels(Ictr)
                     _LateComersViewModels.RemoveAt(Ictr)
-                    _ParticipantViewModels.Add(objLc)
+                    _ParticipantViewModels.Add(lateComer)
                 Next
                 _LateComersViewModels.Clear()
                 ' Rebuilds the participant grid so it shows the rows just moved in.

@@ -444,10 +444,10 @@ Partial Public Class AppScreen
 
     Private Sub OfflineSupportUpdateEvent_Handler(_GlobalListMetaDataId As String)
         'if success mark Offline support true
-        Dim GetManageParticipantsList = CommonComponents.CloudVoteApiClientObj.OfflineSupportValidate(_GlobalListMetaDataId)
+        Dim offlineSupportResult = CommonComponents.CloudVoteApiClientObj.OfflineSupportValidate(_GlobalListMetaDataId)
         ' Only the third returned value is checked. Any text other than "Success" turns offline
         ' support off.
-        If GetManageParticipantsList.Values(2) = "Success" Then
+        If offlineSupportResult.Values(2) = "Success" Then
             ShowToastMessage("Offline Supprt Column Updated Successfully", "Success", 2000)
             Me.MyElectionMainAppUserControl.SetOfflineSupport(True)
         Else

@@ -97,8 +97,8 @@ Partial Public Class AppScreen
             Next
 
             'count the elements of the responses
-            Dim zArray(s2.Question.Answers.Count) As Integer
-            Dim aArray(s2.Question.Answers.Count) As Integer
+            Dim changedCounts(s2.Question.Answers.Count) As Integer
+            Dim unchangedCounts(s2.Question.Answers.Count) As Integer
             ' Only poll 2 responses whose participant also appears in poll 1 are counted. Anyone
             ' who answered just one of the two polls is left out of every figure below.
             For Each r In s2Responses
@@ -113,9 +113,9 @@ Partial Public Class AppScreen
                         ' "Unchanged" means the same answer position in both polls, so it only
                         ' makes sense when the two questions list their answers in matching order.
                         If y = rAns Then
-                            aArray(rAns) = aArray(rAns) + 1
+                            unchangedCounts(rAns) = unchangedCounts(rAns) + 1
                         Else
-                            zArray(rAns) = zArray(rAns) + 1
+                            changedCounts(rAns) = changedCounts(rAns) + 1
                         End If
 
                     End If
@@ -207,11 +207,11 @@ Partial Public Class AppScreen
             u2 = ""
             Dim uTots As Integer = 0
             For z = 0 To s2.Question.Answers.Count - 1
-                u2 = u2 & aArray(z) & cm
+                u2 = u2 & unchangedCounts(z) & cm
                 ' Same denominator as the cross-tab, so the unchanged and changed totals together
                 ' equal 100% of matched participants.
-                u2 = u2 & Math.Round(((CDbl(aArray(z)) / CDbl(yTots2)) * 100), 1) & "%" & cm
-                uTots = uTots + aArray(z)
+                u2 = u2 & Math.Round(((CDbl(unchangedCounts(z)) / CDbl(yTots2)) * 100), 1) & "%" & cm
+                uTots = uTots + unchangedCounts(z)
             Next
             u2 = u2 & uTots & cm & Math.Round(((CDbl(uTots) / CDbl(yTots2)) * 100), 1) & "%"
             targetCSV.Records.Add(cm & "Unchanged" & cm & u2)
@@ -220,9 +220,9 @@ Partial Public Class AppScreen
             Dim z2 As String = ""
             Dim zTots As Integer = 0
             For z = 0 To s2.Question.Answers.Count - 1
-                z2 = z2 & zArray(z) & cm
-                z2 = z2 & Math.Round(((CDbl(zArray(z)) / CDbl(yTots2)) * 100), 1) & "%" & cm
-                zTots = zTots + zArray(z)
+                z2 = z2 & changedCounts(z) & cm
+                z2 = z2 & Math.Round(((CDbl(changedCounts(z)) / CDbl(yTots2)) * 100), 1) & "%" & cm
+                zTots = zTots + changedCounts(z)
             Next
             z2 = z2 & zTots & cm & Math.Round(((CDbl(zTots) / CDbl(yTots2)) * 100), 1) & "%"
             targetCSV.Records.Add(cm & "Changed" & cm & z2)

@@ -447,20 +447,20 @@ Partial Public Class AppScreen
 
                         ' One zero-filled slot per answer of the first slide. Responses with a
                         ' higher ordinal are dropped at 409.
-                        Dim answerCountList As New BindingList(Of Integer)
+                        Dim poll1AnswerCounts As New BindingList(Of Integer)
                         For Each sAnswer As Answer In poll1Slide.Question.Answers
-                            answerCountList.Add(0)
+                            poll1AnswerCounts.Add(0)
                         Next
 
                         For Each r As Response In responses
-                            If r.SelectedAnswerOrdinal <= answerCountList.Count Then
-                                answerCountList(r.SelectedAnswerOrdinal - 1) += 1
+                            If r.SelectedAnswerOrdinal <= poll1AnswerCounts.Count Then
+                                poll1AnswerCounts(r.SelectedAnswerOrdinal - 1) += 1
                             End If
                         Next
 
                         Dim dps As New List(Of DataPoint)
                         Dim tempDataPoint As DataPoint
-                        For Each ac As Integer In answerCountList
+                        For Each ac As Integer In poll1AnswerCounts
                             'get label A-J from answerCount
                             tempDataPoint = New DataPoint()
                             tempDataPoint.Number = ac
@@ -480,19 +480,19 @@ Partial Public Class AppScreen
 
                         responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll2Slide.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
-                        Dim answerCountList2 As New BindingList(Of Integer)
+                        Dim poll2AnswerCounts As New BindingList(Of Integer)
                         For Each sAnswer As Answer In poll2Slide.Question.Answers
-                            answerCountList2.Add(0)
+                            poll2AnswerCounts.Add(0)
                         Next
 
                         For Each r As Response In responses
-                            If r.SelectedAnswerOrdinal <= answerCountList2.Count Then
-                                answerCountList2(r.SelectedAnswerOrdinal - 1) += 1
+                            If r.SelectedAnswerOrdinal <= poll2AnswerCounts.Count Then
+                                poll2AnswerCounts(r.SelectedAnswerOrdinal - 1) += 1
                             End If
                         Next
 
                         dps = New List(Of DataPoint)
-                        For Each ac As Integer In answerCountList2
+                        For Each ac As Integer In poll2AnswerCounts
                             'get label A-J from answerCount
                             tempDataPoint = New DataPoint()
                             tempDataPoint.Number = ac
