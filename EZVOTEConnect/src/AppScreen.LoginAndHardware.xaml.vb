@@ -316,7 +316,7 @@ Partial Public Class AppScreen
                                                  resumeReconnect = False
                                              End Sub, Windows.Threading.DispatcherPriority.Normal)
                         ' we are using a non-ui thread be careful around global variables edited alot
-                        If CBool(resumeReconnect) Then
+                        If resumeReconnect Then
                             Me.Dispatcher.BeginInvoke(New ThreadStart(AddressOf RetryHardwareInitialization), Windows.Threading.DispatcherPriority.Normal)
                         End If
                     Else
