@@ -269,8 +269,8 @@ Partial Public Class AppScreen
             If pollSlide Is Nothing = False Then
 
                 ' From here on, pollSlide carries the filter slide's question text and answers, in
-                ' memory only. Their count bounds the loop at 269, so the list at 267 must hold at
-                ' least that many entries.
+                ' memory only. Their count bounds the answerCounts loop below, so the count list read
+                ' just before it must hold at least that many entries.
                 For Each sl As PollModels.Slide In pollingSession.Slides
                     If sl.SlideOrdinal = pollSlide.FilterSlideOrdinal Then
                         pollSlide.Question.QuestionText = sl.Question.QuestionText
@@ -419,7 +419,7 @@ Partial Public Class AppScreen
                     If pollSlide Is Nothing = False Then
 
                         ' The exception goes to the handler, so the comparison series and legend
-                        ' at 461 are not switched on.
+                        ' at the end are not switched on.
                         If pollSlide.SlideType <> PollModels.Slide.SlideTypeEnumeration.Comparison Then
                             Throw New Exception("Active slide Is Not a comparison slide.")
                         End If
@@ -446,7 +446,7 @@ Partial Public Class AppScreen
                         responses = _MyLocalPollService.GetPollResponsesFromDataStore(CommonComponents.MyLocalCredential.SubscriptionKey, CommonComponents.MyLocalCredential.WebAppID, targetPollingSessionHeader.SessionKey, poll1Slide.PollOrdinal, PollModels.Slide.ResponseCollectionTypeEnumeration.Current, False)
 
                         ' One zero-filled slot per answer of the first slide. Responses with a
-                        ' higher ordinal are dropped at 409.
+                        ' higher ordinal are dropped below.
                         Dim poll1AnswerCounts As New BindingList(Of Integer)
                         For Each sAnswer As Answer In poll1Slide.Question.Answers
                             poll1AnswerCounts.Add(0)
