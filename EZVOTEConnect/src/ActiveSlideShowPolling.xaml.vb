@@ -624,7 +624,7 @@ Partial Public Class AppScreen
     End Sub
 
 
-    Private Sub UpdateOnlinePolllingViewResponseStatus()
+    Private Sub UpdateOnlinePollingViewResponseStatus()
 
     End Sub
 #End Region

@@ -532,7 +532,7 @@ Partial Class AppScreen
     ''' <summary>
     ''' Any exception from showing the spinner is swallowed.
     ''' </summary>
-    Private Sub Presenter_Initilized(sender As Object, e As EventArgs) Handles Me.Initialized
+    Private Sub Presenter_Initialized(sender As Object, e As EventArgs) Handles Me.Initialized
         Try
             LoadingSpinner.ShowSpinner()
         Catch ex As Exception

@@ -205,7 +205,7 @@ Partial Public Class AppScreen
     ''' Update the list of blocked paticipants on the OperatorPollHubProxy.BlockedParticipantsFetched event
     ''' </summary>
     ''' <param name="blockedParticipants"></param>
-    Private Sub UpdateBlockedPartcipants(blockedParticipants As List(Of String)) Handles OperatorPollHubProxy.BlockedParticipantsFetched
+    Private Sub UpdateBlockedParticipants(blockedParticipants As List(Of String)) Handles OperatorPollHubProxy.BlockedParticipantsFetched
         ' A Nothing list is replaced by an empty one, so BlockedParticipants and the panel never
         ' hold Nothing. The same list instance is shared by the static property and the panel.
         Dim tempList As New List(Of String)
