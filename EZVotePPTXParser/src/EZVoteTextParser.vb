@@ -132,7 +132,7 @@ Friend Class EZVoteTextParser
 
 
         Dim xmlQNodes As XmlNode
-        Dim tableNamt As XmlNameTable
+        Dim nsNameTable As XmlNameTable
         Dim nsMgr As XmlNamespaceManager
 
         Try
@@ -146,8 +146,8 @@ Friend Class EZVoteTextParser
                 Return
             End If
 
-            tableNamt = New NameTable()
-            nsMgr = New XmlNamespaceManager(tableNamt)
+            nsNameTable = New NameTable()
+            nsMgr = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
 
 
@@ -210,7 +210,7 @@ Friend Class EZVoteTextParser
 
 
         Dim xmlQNodes As XmlNode
-        Dim tableNamt As XmlNameTable
+        Dim nsNameTable As XmlNameTable
         Dim nsMgr As XmlNamespaceManager
 
         Try
@@ -221,8 +221,8 @@ Friend Class EZVoteTextParser
                 Return
             End If
 
-            tableNamt = New NameTable()
-            nsMgr = New XmlNamespaceManager(tableNamt)
+            nsNameTable = New NameTable()
+            nsMgr = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
 
 
@@ -268,9 +268,9 @@ Friend Class EZVoteTextParser
             End If
 
             Dim xmlQNodes As XmlNode
-            Dim tableNamt As XmlNameTable = New NameTable()
+            Dim nsNameTable As XmlNameTable = New NameTable()
             'XmlNamespaceManager manages namespace scope and provides a table for storing prefixes. This class cannot be inherited.
-            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(tableNamt)
+            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
             xmlQNodes = oXMLDoc.SelectSingleNode("//p:sp//p:cNvPr[@name='Content Placeholder 2' or @name='Answers']", nsMgr)
             ' When no cNvPr matches, xmlQNodes is Nothing and this loop throws
@@ -355,8 +355,8 @@ Friend Class EZVoteTextParser
             End If
 
             Dim xmlQNodes As XmlNode
-            Dim tableNamt As XmlNameTable = New NameTable()
-            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(tableNamt)
+            Dim nsNameTable As XmlNameTable = New NameTable()
+            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
             xmlQNodes = oXMLDoc.SelectSingleNode("//p:sp//p:cNvPr[@name='Content Placeholder 2' or @name='Answers']", nsMgr)
             For Each objxmlNod As XmlNode In xmlQNodes.ParentNode.NextSibling.NextSibling.ChildNodes
@@ -437,10 +437,10 @@ Friend Class EZVoteTextParser
                     oXMLDoc.InnerXml = contentString
 
                     'Assign Response Data
-                    Dim xmlRenponceNodes As XmlNodeList = oXMLDoc.SelectNodes("/AllResponses/Response")
+                    Dim xmlResponseNodes As XmlNodeList = oXMLDoc.SelectNodes("/AllResponses/Response")
                     Dim oResponce As ResponceSlide
 
-                    For Each item As XmlNode In xmlRenponceNodes
+                    For Each item As XmlNode In xmlResponseNodes
                         oResponce = New ResponceSlide()
 
                         ' Fields are read by position: keypad id, serial number, slide id,
@@ -457,17 +457,17 @@ Friend Class EZVoteTextParser
 
                 Else
                     'Old XmlData
-                    Dim arrReponceNodes As String() = contentString.Split("~"c)
-                    For Each item As String In arrReponceNodes
-                        Dim arrReponceLine As String() = item.Split("|"c)
+                    Dim responseLines As String() = contentString.Split("~"c)
+                    For Each item As String In responseLines
+                        Dim responseFields As String() = item.Split("|"c)
                         Dim oResponce As ResponceSlide = New ResponceSlide()
-                        oResponce.keypadID = arrReponceLine(0)
-                        oResponce.keyPadSerialNumber = arrReponceLine(1)
-                        oResponce.slideID = arrReponceLine(2)
-                        oResponce.score = arrReponceLine(3)
-                        oResponce.Team = arrReponceLine(4)
-                        oResponce.responseTime = arrReponceLine(5)
-                        oResponce.responseAnswer = arrReponceLine(6)
+                        oResponce.keypadID = responseFields(0)
+                        oResponce.keyPadSerialNumber = responseFields(1)
+                        oResponce.slideID = responseFields(2)
+                        oResponce.score = responseFields(3)
+                        oResponce.Team = responseFields(4)
+                        oResponce.responseTime = responseFields(5)
+                        oResponce.responseAnswer = responseFields(6)
                         _InMemoryData.lstReponceSlide.Add(oResponce)
                     Next
                 End If
@@ -609,7 +609,7 @@ Friend Class EZVoteTextParser
 
     Public Sub GetSlideTagsData(ByVal contentString As String)
         Dim oXMLDoc As XmlDocument = New XmlDocument
-        Dim tableNamt As XmlNameTable
+        Dim nsNameTable As XmlNameTable
         Dim nsMgr As XmlNamespaceManager
         Dim selectXmlPath As String
         Dim xmlTagsNodes As XmlNodeList
@@ -622,8 +622,8 @@ Friend Class EZVoteTextParser
                 Return
             End If
 
-            tableNamt = New NameTable()
-            nsMgr = New XmlNamespaceManager(tableNamt)
+            nsNameTable = New NameTable()
+            nsMgr = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
 
             ' The XPath is relative to the document node, so the root element must be
@@ -701,8 +701,8 @@ Friend Class EZVoteTextParser
             End If
 
             Dim xmlQNodes As XmlNodeList
-            Dim tableNamt As XmlNameTable = New NameTable()
-            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(tableNamt)
+            Dim nsNameTable As XmlNameTable = New NameTable()
+            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
             nsMgr.AddNamespace("a", "http://schemas.openxmlformats.org/drawingml/2006/main")
             'select all ph nodes.
@@ -783,8 +783,8 @@ Friend Class EZVoteTextParser
 
             Dim xmlQNodes As XmlNodeList = Nothing
 
-            Dim tableNamt As XmlNameTable = New NameTable()
-            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(tableNamt)
+            Dim nsNameTable As XmlNameTable = New NameTable()
+            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
             nsMgr.AddNamespace("a", "http://schemas.openxmlformats.org/drawingml/2006/main")
             'select all the ph nodes.
@@ -879,8 +879,8 @@ Friend Class EZVoteTextParser
             End If
 
             Dim xmlQNodes As XmlNodeList
-            Dim tableNamt As XmlNameTable = New NameTable()
-            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(tableNamt)
+            Dim nsNameTable As XmlNameTable = New NameTable()
+            Dim nsMgr As XmlNamespaceManager = New XmlNamespaceManager(nsNameTable)
             nsMgr.AddNamespace("p", "http://schemas.openxmlformats.org/presentationml/2006/main")
             nsMgr.AddNamespace("a", "http://schemas.openxmlformats.org/drawingml/2006/main")
             'select all the ph nodes.
