@@ -204,18 +204,18 @@ Public Class AllDataResultsReport
             ' questions are not masked.
             If blnIsParticipant = False Then
                 'Add all non participant in report
-                Dim nKeypadsr = New List(Of String)
-                nKeypadsr = Common_Functions.GetAllResponseKeypadList()
+                Dim responseKeypads = New List(Of String)
+                responseKeypads = Common_Functions.GetAllResponseKeypadList()
 
                 ' Texting-slide keypads are merged in only when there are texting slides.
                 If CommonVariableDeclaration.lstTextingSlide.Count > 0 Then
-                    nKeypadsr = nKeypadsr.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList()
-                    nKeypadsr = nKeypadsr.Distinct().ToList()
+                    responseKeypads = responseKeypads.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList()
+                    responseKeypads = responseKeypads.Distinct().ToList()
                 End If
 
-                iTotldescriptor = nKeypadsr.Count
+                iTotldescriptor = responseKeypads.Count
 
-                For Each kpid As String In nKeypadsr
+                For Each kpid As String In responseKeypads
                     ExcelSheet.Cells(iRow, 1) = kpid
                     iColumn = 1
                     For Each q As Question In CommonVariableDeclaration.lstQuestions
@@ -223,13 +223,13 @@ Public Class AllDataResultsReport
                         Dim lstAnswers = Common_Functions.GetAnswerList(q.QuestionOrdinal)
                         Dim quesResp As IEnumerable(Of ResponseSlide) = CommonVariableDeclaration.lstResponseSlide.Where(Function(r As ResponseSlide) r.QuestionOrdinal = q.QuestionOrdinal And r.FilterKeypadSerialNumber.Any(Function(f) f = kpid))
 
-                        Dim objres As List(Of Integer) = quesResp.Select(Function(f) f.AnswerOrdinal).ToList()
+                        Dim answerOrdinals As List(Of Integer) = quesResp.Select(Function(f) f.AnswerOrdinal).ToList()
 
-                        If objres IsNot Nothing Then
-                            If objres.Count = 1 AndAlso lstAnswers(0).AnswerText = "Hand/Voice vote" Then
+                        If answerOrdinals IsNot Nothing Then
+                            If answerOrdinals.Count = 1 AndAlso lstAnswers(0).AnswerText = "Hand/Voice vote" Then
                                 ExcelSheet.Cells(iRow, iColumn) = "Hand/Voice vote"
                             Else
-                                ExcelSheet.Cells(iRow, iColumn) = String.Join(",", objres)
+                                ExcelSheet.Cells(iRow, iColumn) = String.Join(",", answerOrdinals)
                             End If
                         Else
                             ExcelSheet.Cells(iRow, iColumn) = String.Empty

@@ -26,7 +26,7 @@ Partial Public Class CompareResponsesReport
             Dim objNewChartObject As Microsoft.Office.Interop.Excel.ChartObject
             Dim objNewChart As Microsoft.Office.Interop.Excel.Chart
 
-            Dim mintMinChartRow As Int32
+            Dim minChartRow As Int32
             Dim MaxChartSourceDataRow As Int32
             Dim Q1MVArray(1) As Integer  '(row starting data of each question)
             Dim Q2MVArray(1) As Integer  '(row ending data of each question)
@@ -69,7 +69,7 @@ Partial Public Class CompareResponsesReport
                 Throw New System.NullReferenceException("No responses found.")
             End If
 
-            Dim lstR_CP_S As New List(Of List(Of Integer))
+            Dim percentsPerQuestion As New List(Of List(Of Integer))
 
             Dim dicMF As New Dictionary(Of String, Integer)
             Dim dicMS As New Dictionary(Of String, Integer)
@@ -148,7 +148,7 @@ Partial Public Class CompareResponsesReport
                     intRow += 1
                     intAnswersCounted = 0
 
-                    mintMinChartRow = intRow  ' used in setting up the source data for charting
+                    minChartRow = intRow  ' used in setting up the source data for charting
                     ' intQuestionIndex starts at 0, so slot 0 is the first question and slot 1
                     ' the second. Both arrays only hold two questions.
                     Q1MVArray(intQuestionIndex) = intRow   'first data row of this question
@@ -264,7 +264,7 @@ Partial Public Class CompareResponsesReport
                         intRow += 1
                     Next objAnswer
 
-                    lstR_CP_S.Add(percentageArray)
+                    percentsPerQuestion.Add(percentageArray)
 
                     ' A question with no answers leaves this one below its first row, so the
                     ' copy loops for the chart do not run for it.
@@ -273,7 +273,7 @@ Partial Public Class CompareResponsesReport
                     MaxChartSourceDataRow = intRow - 1
 
                     With ExcelSheet
-                        .Range("B" & mintMinChartRow & ":" & "D" & MaxChartSourceDataRow).BorderAround()
+                        .Range("B" & minChartRow & ":" & "D" & MaxChartSourceDataRow).BorderAround()
 
                         .Range("A" & intRow).Font.Bold = True
                         .Range("A" & intRow).HorizontalAlignment = XlHAlign.xlHAlignCenter
@@ -290,7 +290,7 @@ Partial Public Class CompareResponsesReport
                     ' question's total from including the first question's.
                     Dim sum As Double
 
-                    For RowNumber As Integer = mintMinChartRow To MaxChartSourceDataRow
+                    For RowNumber As Integer = minChartRow To MaxChartSourceDataRow
                         ' Column B holds fractions here, so multiplying by 100 turns them into
                         ' points. For example, 0.25 + 0.75 becomes 100.
                         sum += ExcelSheet.Range("B" & RowNumber).Value
@@ -311,8 +311,8 @@ Partial Public Class CompareResponsesReport
 
                     With ExcelSheet
 
-                        .Range("B" & mintMinChartRow & ":" & "D" & intRow).BorderAround()
-                        .Range("C" & mintMinChartRow & ":" & "C" & intRow).BorderAround()
+                        .Range("B" & minChartRow & ":" & "D" & intRow).BorderAround()
+                        .Range("C" & minChartRow & ":" & "C" & intRow).BorderAround()
                     End With
                     ' Leaves one blank row between tables.
                     intRow += 2
@@ -414,7 +414,7 @@ Partial Public Class CompareResponsesReport
                     intRow += 1
 
                     ' X is the first question's answer count and drives every loop below.
-                    X = Convert.ToInt32(lstR_CP_S(0).Count)
+                    X = Convert.ToInt32(percentsPerQuestion(0).Count)
 
                     Dim strFirstQuestionOrdinal As String = objQList(0).QuestionOrdinal
                     Dim objQuestion1 As Question
@@ -502,16 +502,16 @@ Partial Public Class CompareResponsesReport
                     End With
 
                     intRow += 1
-                    mintMinChartRow = intRow
+                    minChartRow = intRow
 
                     Dim CountDifference As Integer
                     ' This assumes the second question has at least as many answers as the
-                    ' first, since lstR_CP_S(1)(I), AllSingleCounts(X + I) and
+                    ' first, since percentsPerQuestion(1)(I), AllSingleCounts(X + I) and
                     ' AllMultiCounts(X + I) are indexed by the first question's answer count.
                     For I = 0 To X - 1
                         ' The change is in whole rounded points, second minus first. For
                         ' example, 25 and 40 give 15%.
-                        CountDifference = lstR_CP_S(1)(I) - lstR_CP_S(0)(I)
+                        CountDifference = percentsPerQuestion(1)(I) - percentsPerQuestion(0)(I)
                         With ExcelSheet
                             .Range("B" & intRow).Value = CountDifference & "%"
                             .Range("B" & intRow).HorizontalAlignment = XlHAlign.xlHAlignCenter
@@ -533,7 +533,7 @@ Partial Public Class CompareResponsesReport
                     ExcelSheet.Range("A" & intRow).Value = "Totals"
                     ExcelSheet.Range("A" & intRow).EntireColumn.AutoFit()
                     ' A live formula, so edits to the difference cells update the total.
-                    ExcelSheet.Range("B" & intRow).Value = "=Sum(" & "B" & mintMinChartRow & ":" & "B" & (intRow - 1) & ")"
+                    ExcelSheet.Range("B" & intRow).Value = "=Sum(" & "B" & minChartRow & ":" & "B" & (intRow - 1) & ")"
                     ExcelSheet.Range("B" & intRow).HorizontalAlignment = XlHAlign.xlHAlignCenter
                     ExcelSheet.Range("B" & intRow).EntireColumn.AutoFit()
 
@@ -550,8 +550,8 @@ Partial Public Class CompareResponsesReport
                     ExcelSheet.Range("C" & intRow).EntireColumn.AutoFit()
 
                     With ExcelSheet
-                        .Range("B" & mintMinChartRow & ":" & "D" & (intRow - 1)).BorderAround()
-                        .Range("C" & mintMinChartRow & ":" & "C" & (intRow - 1)).BorderAround()
+                        .Range("B" & minChartRow & ":" & "D" & (intRow - 1)).BorderAround()
+                        .Range("C" & minChartRow & ":" & "C" & (intRow - 1)).BorderAround()
                         .Range("B" & intRow & ":" & "D" & intRow).BorderAround()
                         .Range("C" & intRow & ":" & "C" & intRow).BorderAround()
                     End With

@@ -34,11 +34,11 @@ Partial Public Class CompareResponsesReport
         For Each tmpQuestion As Question In _questionList
             Dim selectedPageRowIndex As Integer
             r += 1
-            Dim qustionOrd As String = tmpQuestion.QuestionOrdinal
+            Dim questionOrd As String = tmpQuestion.QuestionOrdinal
             Dim displayText As String = String.Empty
             Dim displayNumberFormat As String = String.Empty
             Dim SingularView As String = String.Empty
-            Dim QuestionForSingularView As Question = Common_Functions.GetQuestion(CInt(qustionOrd))
+            Dim QuestionForSingularView As Question = Common_Functions.GetQuestion(CInt(questionOrd))
             questionOrdinal = String.Concat(tmpQuestion.QuestionText.Split("."c)(0), ".) ")
             displayText = QuestionForSingularView.QuestionText
             Dim questionRange = excelSheet.Range("A" & rowIndexInteger)
@@ -97,7 +97,7 @@ Partial Public Class CompareResponsesReport
             Dim intCount As Integer = 0 'answer option
             Dim lstNumberPercent As New List(Of Integer)
             Dim total As Double
-            Dim startRaw As Integer = rowIndexInteger
+            Dim firstAnswerRow As Integer = rowIndexInteger
             ' First answer row of this poll, used later to copy its shares to the second sheet.
             colIndexOfSelectedCopy(c) = rowIndexInteger
 
@@ -243,7 +243,7 @@ Partial Public Class CompareResponsesReport
 
             ' Sums the share cells just written, which Excel holds as fractions. 25% + 75% gives 1
             ' on the total row.
-            For i As Integer = startRaw To selectedPageRowIndex
+            For i As Integer = firstAnswerRow To selectedPageRowIndex
                 total += excelSheet.Range("B" & i).Value
             Next
             excelSheet.Range("B" & rowIndexInteger).NumberFormat = displayNumberFormat
@@ -257,8 +257,8 @@ Partial Public Class CompareResponsesReport
             ' the per-answer counts.
             excelSheet.Range("C" & rowIndexInteger).Value = lstQuestionResponse.Count.ToString
             excelSheet.Range("C" & rowIndexInteger).EntireColumn.AutoFit()
-            excelSheet.Range("A" & startRaw & ":" & "C" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
-            excelSheet.Range("C" & startRaw & ":" & "C" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
+            excelSheet.Range("A" & firstAnswerRow & ":" & "C" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
+            excelSheet.Range("C" & firstAnswerRow & ":" & "C" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
 
             ' Leaves one blank row between poll blocks.
             rowIndexInteger += 2
@@ -415,8 +415,8 @@ Partial Public Class CompareResponsesReport
         rowIndexInteger += 2
 
         If ComparingResponses_BreakDown = True Then
-            Dim DicBreakDownForC2Q1 As New Dictionary(Of Integer, Integer)
-            Dim DicASV As New Dictionary(Of Integer, List(Of String))
+            Dim DicSameVoteCounts As New Dictionary(Of Integer, Integer)
+            Dim DicChangedVotes As New Dictionary(Of Integer, List(Of String))
             Dim countSameVote As Integer = 0
             Dim countChangeVote As Integer = 0
             Dim startCell As Integer = 1
@@ -427,11 +427,11 @@ Partial Public Class CompareResponsesReport
 
                     ' Counts voters whose answer code is i in both polls.
                     countSameVote = ChartDataTable.Select("CompareSlideOption =" & i & " AND CompareBySlideOption =" & i).Count()
-                    DicBreakDownForC2Q1.Add(i, countSameVote)
+                    DicSameVoteCounts.Add(i, countSameVote)
                 Else
                     ' No one chose code i, so it gets a zero count and takes its label from the
                     ' first poll's answer text.
-                    DicBreakDownForC2Q1.Add(i, 0)
+                    DicSameVoteCounts.Add(i, 0)
                     dicQuestionResponse.Add(i, lstPureText(i - 1))
 
                 End If
@@ -456,7 +456,7 @@ Partial Public Class CompareResponsesReport
                 Next
                 ' Destinations with no other codes to compare get no entry.
                 If lstchangeVote.Count > 0 Then
-                    DicASV.Add(answerItem, lstchangeVote)
+                    DicChangedVotes.Add(answerItem, lstchangeVote)
                 End If
             Next
 
@@ -485,7 +485,7 @@ Partial Public Class CompareResponsesReport
             Dim answerText As String = String.Empty
             ' One row per answer code: voters who chose it both times, as a share of
             ' RespondentsNumber and as a count.
-            For Each tmpDicKeyResponse As KeyValuePair(Of Integer, Integer) In DicBreakDownForC2Q1
+            For Each tmpDicKeyResponse As KeyValuePair(Of Integer, Integer) In DicSameVoteCounts
                 With excelSheet
                     .Range("A" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
                     .Range("A" & rowIndexInteger).Font.Bold = True
@@ -541,7 +541,7 @@ Partial Public Class CompareResponsesReport
             rowIndexInteger += 3
 
             'this section from here break down when value changed
-            If DicASV.Count > 1 Then
+            If DicChangedVotes.Count > 1 Then
                 With excelSheet
                     .Range("A" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
                     .Range("B" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
@@ -558,10 +558,10 @@ Partial Public Class CompareResponsesReport
                 Dim responseRealCount As Integer = 0
                 Dim vote As String = String.Empty
                 Dim answerOptions As String = String.Empty
-                Dim colomnCount As Integer
+                Dim changedVoteCount As Integer
                 Dim startRow As Integer
                 With excelSheet
-                    For Each tmpDicKey As KeyValuePair(Of Integer, List(Of String)) In DicASV
+                    For Each tmpDicKey As KeyValuePair(Of Integer, List(Of String)) In DicChangedVotes
                         answerOptions = dicQuestionResponse(tmpDicKey.Key)
                         responseRealCount = 0
                         startRow = rowIndexInteger
@@ -569,7 +569,7 @@ Partial Public Class CompareResponsesReport
                         ' loop advance two entries per row. [3, "Yes", 1, "Maybe"] for "No" writes
                         ' "Yes to No" 3 and "Maybe to No" 1.
                         For j As Integer = 0 To tmpDicKey.Value.Count - 1 Step 1 'this section for calculate total change respoonse
-                            colomnCount = tmpDicKey.Value(j)
+                            changedVoteCount = tmpDicKey.Value(j)
                             vote = tmpDicKey.Value(j + 1)
 
                             .Range("A" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
@@ -579,13 +579,13 @@ Partial Public Class CompareResponsesReport
                             .Range("A" & rowIndexInteger).HorizontalAlignment = XlHAlign.xlHAlignRight
 
                             .Range("C" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
-                            .Range("C" & rowIndexInteger).Value = colomnCount
+                            .Range("C" & rowIndexInteger).Value = changedVoteCount
                             .Range("C" & rowIndexInteger).EntireColumn.AutoFit()
                             .Range("C" & rowIndexInteger).HorizontalAlignment = XlHAlign.xlHAlignLeft
-                            responseRealCount += colomnCount
+                            responseRealCount += changedVoteCount
 
                             .Range("B" & rowIndexInteger).Borders.Weight = XlBorderWeight.xlMedium
-                            .Range("B" & rowIndexInteger).Value = FormatPercent(colomnCount / RespondentsNumber, DecimalPlaceSetting, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                            .Range("B" & rowIndexInteger).Value = FormatPercent(changedVoteCount / RespondentsNumber, DecimalPlaceSetting, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
                             .Range("B" & rowIndexInteger).EntireColumn.AutoFit()
                             j += 1
                             rowIndexInteger += 1

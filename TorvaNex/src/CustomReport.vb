@@ -235,8 +235,8 @@ Public Class CustomReport
                 For index = 1 To totalCurrentQuesAns
                     _percentResultsPerAnswer(index) = GetPercentageResponse(_resultsPerAnswer(index), total)
 
-                    Dim tt = GetTotalForResultCalculationWhenIgnoreNonVotersOn(ordinal, CommonVariableDeclaration.topicVotingRule, topicResult, currentQuestion.IsVotingTopic, currentQuestion.Count3rdAnswerVote)
-                    topicResultWhenIgnoreNonVotersOn.Add(index, GetPercentageResponse(_resultsPerAnswer(index), tt))
+                    Dim totalIgnoringNonVoters = GetTotalForResultCalculationWhenIgnoreNonVotersOn(ordinal, CommonVariableDeclaration.topicVotingRule, topicResult, currentQuestion.IsVotingTopic, currentQuestion.Count3rdAnswerVote)
+                    topicResultWhenIgnoreNonVotersOn.Add(index, GetPercentageResponse(_resultsPerAnswer(index), totalIgnoringNonVoters))
                 Next
             End If
         End If

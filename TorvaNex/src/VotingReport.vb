@@ -203,19 +203,19 @@ Public Class VotingReport
                         Dim anList = GetAnswerList(q.QuestionOrdinal)
                         Dim ansDict = anList.ToDictionary(Function(a) a.AnswerOrdinal, Function(a) a.AnswerText)
                         Dim repList = lstResponseSlide.Where(Function(r) r.QuestionOrdinal = q.QuestionOrdinal AndAlso r.FilterKeypadSerialNumber.Contains(ksn))
-                        Dim repSN As New List(Of String)
+                        Dim responseValues As New List(Of String)
                         For Each r In repList
                             Dim answerOrdinal = r.AnswerOrdinal
-                            Dim rr = answerOrdinal.ToString
+                            Dim responseValue = answerOrdinal.ToString
                             ' Answer text replaces the ordinal only when requested and when the
                             ' ordinal is known for this topic.
                             If votingReportSetting.ShowFullAnswerText AndAlso ansDict.ContainsKey(r.AnswerOrdinal) Then
-                                rr = ansDict(r.AnswerOrdinal)
+                                responseValue = ansDict(r.AnswerOrdinal)
                             End If
-                            repSN.Add(rr)
+                            responseValues.Add(responseValue)
                         Next
-                        If repSN IsNot Nothing Then
-                            Dim c As Integer = repSN.Count
+                        If responseValues IsNot Nothing Then
+                            Dim c As Integer = responseValues.Count
                             ' A single response to a hand/voice topic shows the label instead of
                             ' its ordinal.
                             If c = 1 AndAlso anList.ElementAtOrDefault(0).AnswerText = "Hand/Voice vote" Then
@@ -225,7 +225,7 @@ Public Class VotingReport
                             Else
                                 ' Several responses join as "1,3", or as their texts when full
                                 ' answer text is on.
-                                data.Add(New CellData(topicHeaderRow, columnIndex, String.Join(",", repSN)))
+                                data.Add(New CellData(topicHeaderRow, columnIndex, String.Join(",", responseValues)))
                             End If
                         Else
                             data.Add(New CellData(topicHeaderRow, columnIndex, String.Empty))
@@ -327,7 +327,7 @@ Public Class VotingReport
         _resultsPerAnswer.Clear()
         _percentResultsPerAnswer.Clear()
         Dim winnerAnswerPercentage As New KeyValuePair(Of Integer, Decimal)
-        Dim unjustifiedResadjustEx As New Dictionary(Of Integer, Decimal)
+        Dim percentsIgnoringNonVoters As New Dictionary(Of Integer, Decimal)
         Dim result As String = "N/A"
         Dim q As Question = lstQuestions.FirstOrDefault(Function(n) n.QuestionOrdinal = ordinal)
 
@@ -378,9 +378,9 @@ Public Class VotingReport
                     For index As Integer = 1 To count - 1
                         _percentResultsPerAnswer(index) = GetPercentageResponse(_resultsPerAnswer(index), total)
                         Dim total4ResultCalculationWhenIgnorenonvotersOn As Decimal = GetTotalForResultCalculationWhenIgnoreNonVotersOn(ordinal, topicVotingRule, resultPerAnswer, q.IsVotingTopic, q.Count3rdAnswerVote)
-                        unjustifiedResadjustEx.Add(index, GetPercentageResponse(_resultsPerAnswer(index), total4ResultCalculationWhenIgnorenonvotersOn))
+                        percentsIgnoringNonVoters.Add(index, GetPercentageResponse(_resultsPerAnswer(index), total4ResultCalculationWhenIgnorenonvotersOn))
                     Next
-                    winnerAnswerPercentage = GetWinnerAnswerPercentage(unjustifiedResadjustEx)
+                    winnerAnswerPercentage = GetWinnerAnswerPercentage(percentsIgnoringNonVoters)
                 Else
                     winnerAnswerPercentage = GetWinnerAnswerPercentage(_percentResultsPerAnswer)
                 End If
