@@ -414,7 +414,7 @@ Partial Public Class CompareResponsesReport
                     intRow += 1
 
                     ' X is the first question's answer count and drives every loop below.
-                    X = Convert.ToInt32(percentsPerQuestion(0).Count)
+                    X = percentsPerQuestion(0).Count
 
                     Dim strFirstQuestionOrdinal As String = objQList(0).QuestionOrdinal
                     Dim objQuestion1 As Question

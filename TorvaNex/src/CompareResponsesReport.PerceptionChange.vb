@@ -316,7 +316,7 @@ Partial Public Class CompareResponsesReport
 
         ' Answer count of the first poll; the change table assumes the second poll has at least as
         ' many answers, in the same order.
-        Dim intCount1 As Integer = Convert.ToInt32(lstTotalUniqueResponse(0).Count)
+        Dim intCount1 As Integer = lstTotalUniqueResponse(0).Count
         Dim questionOrdinal1 As String = questionList(0).QuestionOrdinal
 
         'create header in right
