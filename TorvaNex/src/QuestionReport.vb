@@ -184,15 +184,15 @@ Public Class QuestionReport
                         .Range("D" & ExportAtRow + 1).BorderAround()
                         .Range("D" & ExportAtRow + 2).BorderAround()
                         rng = .Range("F" & responseRow, "I" & ExportAtRow)
-                        Dim tblLeft As Integer = rng.Top
-                        Dim tblTop As Integer = rng.Left
-                        tblLeft = rng.Top
-                        tblTop = rng.Left
-                        Dim tblWidth As Integer = rng.Height
-                        Dim tblHeight As Integer = rng.Width
+                        Dim tblTop As Integer = rng.Top
+                        Dim tblLeft As Integer = rng.Left
+                        tblTop = rng.Top
+                        tblLeft = rng.Left
+                        Dim tblHeight As Integer = rng.Height
+                        Dim tblWidth As Integer = rng.Width
                         rng = Nothing
 
-                        Dim chrtObject As Microsoft.Office.Interop.Excel.ChartObject = CType(.ChartObjects(), Microsoft.Office.Interop.Excel.ChartObjects).Add(tblTop, tblLeft, tblHeight, tblWidth)
+                        Dim chrtObject As Microsoft.Office.Interop.Excel.ChartObject = CType(.ChartObjects(), Microsoft.Office.Interop.Excel.ChartObjects).Add(tblLeft, tblTop, tblWidth, tblHeight)
                         chrt = chrtObject.Chart
                         chrtObject.RoundedCorners = True
 
