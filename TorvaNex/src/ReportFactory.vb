@@ -8,34 +8,34 @@ Public Class ReportFactory
     ''' listed here returns an empty string.
     ''' </summary>
     Private Shared Function _GetReportFormatString(ByVal ExportType As IExportManager.ExportTypeEnumeration) As String
-        Dim sReportOBject As String = String.Empty
+        Dim reportClassName As String = String.Empty
 
         If ExportType.Equals(IExportManager.ExportTypeEnumeration.ResultsByQuestion) Then
-            sReportOBject = "QuestionReport"
+            reportClassName = "QuestionReport"
         Else
             If ExportType.Equals(IExportManager.ExportTypeEnumeration.AllData) Then
-                sReportOBject = "AllDataResultsReport"
+                reportClassName = "AllDataResultsReport"
             Else
                 If ExportType.Equals(IExportManager.ExportTypeEnumeration.CompareResponses) Then
-                    sReportOBject = "CompareResponsesReport"
+                    reportClassName = "CompareResponsesReport"
                 Else
                     If ExportType.Equals(IExportManager.ExportTypeEnumeration.DataFiltering) Then
-                        sReportOBject = "DataFilteringReport"
+                        reportClassName = "DataFilteringReport"
                     Else
                         If ExportType.Equals(IExportManager.ExportTypeEnumeration.GradedResults) Then
-                            sReportOBject = "GradedReport"
+                            reportClassName = "GradedReport"
                         Else
                             If ExportType.Equals(IExportManager.ExportTypeEnumeration.Texting) Then
-                                sReportOBject = "TextingReport"
+                                reportClassName = "TextingReport"
                             Else
                                 If ExportType.Equals(IExportManager.ExportTypeEnumeration.Timeline) Then
-                                    sReportOBject = "TimelineReport"
+                                    reportClassName = "TimelineReport"
                                 Else
                                     If ExportType.Equals(IExportManager.ExportTypeEnumeration.Voting) Then
-                                        sReportOBject = "VotingReport"
+                                        reportClassName = "VotingReport"
                                     Else
                                         If ExportType.Equals(IExportManager.ExportTypeEnumeration.Custom) Then
-                                            sReportOBject = "CustomReport"
+                                            reportClassName = "CustomReport"
                                         End If
                                     End If
                                 End If
@@ -46,7 +46,7 @@ Public Class ReportFactory
             End If
         End If
 
-        Return sReportOBject
+        Return reportClassName
     End Function
 
 
@@ -55,13 +55,13 @@ Public Class ReportFactory
     ''' TorvaNex namespace, have a public parameterless constructor and inherit ReportClass.
     ''' </summary>
     Public Shared Function GetReportObject(ByVal ExportType As IExportManager.ExportTypeEnumeration) As ReportClass
-        Dim sReportOBject As String = _GetReportFormatString(ExportType)
+        Dim reportClassName As String = _GetReportFormatString(ExportType)
         Dim currentAssembly As [Assembly] = [Assembly].GetExecutingAssembly()
         Dim reportObject As Object
         ' Renaming a report class breaks this only at run time. An unmapped type asks for
         ' "TorvaNex.", GetType returns Nothing, and CreateInstance then throws
         ' ArgumentNullException.
-        reportObject = Activator.CreateInstance(currentAssembly.GetType("TorvaNex." & sReportOBject))
+        reportObject = Activator.CreateInstance(currentAssembly.GetType("TorvaNex." & reportClassName))
         Return CType(reportObject, ReportClass)
     End Function
 
