@@ -38,7 +38,7 @@ Public Class AllDataResultsReport
                 Throw New NullReferenceException("No responses found.")
             End If
 
-            Dim iTotldescriptor As Integer = 0
+            Dim iTotalKeypads As Integer = 0
 
             If IsNothing(CommonVariableDeclaration.lstParticipant) OrElse CommonVariableDeclaration.lstParticipant.Count < 1 Then
                 blnIsParticipant = False
@@ -95,7 +95,7 @@ Public Class AllDataResultsReport
                 ' Ordinal string sort, so "10" comes before "9".
                 kpstr = kpstr.Distinct().OrderBy(Function(s) s).ToList()
 
-                iTotldescriptor = kpstr.Count
+                iTotalKeypads = kpstr.Count
                 ' Question cells are collected here and written in one Value2 assignment rather
                 ' than one COM call per cell.
                 Dim lstCellData As New List(Of CellData)
@@ -213,7 +213,7 @@ Public Class AllDataResultsReport
                     responseKeypads = responseKeypads.Distinct().ToList()
                 End If
 
-                iTotldescriptor = responseKeypads.Count
+                iTotalKeypads = responseKeypads.Count
 
                 For Each kpid As String In responseKeypads
                     ExcelSheet.Cells(iRow, 1) = kpid
@@ -250,8 +250,8 @@ Public Class AllDataResultsReport
             End If
 
             ' Covers the header row plus one row per keypad. For example, 5 keypads give "8:13".
-            ExcelSheet.Range(iHeaderRow & ":" & iTotldescriptor + iHeaderRow).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
-            ExcelSheet.Range(iHeaderRow & ":" & iTotldescriptor + iHeaderRow).EntireColumn.AutoFit()
+            ExcelSheet.Range(iHeaderRow & ":" & iTotalKeypads + iHeaderRow).HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlCenter
+            ExcelSheet.Range(iHeaderRow & ":" & iTotalKeypads + iHeaderRow).EntireColumn.AutoFit()
 
             ShowReport()
         Finally

@@ -179,7 +179,7 @@ Module Common_Functions
     End Function
 
     Friend Function GetDistinctAnswerListByKeypadSerialNumber(keypadSerialNumber As String) As List(Of Answer)
-        Dim CurrentKeypadResponesList As New List(Of Answer)
+        Dim CurrentKeypadResponsesList As New List(Of Answer)
         Dim results As New List(Of ResponseSlide)
         ' Serials are compared ignoring case under the current culture.
         results = (From f In CommonVariableDeclaration.lstResponseSlide
@@ -190,11 +190,11 @@ Module Common_Functions
                 answer = CommonVariableDeclaration.lstAnswers.FirstOrDefault(Function(a) a.QuestionOrdinal = iResponseSlide.QuestionOrdinal AndAlso a.AnswerOrdinal = iResponseSlide.AnswerOrdinal)
                 ' A response with no matching question and answer pair in lstAnswers adds nothing.
                 If answer IsNot Nothing Then
-                    CurrentKeypadResponesList.Add(answer)
+                    CurrentKeypadResponsesList.Add(answer)
                 End If
 
             Next
         End If
-        Return CurrentKeypadResponesList
+        Return CurrentKeypadResponsesList
     End Function
 End Module

@@ -113,28 +113,28 @@ Public Class TimelineReport
             recordCounter = recordCounter + 1
             Dim totalRowcount As Integer
 
-            Dim kepadSNList As New List(Of String)
+            Dim keypadSNList As New List(Of String)
 
-            kepadSNList = Common_Functions.GetListOfParticipantKepadSerialNumbers
+            keypadSNList = Common_Functions.GetListOfParticipantKepadSerialNumbers
 
-            kepadSNList = kepadSNList.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList
+            keypadSNList = keypadSNList.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList
 
             ' A keypad found both among participants and among texting replies must get only one
             ' row.
-            kepadSNList = kepadSNList.Distinct().ToList()
+            keypadSNList = keypadSNList.Distinct().ToList()
 
             ' This count also sets how many rows the formatting below covers.
-            totalRowcount = kepadSNList.Count
+            totalRowcount = keypadSNList.Count
 
-            For Each strKepadSN As String In kepadSNList
-                ExcelSheet.Cells(recordCounter, 1) = strKepadSN
+            For Each strKeypadSN As String In keypadSNList
+                ExcelSheet.Cells(recordCounter, 1) = strKeypadSN
 
                 columnCounter = 2
 
                 For Each disc As Discriptor In CommonVariableDeclaration.lstDiscriptor
                     'DISPLAY DISCRIPTOR VALUE
 
-                    Dim targetRecord As Participant = CommonVariableDeclaration.lstParticipant.FirstOrDefault(Function(p) p.KeypadSerialNumber = strKepadSN And p.TargetKeyValuePair.Any(Function(k) k.Key.Equals(disc.Name, StringComparison.CurrentCultureIgnoreCase) = True))
+                    Dim targetRecord As Participant = CommonVariableDeclaration.lstParticipant.FirstOrDefault(Function(p) p.KeypadSerialNumber = strKeypadSN And p.TargetKeyValuePair.Any(Function(k) k.Key.Equals(disc.Name, StringComparison.CurrentCultureIgnoreCase) = True))
 
                     If Not (targetRecord Is Nothing) Then
                         ExcelSheet.Cells(recordCounter, columnCounter) = targetRecord.TargetKeyValuePair.FirstOrDefault(Function(f) f.Key.Equals(disc.Name, StringComparison.CurrentCultureIgnoreCase) = True).Value
@@ -164,7 +164,7 @@ Public Class TimelineReport
                         sAnswerValue = sAnswerValue.Replace("Answer", "")
 
 
-                        lstResponseSpecificDetails = sResponse.ResponseSpecificDetails.Where(Function(responseDet) responseDet.KeypadSerialNumber.Equals(strKepadSN)).Select(Function(responseDet) responseDet).ToList()
+                        lstResponseSpecificDetails = sResponse.ResponseSpecificDetails.Where(Function(responseDet) responseDet.KeypadSerialNumber.Equals(strKeypadSN)).Select(Function(responseDet) responseDet).ToList()
 
                         For Each respDetails As ResponseSpecificDetail In lstResponseSpecificDetails
                             If respDetails.ResponseVideoTime > 0 AndAlso totalVideoQuestionSeconds > 0 Then
@@ -214,7 +214,7 @@ Public Class TimelineReport
                 For Each tSlide As TextingSlide In CommonVariableDeclaration.lstTextingSlide
 
                     ' The texting headers follow every time column of the timeline questions.
-                    Dim tResponse = tSlide.LstOFTextingSlideText.FirstOrDefault(Function(tk) tk.KeypadSerialNumber = strKepadSN)
+                    Dim tResponse = tSlide.LstOFTextingSlideText.FirstOrDefault(Function(tk) tk.KeypadSerialNumber = strKeypadSN)
 
                     If Not (tResponse Is Nothing) Then
                         ExcelSheet.Cells(recordCounter, columnCounter + totalVideoQuestionSeconds) = tResponse.Text
