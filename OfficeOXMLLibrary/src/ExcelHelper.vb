@@ -525,9 +525,9 @@ Public Class ExcelHelper
                     ' Clearing here keeps one question's counts from carrying into the next.
                     newDataDictionary.Clear()
 
-                    For Each anwerSummary In responseSummary.AnswerResponseSummaries
+                    For Each answerSummary In responseSummary.AnswerResponseSummaries
                         ' A duplicate AnswerOrdinal within one question makes Add throw.
-                        newDataDictionary.Add(anwerSummary.AnswerOrdinal, anwerSummary.ResponseCount)
+                        newDataDictionary.Add(answerSummary.AnswerOrdinal, answerSummary.ResponseCount)
 
                     Next
 
