@@ -90,8 +90,8 @@ Public Class AllDataResultsReport
             iRow = iRow + 1
             If blnIsParticipant Then
                 Dim kpstr = New List(Of String)
-                kpstr = Common_Functions.GetListOfParticipantKepadSerialNumbers
-                kpstr = kpstr.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList()
+                kpstr = Common_Functions.GetListOfParticipantKeypadSerialNumbers
+                kpstr = kpstr.Concat(Common_Functions.GetListOfTextingSlideKeypadSerialNumbers).ToList()
                 ' Ordinal string sort, so "10" comes before "9".
                 kpstr = kpstr.Distinct().OrderBy(Function(s) s).ToList()
 
@@ -209,7 +209,7 @@ Public Class AllDataResultsReport
 
                 ' Texting-slide keypads are merged in only when there are texting slides.
                 If CommonVariableDeclaration.lstTextingSlide.Count > 0 Then
-                    responseKeypads = responseKeypads.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList()
+                    responseKeypads = responseKeypads.Concat(Common_Functions.GetListOfTextingSlideKeypadSerialNumbers).ToList()
                     responseKeypads = responseKeypads.Distinct().ToList()
                 End If
 

@@ -13,7 +13,7 @@ Module Common_Functions
     ''' <summary>
     ''' Null participants are skipped, and a serial shared by several participants is returned once.
     ''' </summary>
-    Friend Function GetListOfParticipantKepadSerialNumbers()
+    Friend Function GetListOfParticipantKeypadSerialNumbers()
 
         Dim lst As New List(Of String)
 
@@ -31,7 +31,7 @@ Module Common_Functions
     ''' <summary>
     ''' Each serial is returned once across all slides, however many messages it sent.
     ''' </summary>
-    Friend Function GetListOfTextingSlideKepadSerialNumbers()
+    Friend Function GetListOfTextingSlideKeypadSerialNumbers()
 
         Dim lst As New List(Of String)
         Dim lstTextingSlideText As List(Of List(Of TextingResponse)) = CommonVariableDeclaration.lstTextingSlide.Select(Function(f) f.LstOFTextingSlideText).ToList

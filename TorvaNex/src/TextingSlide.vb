@@ -30,7 +30,7 @@ Public Class TextingSlide
     End Property
 
     ''' <summary>
-    ''' This may be Nothing. GetListOfTextingSlideKepadSerialNumbers skips such slides instead of
+    ''' This may be Nothing. GetListOfTextingSlideKeypadSerialNumbers skips such slides instead of
     ''' failing.
     ''' </summary>
     Private _lstOFTextingSlideText As List(Of TextingResponse)

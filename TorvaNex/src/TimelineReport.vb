@@ -115,9 +115,9 @@ Public Class TimelineReport
 
             Dim keypadSNList As New List(Of String)
 
-            keypadSNList = Common_Functions.GetListOfParticipantKepadSerialNumbers
+            keypadSNList = Common_Functions.GetListOfParticipantKeypadSerialNumbers
 
-            keypadSNList = keypadSNList.Concat(Common_Functions.GetListOfTextingSlideKepadSerialNumbers).ToList
+            keypadSNList = keypadSNList.Concat(Common_Functions.GetListOfTextingSlideKeypadSerialNumbers).ToList
 
             ' A keypad found both among participants and among texting replies must get only one
             ' row.

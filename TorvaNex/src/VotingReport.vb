@@ -174,8 +174,8 @@ Public Class VotingReport
             topicHeaderRow = topicHeaderRow + 1
             If isConnected Then
                 Dim kst As New List(Of String)
-                kst = GetListOfParticipantKepadSerialNumbers
-                kst = kst.Concat(GetListOfTextingSlideKepadSerialNumbers).ToList()
+                kst = GetListOfParticipantKeypadSerialNumbers
+                kst = kst.Concat(GetListOfTextingSlideKeypadSerialNumbers).ToList()
                 ' Sorted as strings, so "10" comes before "9".
                 kst = kst.Distinct.OrderBy(Function(s) s).ToList
                 row = kst.Count
@@ -270,7 +270,7 @@ Public Class VotingReport
                 ' Not sorted. Duplicates are removed only when texting keypads are merged in.
                 kst = GetAllResponseKeypadList()
                 If lstTextingSlide.Count > 0 Then
-                    kst = kst.Concat(GetListOfTextingSlideKepadSerialNumbers).ToList
+                    kst = kst.Concat(GetListOfTextingSlideKeypadSerialNumbers).ToList
                     kst = kst.Distinct.ToList
                 End If
                 row = kst.Count
