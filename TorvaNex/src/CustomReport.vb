@@ -269,7 +269,6 @@ Public Class CustomReport
     End Function
 
     Private Function GetWeightedResponsePerAnswer(quesOrdinal As Integer, ansOrdinal As Integer) As Decimal
-        Dim result As Decimal
         If _keypadWeights Is Nothing Then
             ' If a keypad appears for several participants, the first participant's weight is
             ' used.
@@ -277,8 +276,7 @@ Public Class CustomReport
         End If
         Dim resultList As IEnumerable(Of ResponseSlide) = CommonVariableDeclaration.lstResponseSlide.Where(Function(r) r.QuestionOrdinal = quesOrdinal AndAlso r.AnswerOrdinal = ansOrdinal)
         ' Keypads with no participant add no weight.
-        result = resultList.SelectMany(Function(res) res.FilterKeypadSerialNumber).Where(Function(keypadSerialNumber) _keypadWeights.ContainsKey(keypadSerialNumber)).Sum(Function(keypadSerialNumber) _keypadWeights(keypadSerialNumber))
-        Return result
+        Return resultList.SelectMany(Function(res) res.FilterKeypadSerialNumber).Where(Function(keypadSerialNumber) _keypadWeights.ContainsKey(keypadSerialNumber)).Sum(Function(keypadSerialNumber) _keypadWeights(keypadSerialNumber))
     End Function
 
     Private Function GetPercentageResponsePerAnswer(responsePerAnswer As List(Of Decimal), total As Decimal) As List(Of Decimal)
