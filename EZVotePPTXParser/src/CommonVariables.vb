@@ -8,7 +8,7 @@ Module CommonVariables
     ''' Fixed to the first slide part; a deck whose first slide is stored under another number is
     ''' not found here.
     ''' </summary>
-    Public metaDetaSlidePath As String = "ppt/slides/slide1.xml"
+    Public metaDataSlidePath As String = "ppt/slides/slide1.xml"
     Public presentationMetaDataFile As String = "ppt/presentation.xml"
     Public appMetaDataFile As String = "docProps/app.xml"
     ''' <summary>

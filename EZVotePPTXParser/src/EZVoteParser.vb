@@ -43,7 +43,7 @@ Public Class EZVoteParser
             ReadDocumentProperties(zip)
 
             ' The session data sits in the descr attributes of shapes on the first slide.
-            Dim metaData As String = ReadEntry(zip, metaDetaSlidePath)
+            Dim metaData As String = ReadEntry(zip, metaDataSlidePath)
             _TextParser.GetQuestionDataFromEzVotePresentation(GetFragmentValue(metaData, sessionQuestionData))
             _TextParser.GetAnswerDataFromEzVotePresentation(GetFragmentValue(metaData, sessionAnswerData))
             _TextParser.GetResponseData(GetFragmentValue(metaData, sessionResponseData))
