@@ -21,14 +21,14 @@ Public Class BaseController
     ''' sets it back to True.
     ''' </summary>
     Public Shared isDetectedBasePVC As Object = True
-    Private hardwareInitaializationThread As Thread
+    Private hardwareInitializationThread As Thread
     Private Const MYVOTE_KEY As String = "MyVoteKey"
     Private Const ENJOY_KEY As String = "EnjoyKey"
     ''' <summary>
     ''' Milliseconds; the timeout thread waits this long in 100 ms steps before forcing
     ''' completion.
     ''' </summary>
-    Private Const _hardwareInitaializationTimeOut As Integer = 15000
+    Private Const _hardwareInitializationTimeOut As Integer = 15000
     Private myVoteBaseObj As MyVote
     Private enjoyBaseObj As Enjoy
     Private licensingObj As Licensing
@@ -56,14 +56,14 @@ Public Class BaseController
     ''' _enjoyVoteBaseCounter reaches it.
     ''' </summary>
     Private _enjoyVoteBaseConnected As Integer = 0
-    Private _myVoteIntialzationComplete As Boolean = False
-    Private _proVoteIntialzationComplete As Boolean = False
-    Private _enjoyVoteIntialzationComplete As Boolean = False
+    Private _myVoteInitializationComplete As Boolean = False
+    Private _proVoteInitializationComplete As Boolean = False
+    Private _enjoyVoteInitializationComplete As Boolean = False
     ''' <summary>
     ''' True from ConnectAllBases until HardwareInitializationComplete is raised; reports are
     ''' counted only while it is set.
     ''' </summary>
-    Private _raiseHardwareInitialzationComplete As Boolean = False
+    Private _raiseHardwareInitializationComplete As Boolean = False
     ''' <summary>
     ''' Every vote in arrival order across all polls. Polls refer to it by index ranges, so
     ''' items must not be removed or reordered while markers exist.
@@ -73,7 +73,7 @@ Public Class BaseController
     ''' Start index for the after-marker reads, set by SetResponseMarker and by GetResponses
     ''' with SetMarker True.
     ''' </summary>
-    Private _resposeListMarker As Integer = 0
+    Private _responseListMarker As Integer = 0
     ''' <summary>
     ''' Poll ID to the ranges of _responseList it owns, one per open and close with responses.
     ''' IDs are added only by ClosePolling.
@@ -107,7 +107,7 @@ Public Class BaseController
     ''' Reset when a poll opens. In demo mode it rises with every accepted response and caps
     ''' them at _responsesLimit.
     ''' </summary>
-    Private _distinctKeypadsCountInResponces As Integer = 0
+    Private _distinctKeypadsCountInResponses As Integer = 0
     Private _isDemoMode As Boolean = False
     Private _responsesLimit As Integer
 #End Region
@@ -784,7 +784,7 @@ Public Class BaseController
     ''' </summary>
     Private Sub SendOpenPollingMessageToAllBases(ByVal maxValidAnswerNumber As Integer, ByVal pollID As String)
         Try
-            _distinctKeypadsCountInResponces = 0
+            _distinctKeypadsCountInResponses = 0
             _isPollingOpened = True
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " Sending Open Polling Message To All Bases ")
             ' The poll ID and start index change only when at least one base is registered.
@@ -1008,7 +1008,7 @@ Public Class BaseController
             If String.IsNullOrEmpty(portAddress) Then
                 portAddress = baseID
             End If
-            Dim bstype As Enums.BaseType = GetBaseType(portAddress)
+            Dim baseTypeValue As Enums.BaseType = GetBaseType(portAddress)
             ' The lookup uses the upper-cased serial. With licensing enforced, a Nothing
             ' serial throws here. The handler then leaves through the Catch without recording
             ' the base or raising any event.
@@ -1022,10 +1022,10 @@ Public Class BaseController
             ' MyVote it is the target compared below; for Enjoy it is kept in
             ' _enjoyVoteBaseConnected. It is then zeroed, so OnBaseProperties subscribers
             ' always see PollingMode 0 for MyVote and Enjoy bases.
-            If bstype = Enums.BaseType.MyVote Then
+            If baseTypeValue = Enums.BaseType.MyVote Then
                 hardwarebaseCount = PollingMode
                 PollingMode = 0
-            ElseIf bstype = Enums.BaseType.Enjoy Then
+            ElseIf baseTypeValue = Enums.BaseType.Enjoy Then
                 _enjoyVoteBaseConnected = PollingMode
                 PollingMode = 0
             End If
@@ -1057,9 +1057,9 @@ Public Class BaseController
                 If baseUpdate = False Then
                     _baseObject.BaseID = portAddress
                     _baseList.Add(_baseObject)
-                    If bstype = Enums.BaseType.MyVote Then
+                    If baseTypeValue = Enums.BaseType.MyVote Then
                         EnableMyVoteBase(portAddress)
-                    ElseIf bstype = Enums.BaseType.Enjoy Then
+                    ElseIf baseTypeValue = Enums.BaseType.Enjoy Then
                         EnableEnjoyBase(portAddress)
                     End If
                     _baseObject.IsEnabled = True
@@ -1067,9 +1067,9 @@ Public Class BaseController
                     ' A base that reports again gets its stored IsEnabled state pushed back to
                     ' the device. A base the caller disabled therefore stays disabled after it
                     ' reconnects, and one flagged enabled is enabled again.
-                    If bstype = Enums.BaseType.MyVote Or _
-                    bstype = Enums.BaseType.ProVotePort Or _
-                    bstype = Enums.BaseType.Enjoy Then
+                    If baseTypeValue = Enums.BaseType.MyVote Or _
+                    baseTypeValue = Enums.BaseType.ProVotePort Or _
+                    baseTypeValue = Enums.BaseType.Enjoy Then
                         If _baseObject.IsEnabled = True Then
                             EnableBase(portAddress)
                         Else
@@ -1089,9 +1089,9 @@ Public Class BaseController
                 ' inside the shared object. Serial and Ethernet bases are disconnected and
                 ' dropped from _baseDictionary, so they must be connected again before they
                 ' can report.
-                If bstype = Enums.BaseType.MyVote Then
+                If baseTypeValue = Enums.BaseType.MyVote Then
                     DisableMyVoteBase(portAddress)
-                ElseIf bstype = Enums.BaseType.Enjoy Then
+                ElseIf baseTypeValue = Enums.BaseType.Enjoy Then
                     DisableEnjoyBase(portAddress)
                 Else
                     DisconnectBase(portAddress)
@@ -1102,24 +1102,24 @@ Public Class BaseController
             ' counter meets its target. For MyVote the target is the count in this report; for
             ' ProVote, the number of serial ports found by ConnectAllBases; for Enjoy, the
             ' count last reported in PollingMode. With 3 serial ports, the third ProVote
-            ' report sets _proVoteIntialzationComplete.
-            If _raiseHardwareInitialzationComplete Then
-                If bstype = Enums.BaseType.MyVote Then
+            ' report sets _proVoteInitializationComplete.
+            If _raiseHardwareInitializationComplete Then
+                If baseTypeValue = Enums.BaseType.MyVote Then
                     _myVoteBaseCounter += 1
                     If _myVoteBaseCounter = hardwarebaseCount Then
-                        _myVoteIntialzationComplete = True
+                        _myVoteInitializationComplete = True
                         HardwareInitializationCompleteCheckSub()
                     End If
-                ElseIf bstype = Enums.BaseType.ProVotePort Then
+                ElseIf baseTypeValue = Enums.BaseType.ProVotePort Then
                     _proVoteBaseCounter += 1
                     If _proVoteBaseCounter = _proVoteBaseConnected Then
-                        _proVoteIntialzationComplete = True
+                        _proVoteInitializationComplete = True
                         HardwareInitializationCompleteCheckSub()
                     End If
-                ElseIf bstype = Enums.BaseType.Enjoy Then
+                ElseIf baseTypeValue = Enums.BaseType.Enjoy Then
                     _enjoyVoteBaseCounter += 1
                     If _enjoyVoteBaseCounter = _enjoyVoteBaseConnected Then
-                        _enjoyVoteIntialzationComplete = True
+                        _enjoyVoteInitializationComplete = True
                         HardwareInitializationCompleteCheckSub()
                     End If
                 End If
@@ -1252,9 +1252,9 @@ Public Class BaseController
                     ' by default. The counter is reset when a poll opens and rises with every
                     ' accepted response, not once per keypad. With the default limit, the 21st
                     ' response is dropped and not raised, even if its keypad has voted before.
-                    If _distinctKeypadsCountInResponces < _responsesLimit Then
+                    If _distinctKeypadsCountInResponses < _responsesLimit Then
                         _responseList.Add(Utility.CreateVote(selectedOption, keypadAddress, GetKeypadSerialNumberHEX(keypadSerialNumber.ToString), timeStamp))
-                        _distinctKeypadsCountInResponces += 1
+                        _distinctKeypadsCountInResponses += 1
                         ' OnKeypadResponse is raised while _responseList is locked, so a slow
                         ' subscriber holds up votes from every base until it returns.
                         RaiseEvent OnKeypadResponse(sessionID, portAddress, baseID, baseAddress, keypadAddress, keypadSerialNumber, timeStamp, batteryLevel, firmwareVersionMajor, firmwareVersionMinor, selectedOption)
@@ -1372,22 +1372,22 @@ Public Class BaseController
     ''' completion is set only by a MyVote report or here, so runs without MyVote bases always
     ''' get the event from this thread.
     ''' </summary>
-    Private Sub hardwareInitaializationThreadSub()
+    Private Sub hardwareInitializationThreadSub()
         Try
-            Dim subWatingTime As Integer = 100
+            Dim waitStepMilliseconds As Integer = 100
             ' Dividing with / gives a Double; 15000 / 100 is 150 steps of 100 ms.
-            For Total As Integer = 1 To _hardwareInitaializationTimeOut / subWatingTime
-                Thread.Sleep(subWatingTime)
+            For Total As Integer = 1 To _hardwareInitializationTimeOut / waitStepMilliseconds
+                Thread.Sleep(waitStepMilliseconds)
             Next
-            If _raiseHardwareInitialzationComplete Then
+            If _raiseHardwareInitializationComplete Then
                 ' No MyVote base reported, so the Enjoy object is set up again. This attaches
                 ' again the Enjoy handlers that ConnectAllBases detached before trying MyVote.
                 If _myVoteBaseCounter < 1 Then
                     InstantiateEnjoyObject()
                 End If
-                _myVoteIntialzationComplete = True
-                _proVoteIntialzationComplete = True
-                _enjoyVoteIntialzationComplete = True
+                _myVoteInitializationComplete = True
+                _proVoteInitializationComplete = True
+                _enjoyVoteInitializationComplete = True
                 ' When this call completes initialisation,
                 ' HardwareInitializationCompleteCheckSub aborts this same thread after raising
                 ' the event. The ThreadAbortException branch below ends it without logging.
@@ -1408,12 +1408,12 @@ Public Class BaseController
     ''' are licensed, the event gets (2, 3).
     ''' </summary>
     Private Sub HardwareInitializationCompleteCheckSub()
-        If _raiseHardwareInitialzationComplete Then
-            If _myVoteIntialzationComplete AndAlso _proVoteIntialzationComplete AndAlso _enjoyVoteIntialzationComplete Then
-                _raiseHardwareInitialzationComplete = False
-                _myVoteIntialzationComplete = False
-                _proVoteIntialzationComplete = False
-                _enjoyVoteIntialzationComplete = False
+        If _raiseHardwareInitializationComplete Then
+            If _myVoteInitializationComplete AndAlso _proVoteInitializationComplete AndAlso _enjoyVoteInitializationComplete Then
+                _raiseHardwareInitializationComplete = False
+                _myVoteInitializationComplete = False
+                _proVoteInitializationComplete = False
+                _enjoyVoteInitializationComplete = False
                 _myVoteBaseCounter = 0
                 _proVoteBaseCounter = 0
                 Dim _hardwarebaseCount As Integer = 0
@@ -1425,9 +1425,9 @@ Public Class BaseController
                 RaiseEvent HardwareInitializationComplete(_hardwarebaseCount, _baseList.Count)
                 ' Stops the timeout thread's wait once completion has been reached by
                 ' counting.
-                If hardwareInitaializationThread IsNot Nothing Then
-                    If hardwareInitaializationThread.IsAlive Then
-                        hardwareInitaializationThread.Abort()
+                If hardwareInitializationThread IsNot Nothing Then
+                    If hardwareInitializationThread.IsAlive Then
+                        hardwareInitializationThread.Abort()
                     End If
                 End If
             End If
@@ -1489,19 +1489,19 @@ Public Class BaseController
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - start Connect All Bases")
 
 
-            hardwareInitaializationThread = New System.Threading.Thread(AddressOf hardwareInitaializationThreadSub)
-            hardwareInitaializationThread.IsBackground = True
+            hardwareInitializationThread = New System.Threading.Thread(AddressOf hardwareInitializationThreadSub)
+            hardwareInitializationThread.IsBackground = True
 
-            hardwareInitaializationThread.Start()
+            hardwareInitializationThread.Start()
 
             ' Clearing the list drops every base record, including enabled or disabled choices
             ' made earlier. Each base is treated as new when it reports and is enabled again.
             _baseList.Clear()
 
-            _raiseHardwareInitialzationComplete = True
-            _myVoteIntialzationComplete = False
-            _proVoteIntialzationComplete = False
-            _enjoyVoteIntialzationComplete = False
+            _raiseHardwareInitializationComplete = True
+            _myVoteInitializationComplete = False
+            _proVoteInitializationComplete = False
+            _enjoyVoteInitializationComplete = False
             _myVoteBaseCounter = 0
             _proVoteBaseCounter = 0
             _enjoyVoteBaseCounter = 0
@@ -1519,7 +1519,7 @@ Public Class BaseController
             If _proVoteBaseConnected > 0 Then
                 ConnectAllProVoteBases()
             Else
-                _proVoteIntialzationComplete = True
+                _proVoteInitializationComplete = True
             End If
             ConnectAllEnjoyBases()
             ' _enjoyVoteBaseCounter rises only in Port_OnBaseProperties, so this sees only
@@ -1701,15 +1701,15 @@ Public Class BaseController
     Public Sub DisconnectBase(ByVal portAddress As String)
         Try
             Logging.Log(MethodBase.GetCurrentMethod().DeclaringType.Name & "." & MethodBase.GetCurrentMethod().Name, " - " & portAddress & " -  Disconnecting ")
-            Dim bastype As Enums.BaseType
-            bastype = GetBaseType(portAddress)
-            If bastype = Enums.BaseType.Ethernet Then
+            Dim baseTypeValue As Enums.BaseType
+            baseTypeValue = GetBaseType(portAddress)
+            If baseTypeValue = Enums.BaseType.Ethernet Then
                 DisconnectEthernetBase(portAddress)
-            ElseIf bastype = Enums.BaseType.ProVotePort Then
+            ElseIf baseTypeValue = Enums.BaseType.ProVotePort Then
                 DisconnectProVoteBase(portAddress)
-            ElseIf bastype = Enums.BaseType.MyVote Then
+            ElseIf baseTypeValue = Enums.BaseType.MyVote Then
                 DisconnectMyVoteBase(portAddress)
-            ElseIf bastype = Enums.BaseType.Enjoy Then
+            ElseIf baseTypeValue = Enums.BaseType.Enjoy Then
                 DisconnectEnjoy(portAddress)
             End If
             DisconnectBaseInList(portAddress)
@@ -2388,7 +2388,7 @@ Public Class BaseController
     End Function
 
     ''' <summary>
-    ''' Writes, per poll, only responses at or after _resposeListMarker. Polls left with no
+    ''' Writes, per poll, only responses at or after _responseListMarker. Polls left with no
     ''' responses are skipped, but the file is still written even if every poll was skipped.
     ''' </summary>
     Public Function WriteXMLAfterMarker(ByVal TargetXMLFile As String, ByVal OnlyMostRecentPerKeypad As Boolean) As Short
@@ -2406,9 +2406,9 @@ Public Class BaseController
                             ' the end; a marker at or past the end takes nothing. For the
                             ' range OffSet 10, Count 5, a marker at 12 gives GetRange(12, 3),
                             ' items 12 to 14; a marker at 15 gives none.
-                            If _resposeListMarker > _marker.OffSet Then
-                                If _resposeListMarker < _marker.OffSet + _marker.Count Then
-                                    responseList.AddRange(_responseList.GetRange(_resposeListMarker, _marker.OffSet + _marker.Count - _resposeListMarker))
+                            If _responseListMarker > _marker.OffSet Then
+                                If _responseListMarker < _marker.OffSet + _marker.Count Then
+                                    responseList.AddRange(_responseList.GetRange(_responseListMarker, _marker.OffSet + _marker.Count - _responseListMarker))
                                 End If
                             Else
                                 responseList.AddRange(_responseList.GetRange(_marker.OffSet, _marker.Count))
@@ -2469,7 +2469,7 @@ Public Class BaseController
     Public Function GetResponses(ByVal OnlyMostRecentPerKeypad As Boolean, ByVal SetMarker As Boolean) As List(Of Response)
         ' With SetMarker the OnlyMostRecentPerKeypad flag is not applied. The range starts at
         ' the later of the previous call's end and the current poll's start. Both
-        ' _lastResponseIndex and _resposeListMarker then move to the current end. With the
+        ' _lastResponseIndex and _responseListMarker then move to the current end. With the
         ' poll started at 12, the last end at 5 and 20 responses, items 12 to 19 are returned
         ' and the next call starts at 20.
         Dim responseList As New List(Of Response)
@@ -2480,7 +2480,7 @@ Public Class BaseController
             End If
             _lastResponseIndex = _responseList.Count
             responseList.AddRange(_responseList.GetRange(offSetValue, _lastResponseIndex - offSetValue))
-            _resposeListMarker = _lastResponseIndex
+            _responseListMarker = _lastResponseIndex
         Else
             responseList = GetResponsesAgainstPollID(OnlyMostRecentPerKeypad, _currentPollID)
         End If
@@ -2488,14 +2488,14 @@ Public Class BaseController
     End Function
 
     ''' <summary>
-    ''' Returns items from _resposeListMarker to the current end and keeps that end in
+    ''' Returns items from _responseListMarker to the current end and keeps that end in
     ''' _lastResponseMarkerIndex. The marker moves only when SetResponseMarker is called, so
     ''' reading again first returns the same items plus any new ones.
     ''' </summary>
     Public Function GetResponsesAfterMarker(ByVal OnlyMostRecentPerKeypad As Boolean) As List(Of Response)
         Dim responseList As New List(Of Response)
         _lastResponseMarkerIndex = _responseList.Count
-        responseList = _responseList.GetRange(_resposeListMarker, _lastResponseMarkerIndex - _resposeListMarker)
+        responseList = _responseList.GetRange(_responseListMarker, _lastResponseMarkerIndex - _responseListMarker)
         If OnlyMostRecentPerKeypad Then
             responseList = GetRecentResponseListPerKeyPad(responseList)
         End If
@@ -2531,7 +2531,7 @@ Public Class BaseController
     Public Sub SetResponseMarker()
         ' Commits the end captured by the last GetResponsesAfterMarker call. Before any such
         ' call since construction or ClearAllResponses, this sets the marker to 0.
-        _resposeListMarker = _lastResponseMarkerIndex
+        _responseListMarker = _lastResponseMarkerIndex
     End Sub
 
     ''' <summary>
