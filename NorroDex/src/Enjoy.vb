@@ -731,7 +731,7 @@ Friend Class Enjoy
     End Sub
 
 
-    Public Sub SetQuestionTypeToMessage(ByVal startMode As Enums.StartMode, ByVal messageMaxLength As Integer, ByVal messgaeKeyID As String, ByVal messageTxt As String)
+    Public Sub SetQuestionTypeToMessage(ByVal startMode As Enums.StartMode, ByVal messageMaxLength As Integer, ByVal messageKeyID As String, ByVal messageTxt As String)
         Try
             If _baseConnected Then
 
@@ -750,7 +750,7 @@ Friend Class Enjoy
     Dim handlerAdded As Boolean = False
     Dim trd As Thread
     Dim messageTxt As String
-    Dim messgaeKeyID As String
+    Dim messageKeyID As String
 
 #Region "Private Functions"
 
@@ -1072,7 +1072,7 @@ Friend Class Enjoy
                     apiBaseConnection.ReadDeviceSerialNumber(cusEv.DeviceInstanceID, serialNumber, False)
 
                     ' Disconnects a single base
-                    Dim t As New Thread(AddressOf disconnctLocal)
+                    Dim t As New Thread(AddressOf disconnectLocal)
                     t.IsBackground = True
                     t.SetApartmentState(ApartmentState.STA)
                     t.Start(cusEv.DeviceInstanceID)
@@ -1104,7 +1104,7 @@ Friend Class Enjoy
         End Try
     End Sub
 
-    Public Sub disconnctLocal(ByVal data As Object)
+    Public Sub disconnectLocal(ByVal data As Object)
         Try
             apiBaseConnection.DisconnectSingleBaseByForce(data.ToString)
         Catch ex As Exception

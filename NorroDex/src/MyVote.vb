@@ -71,7 +71,7 @@ Partial Class MyVote : Implements IBase
     Private rushAnswer As RushAnswer
     Private message As Message
     Private messageTxt As String
-    Private messgaeKeyID As String
+    Private messageKeyID As String
 
     Private previousQuestionType, currentQuestionType As Enums.QuestionType
 
@@ -241,7 +241,7 @@ Partial Class MyVote : Implements IBase
                     result = rushAnswer.Start
                 Case Enums.QuestionType.Message
                     ' Uses the key ID and text stored by SetQuestionTypeToMessage.
-                    result = message.Start(messgaeKeyID, messageTxt)
+                    result = message.Start(messageKeyID, messageTxt)
             End Select
             Logging.Log(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name + "." + System.Reflection.MethodBase.GetCurrentMethod.Name, " start() function return value = " & result, "", Enums.LogType.Information)
         End If
@@ -1161,10 +1161,10 @@ Partial Class MyVote : Implements IBase
         End If
     End Sub
 
-    Public Sub SetQuestionTypeToMessage(startMode As Enums.StartMode, messgaeKeyID As String, messageTxt As String)
+    Public Sub SetQuestionTypeToMessage(startMode As Enums.StartMode, messageKeyID As String, messageTxt As String)
         If _baseConnected Then
             ResetPreviousQuestionType(Enums.QuestionType.Message)
-            Me.messgaeKeyID = messgaeKeyID
+            Me.messageKeyID = messageKeyID
             Me.messageTxt = messageTxt
             message = New Message
             message.Let_BaseConnection(_baseConnection)
