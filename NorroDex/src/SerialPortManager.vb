@@ -45,7 +45,7 @@ Friend Class SerialPortManager
     ''' Holds the flag value saved by RequestBaseInformation. RaiseMessageReceivedEvent restores it
     ''' when the base properties message arrives.
     ''' </summary>
-    Dim tempGRaiseVoteEventsFlag = True
+    Dim savedRaiseVoteEventsFlag = True
     ''' <summary>
     ''' Stays 0 until SendSessionKeypadOptions sets it. Until then, only the option byte "0" (48)
     ''' passes.
@@ -270,7 +270,7 @@ Friend Class SerialPortManager
         ' 3- Consideration : When the response for "RequestBaseInformation" comes, it disable all other messages. And the previous Responce messages aren't processes.
         ' 4- That's why the base stop sending anything after initial data request.
         ' 5- To solve the problem, Keep the messageis in the parsing buffer until the message for "RequestBaseInformation" comes.
-        tempGRaiseVoteEventsFlag = gRaiseVoteEventsFlag
+        savedRaiseVoteEventsFlag = gRaiseVoteEventsFlag
         gRaiseVoteEventsFlag = True
 
         SendMessage(messageType)
@@ -512,7 +512,7 @@ Friend Class SerialPortManager
 
                 ' Puts back the flag saved by RequestBaseInformation, now that its reply has
                 ' arrived.
-                gRaiseVoteEventsFlag = tempGRaiseVoteEventsFlag
+                gRaiseVoteEventsFlag = savedRaiseVoteEventsFlag
                 RaiseEvent OnBaseProperties(objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseID), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseAddress), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseFirmwareMajor), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseFirmwareMinor), BytesToLong(0, objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseSerialNumberMSB), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseSerialNumber), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_BaseSerialNumberLSB)), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_StartupPollingMode), objPayload.Byte(Enums.PayloadByte.BasePropertiesAndDefaultOperation_PollingGroups))
 
             Case Enums.MessageTypeCodes.KeypadResponseData
@@ -546,14 +546,14 @@ Friend Class SerialPortManager
 
                 If SelectedOption <> 0 Then
                     'Convert ASCII code into actual number. 
-                    Dim truAns As Integer = SelectedOption - 48
+                    Dim answerNumber As Integer = SelectedOption - 48
 
                     ' The option byte is ASCII, so '3' (51) becomes 3. A byte below '0' is dropped,
                     ' while '0' passes (the caller reads it as answer 10). The keypad ID is group
                     ' * 100 + address, so group 2, address 15 gives 215.
-                    If truAns >= 0 AndAlso truAns <= _maxValidAnswerNumber Then
+                    If answerNumber >= 0 AndAlso answerNumber <= _maxValidAnswerNumber Then
                         ' The event gets Config.SessionID as its first argument and the raw ASCII
-                        ' option byte, not truAns.
+                        ' option byte, not answerNumber.
                         RaiseEvent OnKeypadResponse(Config.SessionID,
                                                     objPayload.Byte(Enums.PayloadByte.KeypadResponseData_BaseID),
                                                     objPayload.Byte(Enums.PayloadByte.KeypadResponseData_BaseAddress),
