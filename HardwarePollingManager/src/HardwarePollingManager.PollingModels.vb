@@ -16,7 +16,7 @@ Public Class PolledAnswer
     End Sub
     Private _AnswerOrdinal As Integer
     ''' <summary>
-    ''' The ordinal of the device answer. Example: 0 = Answer A, 1 = Answer B...
+    ''' The ordinal of the device answer. Example: 1 = Answer A, 2 = Answer B...
     ''' </summary>
     Public Property AnswerOrdinal As Integer
         Get
