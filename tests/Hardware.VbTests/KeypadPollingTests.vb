@@ -144,7 +144,7 @@ Public Class KeypadPollingTests
         Assert.Equal(New Byte() {&H2, &H11, 4, 0, 4, 0, 1, &H80, &H72}, outgoing.FormatForSending())
 
         ' A base properties frame: STX, type, length, payload, CRC (high byte first).
-        Dim frame = BaseStationServer.Frame(&H81, New Byte() {3, 1, 2, 5, &HA, &HB, &HC, 0, 0, 4, 0, 1, 0, &H5, 0})
+        Dim frame = BaseStationServer.Frame(BaseStationServer.BaseProperties, New Byte() {3, 1, 2, 5, &HA, &HB, &HC, 0, 0, 4, 0, 1, 0, &H5, 0})
         Dim incoming As New Payload()
         Dim results = frame.Select(Function(b) incoming.LoadNextByte(b)).ToList()
         Assert.True(results.Last())
