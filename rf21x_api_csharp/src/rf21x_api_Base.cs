@@ -54,7 +54,7 @@ namespace rf21x_api_csharp
         // For Response Key Time Calculattion
         // This variable stores the millisecond 
         // sets other ellapsed all its properties
-        private static Stopwatch responseKeyTimeStpWtch = new Stopwatch();
+        private static Stopwatch responseKeyTimeStopwatch = new Stopwatch();
 
         public static ManagementEventWatcher removeUSBEventWatcher = null;
         public static ManagementEventWatcher addUSBEventWatcher = null;
@@ -172,7 +172,7 @@ namespace rf21x_api_csharp
 
         public rf21x_api_Base()
         {
-            AddInsetUSBHandler();
+            AddInsertUSBHandler();
             AddRemoveUSBHandler();
         }
 
@@ -211,7 +211,7 @@ namespace rf21x_api_csharp
         }
 
         [STAThread]
-        public void AddInsetUSBHandler()
+        public void AddInsertUSBHandler()
         {
             try
             {
@@ -668,10 +668,10 @@ namespace rf21x_api_csharp
             {
                 // Reset.Reset (Clear Reset) and Starts the Response Key Stopwatch
                 // Reset is required for starting the watch from 0
-                responseKeyTimeStpWtch.Reset();
+                responseKeyTimeStopwatch.Reset();
                 // The keypad answer times in ProcessMessage are measured from here, so the
                 // stopwatch is restarted from zero on every new quiz.
-                responseKeyTimeStpWtch.Start();
+                responseKeyTimeStopwatch.Start();
 
                 rf21xAPISimple apiObj = (rf21xAPISimple)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("78D5CC86-AA76-4569-8D60-6818D825B330")));
                 foreach (DeviceHanlder dHandler in dictDeviceHandlers.Values)
@@ -733,8 +733,8 @@ namespace rf21x_api_csharp
 
                 // Reset.Reset (Clear Reset) and Starts the Response Key Stopwatch
                 // Reset is required for starting the watch from 0
-                responseKeyTimeStpWtch.Reset();
-                responseKeyTimeStpWtch.Start();
+                responseKeyTimeStopwatch.Reset();
+                responseKeyTimeStopwatch.Start();
 
                 foreach (DeviceHanlder dHandler in dictDeviceHandlers.Values)
                 {
@@ -852,7 +852,7 @@ namespace rf21x_api_csharp
             {
                 rf21xAPISimple apiObj = (rf21xAPISimple)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid("78D5CC86-AA76-4569-8D60-6818D825B330")));
 
-                responseKeyTimeStpWtch.Stop();
+                responseKeyTimeStopwatch.Stop();
 
                 foreach (DeviceHanlder dHandler in dictDeviceHandlers.Values)
                 {
@@ -1265,7 +1265,7 @@ namespace rf21x_api_csharp
                     // The time is in whole seconds since the last StartQuiz or StartQuizDirectly,
                     // with the fraction cut off. For example, 2999 ms gives 2. After StopQuiz the
                     // stopwatch is stopped, so later messages all get the same frozen value.
-                    objEvMessage.KeyTime = responseKeyTimeStpWtch.ElapsedMilliseconds / 1000L;
+                    objEvMessage.KeyTime = responseKeyTimeStopwatch.ElapsedMilliseconds / 1000L;
 
                     // SetId messages skip every answer rule and are always forwarded. They are not
                     // added to the resubmit list.
