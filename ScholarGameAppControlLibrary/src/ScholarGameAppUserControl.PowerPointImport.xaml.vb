@@ -63,13 +63,13 @@ Partial Public Class ScholarGameAppUserControl
         Await myPPTImporter.ImportSessionFromPowerPoint2013(PowerPointFileLongName)
 
         Dim DefaultSlideBackgroundImageFileFullPath As String = MyApplicationInfo.DirectoryPath + "\Resources\DefaultSlideBackground.jpg"
-        Dim SessionTemplateresourcesDestinationFolder As String = MyARServiceForFileSystem.TemplateSessionResourcesPathAbsolute(MyTemplateSessionForEditing.SessionKey)
+        Dim SessionTemplateResourcesDestinationFolder As String = MyARServiceForFileSystem.TemplateSessionResourcesPathAbsolute(MyTemplateSessionForEditing.SessionKey)
         Dim DefaultExportedSlideBackgroundImageTargetFileFullPath As String _
-            = SessionTemplateresourcesDestinationFolder + "\DefaultSlideBackground.jpg"
+            = SessionTemplateResourcesDestinationFolder + "\DefaultSlideBackground.jpg"
 
         ' The folder is created if missing so the default background copy has a destination.
-        If Not MyComputer.FileSystem.DirectoryExists(SessionTemplateresourcesDestinationFolder) Then
-          MyComputer.FileSystem.CreateDirectory(SessionTemplateresourcesDestinationFolder)
+        If Not MyComputer.FileSystem.DirectoryExists(SessionTemplateResourcesDestinationFolder) Then
+          MyComputer.FileSystem.CreateDirectory(SessionTemplateResourcesDestinationFolder)
         End If
         If MyComputer.FileSystem.FileExists(DefaultSlideBackgroundImageFileFullPath) Then
           MyComputer.FileSystem.CopyFile(DefaultSlideBackgroundImageFileFullPath, DefaultExportedSlideBackgroundImageTargetFileFullPath)

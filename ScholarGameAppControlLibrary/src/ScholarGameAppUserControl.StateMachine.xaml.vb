@@ -445,7 +445,7 @@ Partial Public Class ScholarGameAppUserControl
 
     End Sub
 
-    Private Sub sCHOLARGameAppUserControl_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub ScholarGameAppUserControl_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         HandleKeyDownEvent(e)
     End Sub
 
