@@ -423,9 +423,9 @@ Partial Public Class ScholarGameAppUserControl
             Dim TempResponse As ARModels.Response
 
             'here we map the raw keypad choices to the semantic answers
-            Dim TempHarwarePollingResponses = MyHardwarePollingManager.GetAllResponsesForPollID(TempPollHeader.PollID, True)
+            Dim TempHardwarePollingResponses = MyHardwarePollingManager.GetAllResponsesForPollID(TempPollHeader.PollID, True)
 
-            For Each TargetResponse In TempHarwarePollingResponses
+            For Each TargetResponse In TempHardwarePollingResponses
                 TempResponse = New ARModels.Response
                 With TargetResponse
                     ' Each keypad's serial number serves as the participant key.

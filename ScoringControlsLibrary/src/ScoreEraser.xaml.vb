@@ -976,8 +976,8 @@ Implements INotifyPropertyChanged
 
             'randomized ordinals
             Dim OrdinalArray As New List(Of Integer)
-            Dim RandomPostion1 As Integer = 0
-            Dim RandomPostion2 As Integer = 0
+            Dim RandomPosition1 As Integer = 0
+            Dim RandomPosition2 As Integer = 0
             Dim RandomSwapTemp As Integer = 0
             For NumbersTeam = 1 To 10
                 OrdinalArray.Add(NumbersTeam)
@@ -988,11 +988,11 @@ Implements INotifyPropertyChanged
                 ' that gives 0 to 9; for example, 0.95 × 9 = 8.55 becomes 9. The two positions can
                 ' coincide, which leaves the order unchanged for that swap. When Now.Millisecond
                 ' is 0, Rnd(0) repeats the previous number instead of drawing a new one.
-                RandomPostion1 = Rnd(Now.Millisecond) * 9
-                RandomPostion2 = Rnd(Now.Millisecond) * 9
-                RandomSwapTemp = OrdinalArray.Item(RandomPostion1)
-                OrdinalArray.Item(RandomPostion1) = OrdinalArray.Item(RandomPostion2)
-                OrdinalArray.Item(RandomPostion2) = RandomSwapTemp
+                RandomPosition1 = Rnd(Now.Millisecond) * 9
+                RandomPosition2 = Rnd(Now.Millisecond) * 9
+                RandomSwapTemp = OrdinalArray.Item(RandomPosition1)
+                OrdinalArray.Item(RandomPosition1) = OrdinalArray.Item(RandomPosition2)
+                OrdinalArray.Item(RandomPosition2) = RandomSwapTemp
 
             Next
 

@@ -136,9 +136,9 @@ Public Class PollingResultsSettings
             ExceptionHandler.HandleException(Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name + "." + System.Reflection.MethodBase.GetCurrentMethod().Name, ex)
         End Try
     End Sub
-    Friend Sub RaiseOnChartLableTypeSelected(ByVal TargetChartLableType As ChartLabelTypeEnumeration)
+    Friend Sub RaiseOnChartLabelTypeSelected(ByVal TargetChartLabelType As ChartLabelTypeEnumeration)
         Try
-            RaiseEvent OnChartLabelTypeSelected(TargetChartLableType)
+            RaiseEvent OnChartLabelTypeSelected(TargetChartLabelType)
         Catch ex As Exception
             ExceptionHandler.HandleException(Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name + "." + System.Reflection.MethodBase.GetCurrentMethod().Name, ex)
         End Try

@@ -26,7 +26,7 @@ Partial Public Class SlideShowSetupControl
     Private _backgroundStyle As BackgroundStyleEnumeration = BackgroundStyleEnumeration.Transparent
     Private _chartType As ChartTypeEnumeration = ChartTypeEnumeration.None
     Private _chartValueType As ChartValueTypeEnumeration = ChartValueTypeEnumeration.Percent
-    Private _chartLableType As ChartLabelTypeEnumeration = ChartLabelTypeEnumeration.Alpha
+    Private _chartLabelType As ChartLabelTypeEnumeration = ChartLabelTypeEnumeration.Alpha
     Private _userView As UserViewEnumeration = UserViewEnumeration.Basic
     Private _colorScheme As String = String.Empty
     Private _numberofAnswer As NumberOfAnswersEnumeration = NumberOfAnswersEnumeration.TwoAnswers
@@ -182,8 +182,8 @@ Partial Public Class SlideShowSetupControl
                     SetCbxChartValuesType(_chartValueType.ToString)
 
                 Case "ChartLabelType"
-                    _chartLableType = propertyValue
-                    SetcbxLabelType(_chartLableType.ToString)
+                    _chartLabelType = propertyValue
+                    SetcbxLabelType(_chartLabelType.ToString)
 
             End Select
         Catch ex As Exception
@@ -296,7 +296,7 @@ Partial Public Class SlideShowSetupControl
         End Try
     End Sub
 
-    Private Sub SetCbxChartLableType(targetValue As String)
+    Private Sub SetCbxChartLabelType(targetValue As String)
         Try
             cbxChartValues.Text = targetValue
             cbxChartValues.SelectedValue = targetValue
@@ -470,9 +470,9 @@ Partial Public Class SlideShowSetupControl
         Try
             Select Case cbxLabelType.SelectedValue
                 Case "Alpha"
-                    PollingResultsSettings.RaiseOnChartLableTypeSelected(ChartLabelTypeEnumeration.Alpha)
+                    PollingResultsSettings.RaiseOnChartLabelTypeSelected(ChartLabelTypeEnumeration.Alpha)
                 Case "Numeric"
-                    PollingResultsSettings.RaiseOnChartLableTypeSelected(ChartLabelTypeEnumeration.Numeric)
+                    PollingResultsSettings.RaiseOnChartLabelTypeSelected(ChartLabelTypeEnumeration.Numeric)
             End Select
 
         Catch ex As Exception

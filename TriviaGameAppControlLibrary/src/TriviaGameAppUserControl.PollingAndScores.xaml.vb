@@ -350,17 +350,17 @@ Partial Public Class TriviaGameAppUserControl
 
             Dim Responses As New BindingList(Of ARModels.Response)
 
-            Dim HarwarePollingManagerResponses As BindingList(Of HardwarePollingManager.Response) = MyHardwarePollingManager.GetAllResponsesForPollID(closedPollHeader.PollID, True)
+            Dim HardwarePollingManagerResponses As BindingList(Of HardwarePollingManager.Response) = MyHardwarePollingManager.GetAllResponsesForPollID(closedPollHeader.PollID, True)
 
             Dim newResponse As ARModels.Response
-            For Each HarwarePollingManagerResponse In HarwarePollingManagerResponses
+            For Each HardwarePollingManagerResponse In HardwarePollingManagerResponses
                 newResponse = New ARModels.Response
                 ' The keypad serial number identifies the participant. RecordedDateTime is the
                 ' time of collection here, not the time each vote was cast.
-                newResponse.ParticipantKey = HarwarePollingManagerResponse.KeypadSerialNumber
-                newResponse.SelectedAnswerOrdinal = HarwarePollingManagerResponse.SelectedAnswerOrdinal
+                newResponse.ParticipantKey = HardwarePollingManagerResponse.KeypadSerialNumber
+                newResponse.SelectedAnswerOrdinal = HardwarePollingManagerResponse.SelectedAnswerOrdinal
                 newResponse.RecordedDateTime = Now()
-                newResponse.KeypadID = HarwarePollingManagerResponse.KeypadID
+                newResponse.KeypadID = HardwarePollingManagerResponse.KeypadID
                 Responses.Add(newResponse)
             Next
 

@@ -22,7 +22,7 @@ namespace WelneVex.Models.ViewModels
         /// Raise the PropertyChanged event 
         /// </summary>
         /// <param name="propertyName">Property name</param>
-        private void RaisePropertChangedEvent(string propertyName)
+        private void RaisePropertyChangedEvent(string propertyName)
         {
             // The ?. check means that when there are no subscribers nothing is raised, rather than
             // an exception being thrown.
@@ -51,7 +51,7 @@ namespace WelneVex.Models.ViewModels
                 remainingTime = value;
                 // Raised on every assignment, even when the value is unchanged; the string must
                 // match the property name exactly or bindings will not refresh.
-                RaisePropertChangedEvent("RemainingTime");
+                RaisePropertyChangedEvent("RemainingTime");
             }
         }
 
