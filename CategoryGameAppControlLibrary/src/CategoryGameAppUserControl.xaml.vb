@@ -194,14 +194,14 @@ Partial Public Class CategoryGameAppUserControl
     ''' ContextMessage. The wait cursor is cleared before the message box so it cannot stay stuck.
     ''' </summary>
     Private Sub HandleException(ByVal TargetException As Exception, ByVal ContextMessage As String, ByVal IsFatal As Boolean)
-        Dim X As Exception
+        Dim CurrentException As Exception
         Dim ExceptionMessage As String
 
-        X = TargetException
+        CurrentException = TargetException
         ExceptionMessage = ContextMessage + vbNewLine
-        Do While X IsNot Nothing
-            ExceptionMessage = ExceptionMessage + X.Message + vbNewLine
-            X = X.InnerException
+        Do While CurrentException IsNot Nothing
+            ExceptionMessage = ExceptionMessage + CurrentException.Message + vbNewLine
+            CurrentException = CurrentException.InnerException
         Loop
 
         Mouse.OverrideCursor = Nothing
@@ -1244,9 +1244,9 @@ Partial Public Class CategoryGameAppUserControl
     ''' </summary>
     Private Sub GoBackToLoadQuestionsViewButton_Click(sender As Object, e As RoutedEventArgs)
         Try
-            Dim MBR As MsgBoxResult
-            MBR = MsgBox("Are you sure you want to cancel the creation of this game?", MsgBoxStyle.YesNo)
-            If MBR = MsgBoxResult.Yes Then
+            Dim MyMsgBoxResult As MsgBoxResult
+            MyMsgBoxResult = MsgBox("Are you sure you want to cancel the creation of this game?", MsgBoxStyle.YesNo)
+            If MyMsgBoxResult = MsgBoxResult.Yes Then
                 DeleteTemplateSession(MyARServiceForFileSystem.GetTemplateSessionHeader(MyTemplateSessionForEditing.SessionKey))
                 ActivateAppViewByType(GameAppViewModel.AppViewTypeEnumeration.PlayGameView)
             End If
