@@ -27,7 +27,7 @@ Public Class Chart
         End Get
         Set(value As String)
             _title = value
-            _slideShowViewerControl._slideShowViewerModelModel.ChartTitle = _title
+            _slideShowViewerControl._slideShowViewerModel.ChartTitle = _title
         End Set
     End Property
 
@@ -55,8 +55,8 @@ Public Class Chart
         End Get
         Set(ByVal value As LabelTypeEnumeration)
             _labelType = value
-            _slideShowViewerControl._slideShowViewerModelModel._labelType = value
-            _slideShowViewerControl._slideShowViewerModelModel.RefreshChartData()
+            _slideShowViewerControl._slideShowViewerModel._labelType = value
+            _slideShowViewerControl._slideShowViewerModel.RefreshChartData()
         End Set
     End Property
 
@@ -71,8 +71,8 @@ Public Class Chart
             Try
                 If value >= 0 AndAlso value <= 2 Then
                     _decimalPlaces = value
-                    _slideShowViewerControl._slideShowViewerModelModel._decimalPlaces = value
-                    _slideShowViewerControl._slideShowViewerModelModel.RefreshChartData()
+                    _slideShowViewerControl._slideShowViewerModel._decimalPlaces = value
+                    _slideShowViewerControl._slideShowViewerModel.RefreshChartData()
                 Else
                     Throw New Exception()
                 End If
@@ -92,9 +92,9 @@ Public Class Chart
             ' data is rebuilt against the new member.
             _isDataShownAsPercent = value
             If value Then
-                _slideShowViewerControl._slideShowViewerModelModel.SerieValueMember = "Percentage"
+                _slideShowViewerControl._slideShowViewerModel.SerieValueMember = "Percentage"
             Else
-                _slideShowViewerControl._slideShowViewerModelModel.SerieValueMember = "Number"
+                _slideShowViewerControl._slideShowViewerModel.SerieValueMember = "Number"
             End If
             UpdateChartOnShowDataChanged()
         End Set
@@ -105,8 +105,8 @@ Public Class Chart
         End Get
         Set(ByVal value As Double)
             _fontSize = value
-            _slideShowViewerControl._slideShowViewerModelModel.SelectedFontSize = _fontSize
-            _slideShowViewerControl._slideShowViewerModelModel.RefreshChartData()
+            _slideShowViewerControl._slideShowViewerModel.SelectedFontSize = _fontSize
+            _slideShowViewerControl._slideShowViewerModel.RefreshChartData()
             ' The grid column widths are recomputed after the model refresh.
             UpdateResultsGidColumnWidth(_slideShowViewerControl)
         End Set
@@ -117,7 +117,7 @@ Public Class Chart
         End Get
         Set(ByVal value As Double)
             _cornerRadius = value
-            _slideShowViewerControl._slideShowViewerModelModel.CornerRadius = _cornerRadius
+            _slideShowViewerControl._slideShowViewerModel.CornerRadius = _cornerRadius
         End Set
     End Property
     Public Property BarsInnerSpace() As Integer
@@ -126,7 +126,7 @@ Public Class Chart
         End Get
         Set(ByVal value As Integer)
             _barsInnerSpace = value
-            _slideShowViewerControl._slideShowViewerModelModel.ChartBarsInnerSpace = _barsInnerSpace
+            _slideShowViewerControl._slideShowViewerModel.ChartBarsInnerSpace = _barsInnerSpace
         End Set
     End Property
     Public Property IsTitleShown() As Boolean
@@ -135,7 +135,7 @@ Public Class Chart
         End Get
         Set(ByVal value As Boolean)
             _isTitleShown = value
-            _slideShowViewerControl._slideShowViewerModelModel.IsTitleShown = _isTitleShown
+            _slideShowViewerControl._slideShowViewerModel.IsTitleShown = _isTitleShown
         End Set
     End Property
 
@@ -145,7 +145,7 @@ Public Class Chart
         End Get
         Set(ByVal value As Boolean)
             _isLegendShown = value
-            _slideShowViewerControl._slideShowViewerModelModel.IsLegendShown = _isLegendShown
+            _slideShowViewerControl._slideShowViewerModel.IsLegendShown = _isLegendShown
         End Set
     End Property
     Public Property IsComparisonSeriesShown() As Boolean
@@ -154,9 +154,9 @@ Public Class Chart
         End Get
         Set(ByVal value As Boolean)
             _isComparisonSeriesShown = value
-            _slideShowViewerControl._slideShowViewerModelModel.IsComparisonSeriesShown = value
+            _slideShowViewerControl._slideShowViewerModel.IsComparisonSeriesShown = value
             ' Series titles are shown exactly when the comparison series is shown.
-            _slideShowViewerControl._slideShowViewerModelModel.IsSerieTitleShown = value
+            _slideShowViewerControl._slideShowViewerModel.IsSerieTitleShown = value
             UpdateChartOnShowDataChanged()
         End Set
     End Property
@@ -276,7 +276,7 @@ Public Class Chart
                 Case Else
                     UpdateResultsGidColumnWidth(_slideShowViewerControl)
             End Select
-            _slideShowViewerControl._slideShowViewerModelModel.RefreshChartData()
+            _slideShowViewerControl._slideShowViewerModel.RefreshChartData()
         Catch ex As Exception
             _slideShowViewerControl.HandleException("Chart.UpdateChartOnShowDataChanged()", ex)
         End Try

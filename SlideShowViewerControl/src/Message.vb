@@ -113,7 +113,7 @@ Public Class Message
         End Get
         Set(ByVal value As Color)
             _foregroundColor = value
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoNewMessageFGColor = New SolidColorBrush(_foregroundColor)
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoNewMessageFGColor = New SolidColorBrush(_foregroundColor)
         End Set
     End Property
 
@@ -123,7 +123,7 @@ Public Class Message
         End Get
         Set(ByVal value As Color)
             _backgroundColor = value
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoNewMessageBGColor = _backgroundColor
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoNewMessageBGColor = _backgroundColor
         End Set
     End Property
 
@@ -136,7 +136,7 @@ Public Class Message
                 ' An out-of-range value leaves both this field and the model unchanged.
                 If value <= 1 And value >= 0 Then
                     _backgroundOpacity = value
-                    _slideShowViewerControl._slideShowViewerModelModel.PollingInfoNewMessageBGOpacity = _backgroundOpacity
+                    _slideShowViewerControl._slideShowViewerModel.PollingInfoNewMessageBGOpacity = _backgroundOpacity
                 Else
                     Throw New Exception()
                 End If
@@ -152,7 +152,7 @@ Public Class Message
         End Get
         Set(ByVal value As FontFamily)
             _fontFamily = value
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoNewMessageFontFamily = _fontFamily
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoNewMessageFontFamily = _fontFamily
         End Set
     End Property
 

@@ -89,7 +89,7 @@ Public Class PollingInfo
                     ' PropertyChanged on both this object and the control. Transition, Height
                     ' and Location only notify the control and are read directly by Show and
                     ' Hide.
-                    _slideShowViewerControl._slideShowViewerModelModel.PollingInfoBackgroundOpacity = _messageBackgroundOpacity
+                    _slideShowViewerControl._slideShowViewerModel.PollingInfoBackgroundOpacity = _messageBackgroundOpacity
                     NotifyPropertyChanged("BackgroundOpacity")
                     _slideShowViewerControl.NotifyPropertyChanged("BackgroundOpacity")
                 Else
@@ -109,7 +109,7 @@ Public Class PollingInfo
         End Get
         Set(ByVal value As Color)
             _messageBackgroundColor = value
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoBackgroundColor = _messageBackgroundColor
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoBackgroundColor = _messageBackgroundColor
             NotifyPropertyChanged("BackgroundColor")
             _slideShowViewerControl.NotifyPropertyChanged("BackgroundColor")
         End Set
@@ -125,7 +125,7 @@ Public Class PollingInfo
             _messageForegroundColor = value
             ' The model takes the foreground as a brush, but the background colour is stored
             ' as a Color.
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoForegroundColor = New System.Windows.Media.SolidColorBrush(_messageForegroundColor)
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoForegroundColor = New System.Windows.Media.SolidColorBrush(_messageForegroundColor)
             NotifyPropertyChanged("ForegroundColor")
             _slideShowViewerControl.NotifyPropertyChanged("ForegroundColor")
         End Set
@@ -139,7 +139,7 @@ Public Class PollingInfo
         End Get
         Set(ByVal value As FontFamily)
             _messageFontFamily = value
-            _slideShowViewerControl._slideShowViewerModelModel.PollingInfoFontFamily = _messageFontFamily
+            _slideShowViewerControl._slideShowViewerModel.PollingInfoFontFamily = _messageFontFamily
             NotifyPropertyChanged("FontFamily")
             _slideShowViewerControl.NotifyPropertyChanged("FontFamily")
         End Set

@@ -77,7 +77,7 @@ Public Class PollingResults
 				' PollingResultsBGOpacity.
 				If Value <= 1 AndAlso Value >= 0 Then
 					_backgroundOpacity = Value
-					_slideShowViewerControl._slideShowViewerModelModel.PollingResultsBGOpacity = _backgroundOpacity
+					_slideShowViewerControl._slideShowViewerModel.PollingResultsBGOpacity = _backgroundOpacity
 					_slideShowViewerControl.NotifyPropertyChanged("BackgroundOpacity")
 				Else
 					Throw New Exception
@@ -95,7 +95,7 @@ Public Class PollingResults
 		End Get
 		Set
 			_resultsBackgroundColor = Value
-			_slideShowViewerControl._slideShowViewerModelModel.PollingResultsBGColor = _resultsBackgroundColor
+			_slideShowViewerControl._slideShowViewerModel.PollingResultsBGColor = _resultsBackgroundColor
 			_slideShowViewerControl.NotifyPropertyChanged("BackgroundColor")
 		End Set
 	End Property
@@ -107,7 +107,7 @@ Public Class PollingResults
 		Set
 			_resultsForegroundColor = Value
 			' The model holds a brush, not a colour, so each set builds a new SolidColorBrush.
-			_slideShowViewerControl._slideShowViewerModelModel.PollingResultsFGColor = New SolidColorBrush(_resultsForegroundColor)
+			_slideShowViewerControl._slideShowViewerModel.PollingResultsFGColor = New SolidColorBrush(_resultsForegroundColor)
 			_slideShowViewerControl.NotifyPropertyChanged("ForegroundColor")
 		End Set
 	End Property
@@ -118,7 +118,7 @@ Public Class PollingResults
 		End Get
 		Set
 			_resultsFontFamily = Value
-			_slideShowViewerControl._slideShowViewerModelModel.PollingResultsFontFamily = _resultsFontFamily
+			_slideShowViewerControl._slideShowViewerModel.PollingResultsFontFamily = _resultsFontFamily
 			_slideShowViewerControl.NotifyPropertyChanged("FontFamily")
 		End Set
 	End Property
@@ -138,24 +138,24 @@ Public Class PollingResults
 			' Reading this property, not only setting it, switches the model's
 			' CurrentSerieType. Whichever of Series or ComparisonSeries was touched last
 			' decides the current type.
-			_slideShowViewerControl._slideShowViewerModelModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ChartSerieType
+			_slideShowViewerControl._slideShowViewerModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ChartSerieType
 			Return _seriesObj
 		End Get
 		Set
 			_seriesObj = Value
-			_slideShowViewerControl._slideShowViewerModelModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ChartSerieType
+			_slideShowViewerControl._slideShowViewerModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ChartSerieType
 		End Set
 	End Property
 
 	Public Property ComparisonSeries As Series
 		Get
 			' Reading switches CurrentSerieType to the comparison type, mirroring Series.
-			_slideShowViewerControl._slideShowViewerModelModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ComparisonSerieType
+			_slideShowViewerControl._slideShowViewerModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ComparisonSerieType
 			Return _comparisonSeriesObj
 		End Get
 		Set
 			_comparisonSeriesObj = Value
-			_slideShowViewerControl._slideShowViewerModelModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ComparisonSerieType
+			_slideShowViewerControl._slideShowViewerModel.CurrentSerieType = Enums.ChartSerieTypeEnumeration.ComparisonSerieType
 		End Set
 	End Property
 
@@ -433,7 +433,7 @@ Public Class Series
 		End Get
 		Set(value As Boolean)
 			_isSerieTitleShown = value
-			slideShowViewerControl._slideShowViewerModelModel.IsSerieTitleShown = _isSerieTitleShown
+			slideShowViewerControl._slideShowViewerModel.IsSerieTitleShown = _isSerieTitleShown
 		End Set
 	End Property
 
@@ -451,7 +451,7 @@ Public Class Series
 				' The title kept is the one the model returns, not the one sent. The call
 				' reads DecimalPlaces and LabelType from the viewer's PollingResult chart, so
 				' that chart must exist.
-				_SeriesTitle = slideShowViewerControl._slideShowViewerModelModel.SetChartSeriesData(serieData, slideShowViewerControl.PollingResult.Chart.DecimalPlaces, slideShowViewerControl.PollingResult.Chart.LabelType)
+				_SeriesTitle = slideShowViewerControl._slideShowViewerModel.SetChartSeriesData(serieData, slideShowViewerControl.PollingResult.Chart.DecimalPlaces, slideShowViewerControl.PollingResult.Chart.LabelType)
 			End If
 		Catch ex As Exception
 			slideShowViewerControl.HandleException("Series.SetDataPointsValues()", ex)
@@ -461,7 +461,7 @@ Public Class Series
 	Public Sub SetDataPointColors(ByRef targetValues As List(Of System.Windows.Media.Color))
 		Try
 			If targetValues IsNot Nothing Then
-				slideShowViewerControl._slideShowViewerModelModel.SetDataPointColors(targetValues)
+				slideShowViewerControl._slideShowViewerModel.SetDataPointColors(targetValues)
 			End If
 		Catch ex As Exception
 			slideShowViewerControl.HandleException("Series.SetDataPointsValues()", ex)
@@ -474,7 +474,7 @@ Public Class Series
 	''' </summary>
 	Public Sub SetTitle(ByVal Title As String)
 		Dim SerieNameShown = _SeriesTitle
-		slideShowViewerControl._slideShowViewerModelModel.SetSeriesTitle(SerieNameShown, Title)
+		slideShowViewerControl._slideShowViewerModel.SetSeriesTitle(SerieNameShown, Title)
 		_SeriesTitle = Title
 	End Sub
 

@@ -182,7 +182,7 @@ Public Class Slide
         Try
             Me.IsLoaded = False
             _slideShowViewerControl.ActiveSlideImage.Visibility = Visibility.Visible
-            _slideShowViewerControl._slideShowViewerModelModel.ShowMediaPlayer = False
+            _slideShowViewerControl._slideShowViewerModel.ShowMediaPlayer = False
             _slideShowViewerControl.TargetSlideImage.Stretch = Me.ImageStretch
             _slideShowViewerControl.ActiveSlideImage.Stretch = Me.ImageStretch
             ' The incoming bitmap always goes into TargetSlideImage, while ActiveSlideImage keeps

@@ -70,7 +70,7 @@ Public Class SlideShowViewerControl
     ''' This model, not the control, becomes the DataContext, so XAML bindings such as
     ''' PollingInfo.IndicatorBorderBrush resolve against it.
     ''' </summary>
-    Friend _slideShowViewerModelModel As New SlideShowViewerModel
+    Friend _slideShowViewerModel As New SlideShowViewerModel
 
     Public Property Message As Message
         Get
@@ -107,7 +107,7 @@ Public Class SlideShowViewerControl
             Try
                 If value <= 1 AndAlso value >= 0 Then
                     _dropShadowOpacity = value
-                    _slideShowViewerModelModel.DropShadowOpacity = _dropShadowOpacity
+                    _slideShowViewerModel.DropShadowOpacity = _dropShadowOpacity
                     NotifyPropertyChanged("DropShadowOpacity")
                 Else
                     Throw New System.Exception()
@@ -125,7 +125,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As Double)
             _dropShadowBlurRadius = value
-            _slideShowViewerModelModel.DropShadowBlurRadius = _dropShadowBlurRadius
+            _slideShowViewerModel.DropShadowBlurRadius = _dropShadowBlurRadius
             NotifyPropertyChanged("DropShadowBlurRadius")
         End Set
     End Property
@@ -137,7 +137,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As Color)
             _dropShadowColor = value
-            _slideShowViewerModelModel.DropShadowColor = _dropShadowColor
+            _slideShowViewerModel.DropShadowColor = _dropShadowColor
             NotifyPropertyChanged("DropShadowColor")
         End Set
     End Property
@@ -149,7 +149,7 @@ Public Class SlideShowViewerControl
         End Get
         Set(value As Integer)
             _dropShadowDepth = value
-            _slideShowViewerModelModel.DropShadowDepth = _dropShadowDepth
+            _slideShowViewerModel.DropShadowDepth = _dropShadowDepth
             NotifyPropertyChanged("DropShadowDepth")
         End Set
     End Property
@@ -199,7 +199,7 @@ Public Class SlideShowViewerControl
     End Sub
     Private Sub InitializeDataBinding()
         Try
-            Me.DataContext = _slideShowViewerModelModel
+            Me.DataContext = _slideShowViewerModel
         Catch ex As Exception
             HandleException("InitializeDataBinding()", ex)
         End Try

@@ -59,7 +59,7 @@ Public Class MediaPlayer
     Sub [Stop]()
         _slideShowViewerControl.Media.Stop()
         _slideShowViewerControl.ActiveSlideImage.Visibility = Visibility.Visible
-        _slideShowViewerControl._slideShowViewerModelModel.ShowMediaPlayer = False
+        _slideShowViewerControl._slideShowViewerModel.ShowMediaPlayer = False
     End Sub
 
     ''' <summary>
@@ -67,12 +67,12 @@ Public Class MediaPlayer
     ''' </summary>
     Sub ResetMediaState()
         _slideShowViewerControl.Media.ResetMediaState()
-        _slideShowViewerControl._slideShowViewerModelModel.ShowMediaPlayer = False
+        _slideShowViewerControl._slideShowViewerModel.ShowMediaPlayer = False
     End Sub
 
     Sub ShowSlideImage()
         _slideShowViewerControl.ActiveSlideImage.Visibility = Visibility.Visible
-        _slideShowViewerControl._slideShowViewerModelModel.ShowMediaPlayer = False
+        _slideShowViewerControl._slideShowViewerModel.ShowMediaPlayer = False
     End Sub
 
     ReadOnly Property MediaState As Enums.MediaStateEnum
@@ -115,7 +115,7 @@ Public Class MediaPlayer
 
         ' The player is shown only after the load wait, so it does not appear over a slide that
         ' has not loaded yet.
-        _slideShowViewerControl._slideShowViewerModelModel.ShowMediaPlayer = True
+        _slideShowViewerControl._slideShowViewerModel.ShowMediaPlayer = True
 
         _slideShowViewerControl.Media.Play()
     End Sub
@@ -198,7 +198,7 @@ Public Class ResponseGrid
                 ' the bound view picks it up.
                 If value <= 1R AndAlso value >= 0R Then
                     _responseGridBackgroundOpacity = value
-                    Me._slideShowViewerControl._slideShowViewerModelModel.ResponseGridBackgroundOpacity = _responseGridBackgroundOpacity
+                    Me._slideShowViewerControl._slideShowViewerModel.ResponseGridBackgroundOpacity = _responseGridBackgroundOpacity
                     Me._slideShowViewerControl.NotifyPropertyChanged("BackgroundOpacity")
                 Else
                     Throw New Exception
@@ -216,7 +216,7 @@ Public Class ResponseGrid
         End Get
         Set(value As Color)
             _responseGridBackgroundColor = value
-            _slideShowViewerControl._slideShowViewerModelModel.ResponseGridBackgroundColor = _responseGridBackgroundColor
+            _slideShowViewerControl._slideShowViewerModel.ResponseGridBackgroundColor = _responseGridBackgroundColor
             Me._slideShowViewerControl.NotifyPropertyChanged("BackgroundColor")
         End Set
     End Property
@@ -228,7 +228,7 @@ Public Class ResponseGrid
         End Get
         Set(value As Color)
             _responseGridForegroundColor = value
-            _slideShowViewerControl._slideShowViewerModelModel.ResponseGridForegroundColor = _responseGridForegroundColor
+            _slideShowViewerControl._slideShowViewerModel.ResponseGridForegroundColor = _responseGridForegroundColor
             Me._slideShowViewerControl.NotifyPropertyChanged("ForegroundColor")
         End Set
     End Property
@@ -240,7 +240,7 @@ Public Class ResponseGrid
         End Get
         Set(value As System.Windows.Media.FontFamily)
             _responseGridFontFamily = value
-            _slideShowViewerControl._slideShowViewerModelModel.ResponseGridFontFamily = _responseGridFontFamily
+            _slideShowViewerControl._slideShowViewerModel.ResponseGridFontFamily = _responseGridFontFamily
             Me._slideShowViewerControl.NotifyPropertyChanged("FontFamily")
         End Set
     End Property
@@ -251,10 +251,10 @@ Public Class ResponseGrid
     ''' </summary>
     Public Property GridDataPoints() As ObservableCollection(Of GridDataPoint)
         Get
-            Return Me._slideShowViewerControl._slideShowViewerModelModel.GridDataPoints
+            Return Me._slideShowViewerControl._slideShowViewerModel.GridDataPoints
         End Get
         Set(value As ObservableCollection(Of GridDataPoint))
-            Me._slideShowViewerControl._slideShowViewerModelModel.GridDataPoints = value
+            Me._slideShowViewerControl._slideShowViewerModel.GridDataPoints = value
         End Set
     End Property
 
@@ -457,7 +457,7 @@ Public Class ResponseGrid
 
     Sub SetRows(rowsCount As Integer)
         Try
-            Me._slideShowViewerControl._slideShowViewerModelModel.ResponseGridRows = rowsCount
+            Me._slideShowViewerControl._slideShowViewerModel.ResponseGridRows = rowsCount
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.ResponseGrid.SetRows()", ex)
         End Try
@@ -466,7 +466,7 @@ Public Class ResponseGrid
     Sub ResetRows()
         Try
             ' 0 is the value both reset methods write in place of a count.
-            Me._slideShowViewerControl._slideShowViewerModelModel.ResponseGridRows = 0
+            Me._slideShowViewerControl._slideShowViewerModel.ResponseGridRows = 0
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.ResponseGrid.ResetRows()", ex)
         End Try
@@ -474,7 +474,7 @@ Public Class ResponseGrid
 
     Sub SetColumns(columnsCount As Integer)
         Try
-            Me._slideShowViewerControl._slideShowViewerModelModel.ResponseGridCols = columnsCount
+            Me._slideShowViewerControl._slideShowViewerModel.ResponseGridCols = columnsCount
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.ResponseGrid.SetColumns()", ex)
         End Try
@@ -482,7 +482,7 @@ Public Class ResponseGrid
 
     Sub ResetColumns()
         Try
-            Me._slideShowViewerControl._slideShowViewerModelModel.ResponseGridCols = 0
+            Me._slideShowViewerControl._slideShowViewerModel.ResponseGridCols = 0
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.ResponseGrid.ResetColumns()", ex)
         End Try

@@ -217,7 +217,7 @@ Public Class TimelineOverlay
     End Sub
 
     Public Sub Show()
-        _SlideShowViewerControl._slideShowViewerModelModel.ShowTimelineGraphicsOverlay = True
+        _SlideShowViewerControl._slideShowViewerModel.ShowTimelineGraphicsOverlay = True
     End Sub
 
     ''' <summary>
@@ -226,7 +226,7 @@ Public Class TimelineOverlay
     Public Sub Start()
         AddSeries("Average", Windows.Media.Brushes.White)
         _Timer.Start()
-        _SlideShowViewerControl._slideShowViewerModelModel.ShowTimelineGraphicsOverlay = True
+        _SlideShowViewerControl._slideShowViewerModel.ShowTimelineGraphicsOverlay = True
     End Sub
 
     ''' <summary>
@@ -237,7 +237,7 @@ Public Class TimelineOverlay
     End Sub
 
     Public Sub Hide()
-        _SlideShowViewerControl._slideShowViewerModelModel.ShowTimelineGraphicsOverlay = False
+        _SlideShowViewerControl._slideShowViewerModel.ShowTimelineGraphicsOverlay = False
     End Sub
 
     ''' <summary>
