@@ -764,7 +764,7 @@ Implements INotifyPropertyChanged
     ''' Places the teams to erase into slots A to J in random order, one slot per second. Slots with
     ''' no team get ordinal 0, stay at the neutral position and start no blur.
     ''' </summary>
-    Private Sub SetEraseTeamParameters(ByVal OrdinalsForTeamsToBeEarased As List(Of Integer))
+    Private Sub SetEraseTeamParameters(ByVal OrdinalsForTeamsToBeErased As List(Of Integer))
         Try
 
             Dim VerticalPositiosn(11) As Double
@@ -773,7 +773,7 @@ Implements INotifyPropertyChanged
             ' The run lasts one second per displayed team plus one. Ten teams give 11 s, which
             ' places the highlight key time and the neutral-return begin at 9 s.
             OverAllTimeSpan = TimeSpan.FromSeconds(MaxTeamOrdinalToDisplay + 1)
-            Dim NewTeamOrdinals As List(Of Integer) = RandomizedOrdinals(OrdinalsForTeamsToBeEarased)
+            Dim NewTeamOrdinals As List(Of Integer) = RandomizedOrdinals(OrdinalsForTeamsToBeErased)
 
             ' Slot 0 of the array is never filled and stays 0. RandomizedOrdinals always returns
             ' ten entries, so items 0 to 9 exist.
@@ -970,7 +970,7 @@ Implements INotifyPropertyChanged
     ''' Returns exactly ten entries: the requested ordinals in shuffled order, then zeros. Ordinals
     ''' outside 1 to 10 are dropped, and an empty request gives ten zeros.
     ''' </summary>
-    Private Function RandomizedOrdinals(ByVal OrdinalsForTeamsToBeEarased As List(Of Integer)) As List(Of Integer)
+    Private Function RandomizedOrdinals(ByVal OrdinalsForTeamsToBeErased As List(Of Integer)) As List(Of Integer)
         Dim TeamOrdinalList As New List(Of Integer)
         Try
 
@@ -999,7 +999,7 @@ Implements INotifyPropertyChanged
             For RandomIndex As Integer = 0 To 9
                 ' Filtering the shuffled 1 to 10 keeps the random order for the chosen teams and
                 ' drops the gold or hidden ones.
-                If OrdinalsForTeamsToBeEarased.Contains(OrdinalArray.Item(RandomIndex)) Then
+                If OrdinalsForTeamsToBeErased.Contains(OrdinalArray.Item(RandomIndex)) Then
                     TeamOrdinalList.Add(OrdinalArray.Item(RandomIndex))
                 End If
 

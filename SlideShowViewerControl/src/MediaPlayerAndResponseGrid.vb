@@ -120,8 +120,8 @@ Public Class MediaPlayer
         _slideShowViewerControl.Media.Play()
     End Sub
 
-    Private Async Function PerformAsyncWait(ByVal timeInMiliseconds As Integer) As Task
-        Await Task.Delay(timeInMiliseconds)
+    Private Async Function PerformAsyncWait(ByVal timeInMilliseconds As Integer) As Task
+        Await Task.Delay(timeInMilliseconds)
     End Function
 
 End Class

@@ -426,12 +426,12 @@ Public Class Slide
         End Try
     End Sub
 
-    Private Sub FadeOutActiveSlideImage(ByVal durationSec As Double, Optional ByVal begTimeMiliSec As Double = 0)
+    Private Sub FadeOutActiveSlideImage(ByVal durationSec As Double, Optional ByVal begTimeMilliSec As Double = 0)
         Try
             Dim fadeOutActiveSlideImageAnim As New DoubleAnimation
             ' The delay is given in milliseconds and rounded by CInt. For example, 500 ms of delay
             ' plus 0.5 s of fade ends at 1 s.
-            fadeOutActiveSlideImageAnim.BeginTime = New TimeSpan(0, 0, 0, 0, CInt(begTimeMiliSec))
+            fadeOutActiveSlideImageAnim.BeginTime = New TimeSpan(0, 0, 0, 0, CInt(begTimeMilliSec))
             fadeOutActiveSlideImageAnim.From = 1
             fadeOutActiveSlideImageAnim.To = 0
             fadeOutActiveSlideImageAnim.Duration = New Duration(TimeSpan.FromSeconds(durationSec))
