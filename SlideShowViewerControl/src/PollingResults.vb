@@ -473,8 +473,7 @@ Public Class Series
 	''' The new title is stored only after the call.
 	''' </summary>
 	Public Sub SetTitle(ByVal Title As String)
-		Dim SerieNameShown = _SeriesTitle
-		slideShowViewerControl._slideShowViewerModel.SetSeriesTitle(SerieNameShown, Title)
+		slideShowViewerControl._slideShowViewerModel.SetSeriesTitle(_SeriesTitle, Title)
 		_SeriesTitle = Title
 	End Sub
 

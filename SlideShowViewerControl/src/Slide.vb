@@ -703,8 +703,7 @@ Public Class Slide
             If _isImageLoadedFlag = False Then
                 'set it to true first and then call funtion, this is becourse call to showslid works in background thread so flag mey set to false after showslide call in this callback still showslide finction does nt have completed its job.(race condition)
                 _isImageLoadedFlag = True
-                Dim myTempMyBitMapImage As BitmapImage = CType(sender, BitmapImage)
-                ShowSlide(myTempMyBitMapImage)
+                ShowSlide(CType(sender, BitmapImage))
             End If
         Catch ex As Exception
             _slideShowViewerControl.HandleException("SlideShowViewerControl.Slide.MyBitMapImage_DownloadCompleted()", ex)
