@@ -238,9 +238,9 @@ Partial Public Class MainWindow
 
             ' If this call throws, the handler below reports it and rethrows, so the sync does
             ' not go on with an incomplete list of cloud active polls.
-            Dim cloudCotnrolActivePolls = CommonComponents.CloudVoteApiClientObj.GetPollsInfoByUserId()
+            Dim cloudControlActivePolls = CommonComponents.CloudVoteApiClientObj.GetPollsInfoByUserId()
 
-            For Each activeSession In cloudCotnrolActivePolls
+            For Each activeSession In cloudControlActivePolls
                 cloudActivePolls = New PollingDataGetInfoViewModel()
                 cloudActivePolls.PollingDataId = activeSession.PollingDataId
                 cloudActivePolls.LastModifiedDate = activeSession.LastModifiedDate

@@ -120,7 +120,7 @@ Partial Public Class MainWindow
         Dim result As Boolean
         Try
             Dim MaxPossibleAnswersAllowed As Integer = 0
-            Dim ActualPollingSessionParticpants As BindingList(Of PollModels.Participant)
+            Dim ActualPollingSessionParticipants As BindingList(Of PollModels.Participant)
             Dim currentOrdinal As Integer
             result = True
 
@@ -163,11 +163,11 @@ Partial Public Class MainWindow
                 Next iCounter
 
             Next
-            ActualPollingSessionParticpants = MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, TargetPollingSession.SessionKey)
+            ActualPollingSessionParticipants = MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, TargetPollingSession.SessionKey)
             ' With no participants the presenter gets a message and the function returns False.
             ' The Results by Question hint appears only outside the step-by-step view. Answer data
             ' already set above stays in the export manager.
-            If ActualPollingSessionParticpants.Count < 1 Then
+            If ActualPollingSessionParticipants.Count < 1 Then
                 'We do not have any participants, therefore the graded report can never be generated.
                 If _MainWindowViewModelObj.ShowStepByStepView = True Then
                     MsgBox("It seems you have not specified a Participant List. We cannot generate this report without it.")
@@ -178,7 +178,7 @@ Partial Public Class MainWindow
             Else
                 ' Participants are numbered from 1 in the order the service returns them.
                 currentOrdinal = 0
-                For Each Participant In ActualPollingSessionParticpants
+                For Each Participant In ActualPollingSessionParticipants
                     currentOrdinal += 1
                     MyExportManager.SetParticipant(currentOrdinal, Participant.ParticipantKey, Participant.Weight)
                     Dim EmployeeTagDescriptor = New KeyValuePair(Of String, String)(_MainWindowViewModelObj.EmployeeTagLabelText, Participant.Tag)

@@ -32,7 +32,7 @@ Partial Public Class MainWindow
     Private _AdhocIsConnectedToInternet As Boolean
     Private _PerformSubscriptionSpecificTask As Task
     Private _BackwardCompatibiltyMngrObj As BackwardCompatibiltyManager
-    Private _HideSyncedPolledSessoins As Boolean
+    Private _HideSyncedPolledSessions As Boolean
     Private _HideUnprocessedSessions As Boolean
     Private _CloudVoteAccountLoginURL As String
 
@@ -280,7 +280,7 @@ Partial Public Class MainWindow
         Try
             ' In the upload view, sessions already synced are hidden and unprocessed ones stay
             ' listed.
-            _HideSyncedPolledSessoins = True
+            _HideSyncedPolledSessions = True
             _HideUnprocessedSessions = False
             _MainWindowViewModelObj.ReportsTabSubtitleText = _MainWindowViewModelObj.UploadPollUISubTitle
             SyncPollsButton.Visibility = Visibility.Visible
@@ -299,7 +299,7 @@ Partial Public Class MainWindow
     Private Sub btnViewLocalReports_Click(sender As Object, e As RoutedEventArgs) Handles btnViewLocalReports.Click
         Try
             ' In the reports view both synced and unprocessed sessions are listed.
-            _HideSyncedPolledSessoins = False
+            _HideSyncedPolledSessions = False
             _HideUnprocessedSessions = False
             ' Only the step-by-step view switches to the report layout. Otherwise the heading says
             ' upload, and button visibility stays as the last view left it.

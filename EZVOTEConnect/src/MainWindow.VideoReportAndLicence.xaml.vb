@@ -200,20 +200,20 @@ Partial Public Class MainWindow
             ' point of 3 titled "NA".
             Dim filteredResponsesGroupedByGroupCodeAndVideoTime = From filRspsGrp In FinalFullRowDetailForWrite
                                                                   Group filRspsGrp By Grp = filRspsGrp.GroupName, filRspsGrp.VideoTime Into inGrp = Group, Average(filRspsGrp.SelectedAnswerOrdinal)
-            Dim DataPointInfoForAVideoTimeTickForAllReponses As List(Of DataPointInfo) = Nothing
+            Dim DataPointInfoForAVideoTimeTickForAllResponses As List(Of DataPointInfo) = Nothing
             For Each grp In filteredResponsesGroupedByGroupCodeAndVideoTime
                 'For a selected timetick from the videobar, we are adding an entry for every unique group value
                 'So, based on say the selection of a 3rd position(just as an example)course, we might have a page
                 'and table with rows for each entry based on the first set of logic leading upto the selection box
                 'We could do it this way too, but for the viewer, we need to produce a single entry(with an
                 'overall average value) for each group combination.
-                DataPointInfoForAVideoTimeTickForAllReponses = Nothing
-                If _VideoReportDataModel.DataPoints.TryGetValue(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllReponses) Then
-                    DataPointInfoForAVideoTimeTickForAllReponses.Add(New DataPointInfo With {.PointValue = grp.Average, .SeriesTitle = grp.Grp})
+                DataPointInfoForAVideoTimeTickForAllResponses = Nothing
+                If _VideoReportDataModel.DataPoints.TryGetValue(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllResponses) Then
+                    DataPointInfoForAVideoTimeTickForAllResponses.Add(New DataPointInfo With {.PointValue = grp.Average, .SeriesTitle = grp.Grp})
                 Else
-                    DataPointInfoForAVideoTimeTickForAllReponses = New List(Of DataPointInfo)
-                    DataPointInfoForAVideoTimeTickForAllReponses.Add(New DataPointInfo With {.PointValue = grp.Average, .SeriesTitle = grp.Grp})
-                    _VideoReportDataModel.DataPoints.TryAdd(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllReponses)
+                    DataPointInfoForAVideoTimeTickForAllResponses = New List(Of DataPointInfo)
+                    DataPointInfoForAVideoTimeTickForAllResponses.Add(New DataPointInfo With {.PointValue = grp.Average, .SeriesTitle = grp.Grp})
+                    _VideoReportDataModel.DataPoints.TryAdd(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllResponses)
                 End If
             Next
 
@@ -224,14 +224,14 @@ Partial Public Class MainWindow
             For Each grp In filteredResponsesGroupedByVideoTime
                 'For a selected timetick from the videobar, if Average needs to drawn on the chart,
                 'the value has to be recalculated on these selections
-                If _VideoReportDataModel.DataPoints.TryGetValue(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllReponses) Then
+                If _VideoReportDataModel.DataPoints.TryGetValue(grp.VideoTime, DataPointInfoForAVideoTimeTickForAllResponses) Then
                     ' Average at a tick is the mean of the per-group means, not of all responses,
                     ' so each group weighs the same. Example: group A answers 1, 1, 1 and group B
                     ' answers 5; the group means are 1 and 5, so the Average point is 3, while the
                     ' plain mean of all four would be 2.
                     Dim qry = From avgTimeTickVal In grp.inGrp
                               Group avgTimeTickVal By grp2 = avgTimeTickVal.GroupName Into inAvgGrp = Group, Average(avgTimeTickVal.SelectedAnswerOrdinal)
-                    DataPointInfoForAVideoTimeTickForAllReponses.Add(New DataPointInfo With {
+                    DataPointInfoForAVideoTimeTickForAllResponses.Add(New DataPointInfo With {
                         .PointValue = qry.Average(Function(x) x.Average),
                         .SeriesTitle = "Average"
                     })

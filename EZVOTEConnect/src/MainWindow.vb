@@ -508,17 +508,17 @@ Partial Public Class MainWindow
                 ' Hiding both synced and unprocessed keeps only sessions that are unsynced and
                 ' processed. Hiding synced only keeps unsynced sessions. Hiding neither keeps
                 ' everything. Hiding only unprocessed keeps processed sessions.
-                If _HideSyncedPolledSessoins AndAlso _HideUnprocessedSessions Then
+                If _HideSyncedPolledSessions AndAlso _HideUnprocessedSessions Then
                     If Not viewModel.IsSynced AndAlso viewModel.IsProcessed Then
                         _ArchivedPollsListItemViewModels.Add(viewModel)
                     End If
-                ElseIf _HideSyncedPolledSessoins AndAlso Not _HideUnprocessedSessions Then
+                ElseIf _HideSyncedPolledSessions AndAlso Not _HideUnprocessedSessions Then
                     If Not viewModel.IsSynced Then
                         _ArchivedPollsListItemViewModels.Add(viewModel)
                     End If
-                ElseIf Not _HideSyncedPolledSessoins AndAlso Not _HideUnprocessedSessions Then
+                ElseIf Not _HideSyncedPolledSessions AndAlso Not _HideUnprocessedSessions Then
                     _ArchivedPollsListItemViewModels.Add(viewModel)
-                ElseIf Not _HideSyncedPolledSessoins AndAlso _HideUnprocessedSessions Then
+                ElseIf Not _HideSyncedPolledSessions AndAlso _HideUnprocessedSessions Then
                     If viewModel.IsProcessed Then
                         _ArchivedPollsListItemViewModels.Add(viewModel)
                     End If
