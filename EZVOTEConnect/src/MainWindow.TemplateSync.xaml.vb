@@ -46,28 +46,28 @@ Partial Public Class MainWindow
     Private _ArchivedTemplateListItemViewModels As List(Of ListItemViewModel)
     Private Function GetCloudArchivedTemplatesDictionary() As Dictionary(Of Integer, MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
         Dim ArchivedTemplatesTemp As New Dictionary(Of Integer, MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
-        Dim ArchivedTemplatesInfo1 As List(Of MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
-        Dim ArchivedTemplatesInfo2 As List(Of MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
+        Dim ArchivedTemplatesInfo As List(Of MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
+        Dim ChildOrSharedArchivedTemplatesInfo As List(Of MelreTor.ViewModels.Template.TemplateGetInfoViewModel)
         Dim ArchivedTemplateViewModel As MelreTor.ViewModels.Template.TemplateGetInfoViewModel = Nothing
         Try
-            ArchivedTemplatesInfo2 = Nothing
-            ArchivedTemplatesInfo1 = CloudVoteApiClientObj.GetArchivedTemplatesInfoByUserId()
+            ChildOrSharedArchivedTemplatesInfo = Nothing
+            ArchivedTemplatesInfo = CloudVoteApiClientObj.GetArchivedTemplatesInfoByUserId()
             Try
                 ' The second source depends on the subscription type. If it fails, that is only
                 ' logged, and the user's own archived templates are still returned.
                 If MyCloudCredential.SubscriptionType = PollModels.Credential.SubscriptionTypeEnumeration.Child Then
-                    ArchivedTemplatesInfo2 = CloudVoteApiClientObj.GetChildArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)
+                    ChildOrSharedArchivedTemplatesInfo = CloudVoteApiClientObj.GetChildArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)
                 Else
-                    ArchivedTemplatesInfo2 = CloudVoteApiClientObj.GetSharedArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)
+                    ChildOrSharedArchivedTemplatesInfo = CloudVoteApiClientObj.GetSharedArchivedTemplatesInfo(MyCloudCredential.SubscriptionId)
                 End If
             Catch ex As Exception
                 _Loger.LogException("GetCloudArchivedTemplatesDictionary", ex)
             End Try
-            If ArchivedTemplatesInfo2 IsNot Nothing Then
-                ArchivedTemplatesInfo1.AddRange(ArchivedTemplatesInfo2)
+            If ChildOrSharedArchivedTemplatesInfo IsNot Nothing Then
+                ArchivedTemplatesInfo.AddRange(ChildOrSharedArchivedTemplatesInfo)
             End If
             ' Only id, date and name are copied, because the comparison needs nothing else.
-            For Each ArchivedTemplateInfo As MelreTor.ViewModels.Template.TemplateGetInfoViewModel In ArchivedTemplatesInfo1
+            For Each ArchivedTemplateInfo As MelreTor.ViewModels.Template.TemplateGetInfoViewModel In ArchivedTemplatesInfo
                 ArchivedTemplateViewModel = New MelreTor.ViewModels.Template.TemplateGetInfoViewModel
                 ArchivedTemplateViewModel.TemplateId = ArchivedTemplateInfo.TemplateId
                 ArchivedTemplateViewModel.LastModifiedDate = ArchivedTemplateInfo.LastModifiedDate

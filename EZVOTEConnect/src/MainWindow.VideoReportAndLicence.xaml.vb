@@ -185,14 +185,14 @@ Partial Public Class MainWindow
             Next
 
             Dim FinalFullRowDetailForWrite As List(Of PollModels.Response) = New List(Of PollModels.Response)
-            For Each tmp In Responses
-                kp = tmp.ParticipantKey.TrimStart(New Char() {"0"c})
+            For Each timelineResponse In Responses
+                kp = timelineResponse.ParticipantKey.TrimStart(New Char() {"0"c})
                 ' TryGetValue writes straight into the response's GroupName. For a participant
                 ' with no demographic answer it becomes Nothing, and the next line turns that into
                 ' "NA". This changes the Response objects in Responses themselves.
-                DemographicResponsesDictionary.TryGetValue(kp, tmp.GroupName)
-                If String.IsNullOrWhiteSpace(tmp.GroupName) Then tmp.GroupName = "NA"
-                FinalFullRowDetailForWrite.Add(tmp)
+                DemographicResponsesDictionary.TryGetValue(kp, timelineResponse.GroupName)
+                If String.IsNullOrWhiteSpace(timelineResponse.GroupName) Then timelineResponse.GroupName = "NA"
+                FinalFullRowDetailForWrite.Add(timelineResponse)
             Next
 
             ' Produces one data point per group per tick, valued at the mean selected answer

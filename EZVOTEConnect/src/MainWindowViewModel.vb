@@ -1554,24 +1554,24 @@ Public Class MainWindowViewModel
     ''' invalid, and 0 and 50 mark only the minimum invalid.
     ''' </summary>
     Private Sub ValidateKeypadRange()
-        Dim x As Long = -1
-        Dim y As Long = -1
-        If Not Long.TryParse(KeyIDMin, x) Then
+        Dim minKeyId As Long = -1
+        Dim maxKeyId As Long = -1
+        If Not Long.TryParse(KeyIDMin, minKeyId) Then
             InvalidKeyIDMin = True
         End If
 
-        If Not Long.TryParse(KeyIDMax, y) Then
+        If Not Long.TryParse(KeyIDMax, maxKeyId) Then
             InvalidKeyIDMax = True
         End If
 
-        If x < 1 OrElse x >= MAX_MYVOTE_KEYPADID Then
+        If minKeyId < 1 OrElse minKeyId >= MAX_MYVOTE_KEYPADID Then
             InvalidKeyIDMin = True
         Else
             InvalidKeyIDMin = False
         End If
-        If y <= 1 OrElse y > MAX_MYVOTE_KEYPADID Then
+        If maxKeyId <= 1 OrElse maxKeyId > MAX_MYVOTE_KEYPADID Then
             InvalidKeyIDMax = True
-        ElseIf x >= y Then
+        ElseIf minKeyId >= maxKeyId Then
             InvalidKeyIDMax = True
         Else
             InvalidKeyIDMax = False

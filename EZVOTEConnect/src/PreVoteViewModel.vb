@@ -721,32 +721,32 @@ Partial Public Class PreVoteViewModel
 
     Private Sub CountDownTick(sender As Object, e As EventArgs)
         'lower timer by 1 sec each tick
-        Dim tempStr() As String = timerString.Split(":")
+        Dim timerParts() As String = timerString.Split(":")
 
         ' Expects "mm : ss"; both parts are converted implicitly from strings. validateTimmerValue
         ' checks that both parts are numeric.
-        Dim _min As Integer = tempStr(0)
-        Dim _Sec As Integer = tempStr(1)
+        Dim minutes As Integer = timerParts(0)
+        Dim seconds As Integer = timerParts(1)
         ' Zero is checked before decrementing, so "00 : 01" shows "00 : 00" on one tick and the
         ' timer stops on the next tick.
-        If _min = 0 And _Sec = 0 Then
+        If minutes = 0 And seconds = 0 Then
             CountDownTimer.Stop()
             buttonVal = "Start"
             Exit Sub
         End If
-        _Sec -= 1
+        seconds -= 1
 
         ' Borrowing a minute: "01 : 00" becomes "00 : 59". Seconds above 59 are not normalised, so
         ' "00 : 75" counts down from 75.
-        If _Sec < 0 Then
-            _Sec = 59
-            If _min > 0 Then
-                _min -= 1
+        If seconds < 0 Then
+            seconds = 59
+            If minutes > 0 Then
+                minutes -= 1
             Else
-                _min = 0
+                minutes = 0
             End If
         End If
-        timerString = _min.ToString("00") & " : " & _Sec.ToString("00")
+        timerString = minutes.ToString("00") & " : " & seconds.ToString("00")
     End Sub
     ''' <summary>
     ''' Returns False and shows a 3000 toast for empty input, or for a non-numeric first part or
@@ -758,15 +758,15 @@ Partial Public Class PreVoteViewModel
             result = False
             RaiseEvent ShowToastMessagePreVote("Enterded Value is Invalid", "Invalid", 3000)
         Else
-            Dim TempSplite() As String = Timervalue.Split(":")
-            If TempSplite.Length < 2 Then
-                If Not IsNumeric(TempSplite(0)) Then
+            Dim timerParts() As String = Timervalue.Split(":")
+            If timerParts.Length < 2 Then
+                If Not IsNumeric(timerParts(0)) Then
                     RaiseEvent ShowToastMessagePreVote("Enterded Value is Invalid", "Invalid", 3000)
 
                     result = False
                 End If
             Else
-                If Not IsNumeric(TempSplite(0)) Or Not IsNumeric(TempSplite(1)) Then
+                If Not IsNumeric(timerParts(0)) Or Not IsNumeric(timerParts(1)) Then
                     RaiseEvent ShowToastMessagePreVote("Enterded Value is Invalid", "Invalid", 3000)
 
                     result = False

@@ -60,14 +60,14 @@ Public Class SessionParticipantsViewModel
             Dim PollFoundFlag As Boolean = False
 
             'Step 1: Check if Participant Already Exists in the ParticipantPollResponsesViewModels
-            For Each Tmp In ParticipantPollResponsesViewModels
+            For Each ParticipantPollResponsesVMObj In ParticipantPollResponsesViewModels
                 ' The loop does not stop at the first match. If two rows share a key, both receive
                 ' the answer.
-                If (Tmp.ParticipantKey = TargetResponse.ParticipantKey) Then
+                If (ParticipantPollResponsesVMObj.ParticipantKey = TargetResponse.ParticipantKey) Then
 
                     ParticipantFoundFlag = True
 
-                    For Each PollResponseVMObj In Tmp.PollResponseViewModels
+                    For Each PollResponseVMObj In ParticipantPollResponsesVMObj.PollResponseViewModels
                         If (PollResponseVMObj.PollOrdinal = TargetPollOrdinal) Then
                             PollFoundFlag = True
                             ' Later answers to the same poll are appended, not replaced. Changed
@@ -81,7 +81,7 @@ Public Class SessionParticipantsViewModel
                         NewPollResponseViewModelObj = New PollResponseViewModel()
                         NewPollResponseViewModelObj.PollOrdinal = TargetPollOrdinal
                         NewPollResponseViewModelObj.AnswerOrdinals.Add(TargetResponse.SelectedAnswerOrdinal)
-                        Tmp.PollResponseViewModels.Add(NewPollResponseViewModelObj)
+                        ParticipantPollResponsesVMObj.PollResponseViewModels.Add(NewPollResponseViewModelObj)
                     End If
 
 
