@@ -268,8 +268,8 @@ Partial Public Class MainWindow
         Try
             btnActiveTemplates.Style = CType(Me.Resources("SelectedTabItemButtonStyle"), Style)
             btnArchivedTemplates.Style = CType(Me.Resources("TabItemButtonStyle"), Style)
-            CType(TemplateListViewerControl, UIElement).Visibility = Visibility.Visible
-            CType(ArchivedTemplateListViewerControl, UIElement).Visibility = Visibility.Collapsed
+            TemplateListViewerControl.Visibility = Visibility.Visible
+            ArchivedTemplateListViewerControl.Visibility = Visibility.Collapsed
             ' Clearing the hidden tab's selection leaves a selection only in the list that is
             ' visible.
             ArchivedTemplateListViewerControl.UnselectAll()
@@ -326,7 +326,7 @@ Partial Public Class MainWindow
                 Case Else
                     glassYesNoPrompt.Subtitle = "Are you sure you want to do this?"
             End Select
-            CType(glassYesNoPrompt, UIElement).Focus()
+            glassYesNoPrompt.Focus()
             glassYesNoPrompt.Show()
         Catch ex As Exception
             HandleException("MainWindow.ShowConfirmationPopup", ex)
@@ -537,8 +537,8 @@ Partial Public Class MainWindow
         Try
             btnActiveTemplates.Style = CType(Me.Resources("TabItemButtonStyle"), Style)
             btnArchivedTemplates.Style = CType(Me.Resources("SelectedTabItemButtonStyle"), Style)
-            CType(ArchivedTemplateListViewerControl, UIElement).Visibility = Visibility.Visible
-            CType(TemplateListViewerControl, UIElement).Visibility = Visibility.Collapsed
+            ArchivedTemplateListViewerControl.Visibility = Visibility.Visible
+            TemplateListViewerControl.Visibility = Visibility.Collapsed
             ' Mirrors the active tab: the hidden active list loses its selection, so only the
             ' archived list can carry one.
             TemplateListViewerControl.UnselectAll()

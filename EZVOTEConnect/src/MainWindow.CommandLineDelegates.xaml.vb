@@ -99,7 +99,7 @@ Partial Public Class MainWindow
                 _Loger.LogInformation("MainWindow.IsConnectedToInternet", "Call open read")
                 ' Opening the stream is the whole check, and the body is never read. Any
                 ' exception, including a proxy failure, counts as offline.
-                Using responseStream As Stream = CType(webClient, WebClient).OpenRead(_InternetConnectCheckURL)
+                Using responseStream As Stream = webClient.OpenRead(_InternetConnectCheckURL)
                     _Loger.LogInformation("MainWindow.IsConnectedToInternet", "Called open read successfully")
                     _AdhocIsConnectedToInternet = True
                     ' Queued on the dispatcher and not awaited, so this can run off the UI thread
