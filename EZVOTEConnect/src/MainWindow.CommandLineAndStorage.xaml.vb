@@ -437,7 +437,7 @@ Partial Public Class MainWindow
     Private Sub InitializeLocalServices()
         Try
             'Leave StorageAccountName and StorageAccountKey parameters empty since not required for local
-            MyLocalPollService = New PollService(Repository, "", "", DataStoreLocationEnumeration.Local, "v1", proxySettingsMod.IsAutoProxy, proxySettingsMod.proxyAddress, proxySettingsMod.Proxyport, proxySettingsMod.Proxyusername, proxySettingsMod.Proxypasswd, proxySettingsMod.UseDefaultCreds)
+            MyLocalPollService = New PollService(Repository, "", "", DataStoreLocationEnumeration.Local, DatastoreVersion, proxySettingsMod.IsAutoProxy, proxySettingsMod.proxyAddress, proxySettingsMod.Proxyport, proxySettingsMod.Proxyusername, proxySettingsMod.Proxypasswd, proxySettingsMod.UseDefaultCreds)
         Catch ex As Exception
             HandleException("MainWindow.InitializeLocalServices", ex)
         End Try
@@ -446,7 +446,7 @@ Partial Public Class MainWindow
     Private Sub InitializeCloudServices()
         Try
             ' StorageAccountName and StorageAccountKey must be assigned before this call.
-            MyCloudPollService = New PollService(Repository, StorageAccountName, StorageAccountKey, DataStoreLocationEnumeration.Cloud, "v1", proxySettingsMod.IsAutoProxy, proxySettingsMod.proxyAddress, proxySettingsMod.Proxyport, proxySettingsMod.Proxyusername, proxySettingsMod.Proxypasswd, proxySettingsMod.UseDefaultCreds)
+            MyCloudPollService = New PollService(Repository, StorageAccountName, StorageAccountKey, DataStoreLocationEnumeration.Cloud, DatastoreVersion, proxySettingsMod.IsAutoProxy, proxySettingsMod.proxyAddress, proxySettingsMod.Proxyport, proxySettingsMod.Proxyusername, proxySettingsMod.Proxypasswd, proxySettingsMod.UseDefaultCreds)
         Catch ex As Exception
             HandleException("MainWindow.InitializeCloudServices", ex)
         End Try
