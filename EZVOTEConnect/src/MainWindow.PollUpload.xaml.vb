@@ -127,8 +127,7 @@ Partial Public Class MainWindow
                     If UserHasConfirmedExitApp Then
                         Exit For
                     End If
-                    Dim _ShowSyncNotification = _MainWindowViewModelObj.ShowSyncNotification
-                    Await UploadPollingSession(CStr(SessionId), state, _MainWindowViewModelObj.KeepLocalReports, _ShowSyncNotification)
+                    Await UploadPollingSession(CStr(SessionId), state, _MainWindowViewModelObj.KeepLocalReports, _MainWindowViewModelObj.ShowSyncNotification)
                 Else
                     _UnprocessedPollsFailedToSync = True
                 End If

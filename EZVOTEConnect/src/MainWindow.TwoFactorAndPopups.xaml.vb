@@ -224,9 +224,8 @@ Partial Public Class MainWindow
         Return value
     End Function
     Private Sub CopyAccessKeyToClipBoard(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-        Dim AccessKey As String = _MainWindowViewModelObj.SessionAccessKey
         ' Clipboard.SetText throws on a null string, so this relies on a session key being set.
-        System.Windows.Clipboard.SetText(AccessKey)
+        System.Windows.Clipboard.SetText(_MainWindowViewModelObj.SessionAccessKey)
         ShowToastMessage("Event Code copied to clipboard", "Success", 1500)
     End Sub
     Private Sub contactSupport(sender As Object, e As RoutedEventArgs)

@@ -28,8 +28,7 @@ Public Class NotificationHubProxy
             _systemID = WindowsIdentity.GetCurrent().User.Value
 
             ' Retrieve hub connection URL from app configuration
-            Dim HubConnectionURL As String = GetHubConnectionURLFromAppConfig()
-            _hubURL = HubConnectionURL
+            _hubURL = GetHubConnectionURLFromAppConfig()
             CreateConnectionObject()
             ' Removing the handler before adding it keeps a single Closed subscription even if
             ' this runs again.
