@@ -273,7 +273,7 @@ Public Class ElectionAppStateManager
                     SaveParticipantsState(currentParticipants, categoryColors)
 
                 Else
-                    DiscardSessionSate()
+                    DiscardSessionState()
                 End If
             End SyncLock
 
@@ -487,7 +487,7 @@ Public Class ElectionAppStateManager
         End Try
     End Sub
 
-    Public Sub DiscardSessionSate()
+    Public Sub DiscardSessionState()
         Try
             _MyLocalPollService.RemoveData(_Location, QUESTIONS_KEY)
             _MyLocalPollService.RemoveData(_Location, PARTICIPANTS_KEY)

@@ -237,32 +237,32 @@ Partial Public Class MainWindow
                 AddHandler lstViewerControl.EditItem, AddressOf EditPollSession
             Next
 
-            RemoveHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHander
-            AddHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHander
+            RemoveHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHandler
+            AddHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHandler
 
             RemoveHandler PollsListViewerControl.ItemSourceChanged, AddressOf UpdatePollButtons
             AddHandler PollsListViewerControl.ItemSourceChanged, AddressOf UpdatePollButtons
 
-            RemoveHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHander
-            AddHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHander
+            RemoveHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHandler
+            AddHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHandler
 
             RemoveHandler TemplateListViewerControl.ItemSourceChanged, AddressOf UpdateTemplateButtons
             AddHandler TemplateListViewerControl.ItemSourceChanged, AddressOf UpdateTemplateButtons
 
-            RemoveHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHander
-            AddHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHander
+            RemoveHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHandler
+            AddHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHandler
 
             RemoveHandler ArchivedTemplateListViewerControl.ItemSourceChanged, AddressOf UpdateArchivedTemplateButtons
             AddHandler ArchivedTemplateListViewerControl.ItemSourceChanged, AddressOf UpdateArchivedTemplateButtons
 
-            RemoveHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHander
-            AddHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHander
+            RemoveHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHandler
+            AddHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHandler
 
             RemoveHandler ArchivedPollsListViewerControl.ItemSourceChanged, AddressOf UpdateArchivedPollButtons
             AddHandler ArchivedPollsListViewerControl.ItemSourceChanged, AddressOf UpdateArchivedPollButtons
 
-            RemoveHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHander
-            AddHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHander
+            RemoveHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHandler
+            AddHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHandler
 
             'Initialize Listview layout
             PollsListViewerControl.LayoutType = appSettingsMod.ListViewerLayoutType
@@ -289,7 +289,7 @@ Partial Public Class MainWindow
         End Try
     End Sub
 
-    Private Sub DeletedPollsListViewerControl_SelectionChangedHander(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
+    Private Sub DeletedPollsListViewerControl_SelectionChangedHandler(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
         If (SelectedItems IsNot Nothing AndAlso SelectedItems.Count > 0) Then
             btnRestoreDeletedPolls.IsEnabled = True
 
@@ -349,7 +349,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub ArchivedPollsListViewerControl_SelectionChangedHander(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
+    Private Sub ArchivedPollsListViewerControl_SelectionChangedHandler(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
         If (SelectedItems IsNot Nothing AndAlso SelectedItems.Count > 0) Then
             btnRestorePolls.IsEnabled = True
             btnDeletePolls.IsEnabled = True
@@ -361,7 +361,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub ArchivedTemplateListViewerControl_SelectionChangedHander(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
+    Private Sub ArchivedTemplateListViewerControl_SelectionChangedHandler(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
         If (SelectedItems IsNot Nothing AndAlso SelectedItems.Count > 0) Then
             btnRestoreTemplates.IsEnabled = True
         Else
@@ -370,7 +370,7 @@ Partial Public Class MainWindow
 
     End Sub
 
-    Private Sub TemplateListViewerControl_SelectionChangedHander(ByVal selecteditems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
+    Private Sub TemplateListViewerControl_SelectionChangedHandler(ByVal selecteditems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
 
         If (selecteditems IsNot Nothing AndAlso selecteditems.Count > 0) Then
             btnArchiveTemplates.IsEnabled = True
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
 
     End Sub
 
-    Private Sub PollsListViewerControl_SelectionChangedHander(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
+    Private Sub PollsListViewerControl_SelectionChangedHandler(ByVal SelectedItems As ObservableCollection(Of ListViewerControl.ListItemViewModel))
         ' Any change of selection in the polls list closes the open popup.
         HidePopup()
 

@@ -286,7 +286,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub SetConfirmationPopup(actionType As ConfirmAction)
         Try
-            glassYesNoPrompt.CancelButtonDelegateRef = AddressOf CancelButtonHanler
+            glassYesNoPrompt.CancelButtonDelegateRef = AddressOf CancelButtonHandler
             Select Case actionType
                 Case ConfirmAction.RestoreTemplates
                     glassYesNoPrompt.Subtitle = "Are you sure you want to do this?"
@@ -380,11 +380,11 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Cancel only sets _IsInMainWindow. This method does not hide the prompt.
     ''' </summary>
-    Private Sub CancelButtonHanler()
+    Private Sub CancelButtonHandler()
         Try
             _IsInMainWindow = True
         Catch ex As Exception
-            HandleException("MainWindow.CancelButtonHanler", ex)
+            HandleException("MainWindow.CancelButtonHandler", ex)
         End Try
     End Sub
 

@@ -371,7 +371,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Has no Try, so a lockbox failure propagates to the caller.
     ''' </summary>
-    Private Sub SaveEthenetInfoToLockBox(BaseIds As String, BaseIps As String)
+    Private Sub SaveEthernetInfoToLockBox(BaseIds As String, BaseIps As String)
         MyLockboxManager.PutString(LockboxKey_SaveEthernetId, BaseIds)
         MyLockboxManager.PutString(LockboxKey_SaveEthernetIp, BaseIps)
 

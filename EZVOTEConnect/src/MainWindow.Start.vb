@@ -85,7 +85,7 @@ Partial Public Class MainWindow
         AddHandler _MainWindowViewModelObj.HandleException, Sub(callerMessage, ex) HandleException(callerMessage, ex)
         AddHandler _MainWindowViewModelObj.TakeAction, AddressOf TakeAction
         AddHandler _MainWindowViewModelObj.GetEthernetInfo, AddressOf GetEthernetInfo
-        AddHandler _MainWindowViewModelObj.setLockBoxPropertiesForEthernet, AddressOf SaveEthenetInfoToLockBox
+        AddHandler _MainWindowViewModelObj.setLockBoxPropertiesForEthernet, AddressOf SaveEthernetInfoToLockBox
         AddHandler _MainWindowViewModelObj.BlockTemplate, Sub(templateId) BlockedTemplateIds.Add(templateId)
         AddHandler CommonComponents.MySubscriptionCloudServiceProxy.TwoFactorAuthValueChanged, Sub(value) TwoFactorAuth = value
     End Sub
@@ -129,11 +129,11 @@ Partial Public Class MainWindow
         glassYesNoPrompt.Visibility = Visibility.Collapsed
         EthernetInfoPopUp.Visibility = Visibility.Collapsed
         ExpirationWarningMsgContainer.Visibility = Visibility.Hidden
-        AddHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHander
-        AddHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHander
-        AddHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHander
-        AddHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHander
-        AddHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHander
+        AddHandler TemplateListViewerControl.SelectionChanged, AddressOf TemplateListViewerControl_SelectionChangedHandler
+        AddHandler ArchivedTemplateListViewerControl.SelectionChanged, AddressOf ArchivedTemplateListViewerControl_SelectionChangedHandler
+        AddHandler PollsListViewerControl.SelectionChanged, AddressOf PollsListViewerControl_SelectionChangedHandler
+        AddHandler ArchivedPollsListViewerControl.SelectionChanged, AddressOf ArchivedPollsListViewerControl_SelectionChangedHandler
+        AddHandler DeletedPollsListViewerControl.SelectionChanged, AddressOf DeletedPollsListViewerControl_SelectionChangedHandler
         ApplyListViewersDefaultSettings()
     End Sub
 
