@@ -73,7 +73,7 @@ Module CommonComponents
     ''' </summary>
     Dim _CacheBrandLogoRoot As String = PathsLocator.GetFolderPath(PathsLocator.LocationNames.BrandLogoImage)
     Dim _DefaultBrandLogoRoot As String = ConnectAppInstallDirRootPath & "\Resources\BrandLogo\Default\"
-    Dim _BrandLogoExtention As String = ".jpg"
+    Dim _BrandLogoExtension As String = ".jpg"
 #End Region
     Private _Loger As New Logging("Common")
     Public MyWebAppIdentifier As New SubscriptionModels.WebAppIdentifier(SubscriptionModels.WebAppIdentifier.WebAppIDEnumeration.DESKTOP_APP)
@@ -287,7 +287,7 @@ Module CommonComponents
         Try
             ' The cache file is keyed by the current user's access key. For example, key "ABC"
             ' gives root & "ABC_BrandLogo.jpg".
-            Dim TargetPath As String = _CacheBrandLogoRoot & GetCurrentLoggedInUserAccessKey() & "_BrandLogo" & _BrandLogoExtention
+            Dim TargetPath As String = _CacheBrandLogoRoot & GetCurrentLoggedInUserAccessKey() & "_BrandLogo" & _BrandLogoExtension
             If System.IO.File.Exists(TargetPath) Then
                 System.IO.File.Delete(TargetPath)
             End If
@@ -303,7 +303,7 @@ Module CommonComponents
             Dim imgBrandLogo As BitmapImage = Nothing
             Dim TargetPath As String = String.Empty
             Try
-                TargetPath = _CacheBrandLogoRoot & GetCurrentLoggedInUserAccessKey() & "_BrandLogo" & _BrandLogoExtention
+                TargetPath = _CacheBrandLogoRoot & GetCurrentLoggedInUserAccessKey() & "_BrandLogo" & _BrandLogoExtension
                 If System.IO.File.Exists(TargetPath) Then
                     imgBrandLogo = New BitmapImage()
                     Using stream = New FileStream(TargetPath, FileMode.Open, FileAccess.Read)

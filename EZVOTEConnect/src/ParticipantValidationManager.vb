@@ -223,7 +223,7 @@ Public Class ParticipantValidationManager
                 Return retVal
             End If
 
-            Dim tempVal As String = keypadTag
+            Dim tagContent As String = keypadTag
 
             Dim employeeTagPrefixLength As Integer = _EmployeeTagPrefix.Length
             Dim employeeTagPostfixLength As Integer = _EmployeeTagPostfix.Length
@@ -259,14 +259,14 @@ Public Class ParticipantValidationManager
                 If totalExpressionLength = keypadTag.Length Then
                     ' Only the middle part, without prefix and postfix, is checked against the
                     ' allowed characters.
-                    tempVal = keypadTag.Substring(employeeTagPrefixLength, actualFieldLength)
+                    tagContent = keypadTag.Substring(employeeTagPrefixLength, actualFieldLength)
                 Else
                     Return retVal
                 End If
             End If
             ' With no tag expression, the prefix and postfix are empty, so only the content of the
             ' whole tag is checked.
-            If keypadTag.Substring(0, employeeTagPrefixLength).Equals(_EmployeeTagPrefix, StringComparison.OrdinalIgnoreCase) AndAlso keypadTag.Substring(keypadTag.Length - employeeTagPostfixLength, employeeTagPostfixLength).Equals(_EmployeeTagPostfix, StringComparison.OrdinalIgnoreCase) AndAlso ((_AllowEmptyKeypadTag AndAlso tempVal.Length = 0) OrElse IsTagContentValid(tempVal, errorMessage)) Then
+            If keypadTag.Substring(0, employeeTagPrefixLength).Equals(_EmployeeTagPrefix, StringComparison.OrdinalIgnoreCase) AndAlso keypadTag.Substring(keypadTag.Length - employeeTagPostfixLength, employeeTagPostfixLength).Equals(_EmployeeTagPostfix, StringComparison.OrdinalIgnoreCase) AndAlso ((_AllowEmptyKeypadTag AndAlso tagContent.Length = 0) OrElse IsTagContentValid(tagContent, errorMessage)) Then
                 retVal = True
                 errorMessage = String.Empty
             Else
