@@ -254,12 +254,12 @@ Partial Public Class ElectionAppUserControl
     ''' Saves a screen shot of the participant's response feedback at a specified "slide ordinal"
     ''' </summary>
     Public Async Sub SaveScreenShot(SlideOrdinal As Integer)
-        Dim salvePath As String = _MyPollingSessionResourcesPath & "/Poll" & SlideOrdinal & "/"
+        Dim savePath As String = _MyPollingSessionResourcesPath & "/Poll" & SlideOrdinal & "/"
 
         If UseParticipantGrid OrElse UseParticipantAnswerGrid Then
-            Await ExportVoteDataAsScreenShotsAsync(salvePath)
+            Await ExportVoteDataAsScreenShotsAsync(savePath)
         Else
-            Await ExportAnswerGridVoteDataAsScreenShotsAsync(salvePath)
+            Await ExportAnswerGridVoteDataAsScreenShotsAsync(savePath)
         End If
     End Sub
 

@@ -31,7 +31,7 @@ Partial Public Class ElectionAppUserControl
             ' GroupBy before ToDictionary keeps only the first active online participant for each
             ' keypad ID, so two participants sharing a keypad ID do not throw on a duplicate key.
             ' Null entries are dropped first.
-            Dim activePaticipantsByKPID As Dictionary(Of Integer, GridParticipant) =
+            Dim activeParticipantsByKeypadID As Dictionary(Of Integer, GridParticipant) =
                 activeParticipants.Where(Function(p) p IsNot Nothing).GroupBy(Function(p) p.KeypadID).ToDictionary(Function(group) group.Key, Function(group) group.First())
             ' This map is built from every participant, not only the active ones. Blank or
             ' non-numeric serial numbers are skipped, and on a duplicate serial the first
@@ -76,7 +76,7 @@ Partial Public Class ElectionAppUserControl
                 Dim offlineOperations As New List(Of OnlineResponseOperation)
                 For Each response As HardwarePollingManager.Response In responses
                     Dim responseParticipant As GridParticipant = Nothing
-                    activePaticipantsByKPID.TryGetValue(response.KeypadID, responseParticipant)
+                    activeParticipantsByKeypadID.TryGetValue(response.KeypadID, responseParticipant)
                     If responseParticipant IsNot Nothing Then
                         offlineOperations.Add(New OnlineResponseOperation() With {
                             .OperationType = OnlineResponseOperationType.AddResponse,
@@ -87,7 +87,7 @@ Partial Public Class ElectionAppUserControl
                         ' When connected, each response is sent to the hub at once. When not, it
                         ' is held in LastOfflineResponses instead.
                         If Me.IsInternetConnceted Then
-                            Dim resonseVM As New PollHubProxyForWPF.ClickerParticipantResponseViewModel() With {
+                            Dim responseVM As New PollHubProxyForWPF.ClickerParticipantResponseViewModel() With {
                                   .AccessKey = Me.MyLocalCredential.JoinAccessKey,
                                   .ParticipantUniqueId = responseParticipant.KeypadSerialNumber,
                                   .AnswerOrdinal = response.SelectedAnswerOrdinal,
@@ -95,7 +95,7 @@ Partial Public Class ElectionAppUserControl
                                   .Timestamp = Date.UtcNow
                               }
 
-                            Me.CloudVoteProHubProxy.SendClickerParticipantResponse(resonseVM)
+                            Me.CloudVoteProHubProxy.SendClickerParticipantResponse(responseVM)
                             Me.LastOfflineResponses.Clear()
                         Else
                             ' RemoveAll before Add keeps at most one held response per serial

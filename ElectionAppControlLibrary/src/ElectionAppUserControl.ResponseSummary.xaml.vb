@@ -37,20 +37,20 @@ Partial Public Class ElectionAppUserControl
 
     End Sub
 
-    Private Sub RemoveResponsesNotEqualToMaxResponse(ByVal responseCollecttion As Dictionary(Of String, List(Of Response)),
+    Private Sub RemoveResponsesNotEqualToMaxResponse(ByVal responseCollection As Dictionary(Of String, List(Of Response)),
                                                      ByVal numberOfResponsesPerKeypad As Integer)
         Try
             Dim keys As Dictionary(Of String, List(Of Response)).KeyCollection
             ' A MaxVotes of 0 disables the filter.
             If numberOfResponsesPerKeypad = 0 Then Return
-            keys = responseCollecttion.Keys
+            keys = responseCollection.Keys
             For Each key As String In keys
                 'remove if the votes recorded are not equal to max vote
-                If responseCollecttion(key).Count <> numberOfResponsesPerKeypad Then
+                If responseCollection(key).Count <> numberOfResponsesPerKeypad Then
                     ' Lists are cleared rather than keys removed, because removing entries while
                     ' enumerating Keys would throw. A cleared keypad stays in the dictionary with
                     ' no votes.
-                    responseCollecttion(key).Clear()
+                    responseCollection(key).Clear()
                 End If
             Next
 
@@ -69,8 +69,8 @@ Partial Public Class ElectionAppUserControl
                 If MyMultiVoteDataManager Is Nothing Then Exit Sub
                 'check if Max fixed vote setting is ON
                 If CurrentMultiVoteSettings.IsFixedVotesRequired AndAlso Not IsPolling Then
-                    Dim responseCollecttion = MyMultiVoteDataManager.GetResponseDictionary(pollSlideOrdinal)
-                    RemoveResponsesNotEqualToMaxResponse(responseCollecttion, CurrentMultiVoteSettings.MaxVotes)
+                    Dim responseCollection = MyMultiVoteDataManager.GetResponseDictionary(pollSlideOrdinal)
+                    RemoveResponsesNotEqualToMaxResponse(responseCollection, CurrentMultiVoteSettings.MaxVotes)
                 End If
                 responses = MyMultiVoteDataManager.GetResponses(pollSlideOrdinal)
             Else
@@ -143,8 +143,8 @@ Partial Public Class ElectionAppUserControl
                 If MyMultiVoteDataManager Is Nothing Then Exit Sub
                 'check if Max fixed vote setting is ON
                 If CurrentMultiVoteSettings.IsFixedVotesRequired AndAlso Not IsPolling Then
-                    Dim responseCollecttion = MyMultiVoteDataManager.GetResponseDictionary(pollSlideOrdinal)
-                    RemoveResponsesNotEqualToMaxResponse(responseCollecttion, CurrentMultiVoteSettings.MaxVotes)
+                    Dim responseCollection = MyMultiVoteDataManager.GetResponseDictionary(pollSlideOrdinal)
+                    RemoveResponsesNotEqualToMaxResponse(responseCollection, CurrentMultiVoteSettings.MaxVotes)
                 End If
                 responses = MyMultiVoteDataManager.GetResponses(pollSlideOrdinal)
             Else

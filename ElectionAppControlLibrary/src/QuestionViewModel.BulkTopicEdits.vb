@@ -145,10 +145,10 @@ Partial Public Class QuestionViewModel
 
 
     Public Sub DeleteAllSelectedTopics()
-        Dim selectedToicCount = Me._questionList.Where(Function(x) x.IsSelected).Count
+        Dim selectedTopicCount = Me._questionList.Where(Function(x) x.IsSelected).Count
         ' The selection is queried again on each pass instead of enumerating the collection while
         ' DeleteQuestion runs. The loop runs at most the number of topics selected at the start.
-        For i = 1 To selectedToicCount
+        For i = 1 To selectedTopicCount
             Dim toDeleteTopic = Me._questionList.Where(Function(x) x.IsSelected).FirstOrDefault
             If toDeleteTopic IsNot Nothing Then
                 DeleteQuestion(toDeleteTopic)
