@@ -35,7 +35,7 @@ Partial Public Class ElectionAppUserControl
 
     Public Property LocalSettings() As VotingGridSideBarSettings
         Get
-            Return _LoclSettings
+            Return _LocalSettings
         End Get
         Set(value As VotingGridSideBarSettings)
 

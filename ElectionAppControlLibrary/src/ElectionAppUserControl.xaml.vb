@@ -132,7 +132,7 @@ Partial Public Class ElectionAppUserControl
     ''' </summary>
     Private Const AnswerGroupingDebounceMs As Integer = 150
     Private _IsPreviewGridShown As Boolean
-    Private _LoclSettings As VotingGridSideBarSettings
+    Private _LocalSettings As VotingGridSideBarSettings
     Private _ReviewQuestionState As QuestionState
 
     Private _RemoveLeastVoteGetter As Boolean

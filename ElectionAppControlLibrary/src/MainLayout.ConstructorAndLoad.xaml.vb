@@ -35,12 +35,12 @@ Partial Public Class MainLayout
     Dim notSelectedColor As New SolidColorBrush(ColorConverter.ConvertFromString("#FFC0C0C0"))
 
     'CSV Upload
-    Private _coninueWithPollingMode As PollingType = PollingType.None
+    Private _continueWithPollingMode As PollingType = PollingType.None
     ''' <summary>
-    ''' These parameters are held together with _coninueWithPollingMode so a polling mode can resume
+    ''' These parameters are held together with _continueWithPollingMode so a polling mode can resume
     ''' after the CSV step.
     ''' </summary>
-    Private _contnueWithMethodParams As New List(Of Object)
+    Private _continueWithMethodParams As New List(Of Object)
     Public Property SaveSessionReason As SaveSessionReasonEnum
 
 

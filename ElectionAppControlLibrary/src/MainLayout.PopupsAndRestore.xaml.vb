@@ -196,15 +196,15 @@ Partial Public Class MainLayout
         Try
             ' Each pending mode resumes the start that was put off for lack of participants. Any
             ' other mode does nothing.
-            Select Case _coninueWithPollingMode
+            Select Case _continueWithPollingMode
                 Case PollingType.Adhoc
                     StartAdhocPolling()
 
                 Case PollingType.Preload
                     ' The first saved parameter is passed on as an integer.
-                    PollInitiatedEvent_Handler(CInt(_contnueWithMethodParams?.FirstOrDefault()), IsAnonymous)
+                    PollInitiatedEvent_Handler(CInt(_continueWithMethodParams?.FirstOrDefault()), IsAnonymous)
                 Case PollingType.SpeakerQueue
-                    SQInitiatedEvent_Handler(CInt(_contnueWithMethodParams?.FirstOrDefault()))
+                    SQInitiatedEvent_Handler(CInt(_continueWithMethodParams?.FirstOrDefault()))
             End Select
         Catch ex As Exception
             HandleException(ex, "ContinueWithDemoParticipantList", False)

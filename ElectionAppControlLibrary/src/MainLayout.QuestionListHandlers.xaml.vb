@@ -149,7 +149,7 @@ Partial Public Class MainLayout
                 HighlightSelectedTab("AdhocPolling")
 
             Else
-                SetConinueWithParams(PollingType.Adhoc, -1)
+                SetContinueWithParams(PollingType.Adhoc, -1)
 
                 ' In demo mode a different popup is used, and its message text is set after the
                 ' popup is shown.

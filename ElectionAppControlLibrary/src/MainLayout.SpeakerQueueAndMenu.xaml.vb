@@ -227,7 +227,7 @@ Partial Public Class MainLayout
                     ParticipantListErrorMessage.Text = "Warning: There is NO participant list. Please add participants before starting speaker queue."
                     ' Records the speaker-queue mode and index so the start can be continued once
                     ' participants exist.
-                    SetConinueWithParams(PollingType.SpeakerQueue, QuestionIndex)
+                    SetContinueWithParams(PollingType.SpeakerQueue, QuestionIndex)
                 Else
                     MsgBox(PARTICIPANT_LIST_NOT_FOUND_SPEAKERS)
                 End If
@@ -240,10 +240,10 @@ Partial Public Class MainLayout
     ''' <summary>
     ''' Clear then Add leaves exactly one parameter, the question index.
     ''' </summary>
-    Private Sub SetConinueWithParams(pollingType As PollingType, questionIndex As Integer)
-        _coninueWithPollingMode = pollingType
-        _contnueWithMethodParams.Clear()
-        _contnueWithMethodParams.Add(questionIndex)
+    Private Sub SetContinueWithParams(pollingType As PollingType, questionIndex As Integer)
+        _continueWithPollingMode = pollingType
+        _continueWithMethodParams.Clear()
+        _continueWithMethodParams.Add(questionIndex)
     End Sub
 
     Public Sub PollInitiatedEvent_Handler(ByVal QuestionIndex As Integer, ByVal AnonymousPoll As Boolean)
@@ -301,7 +301,7 @@ Partial Public Class MainLayout
             Else
                 ' The continuation is stored before the popup so the poll can resume at this index
                 ' once a list exists.
-                SetConinueWithParams(PollingType.Preload, QuestionIndex)
+                SetContinueWithParams(PollingType.Preload, QuestionIndex)
                 If IsDemoMode Then
                     ShowPopup(MainLayoutPopupType.DemoNoParticipantListFound)
                     ParticipantListErrorMessage.Text = "Warning: There is NO participant list. Please add participants before starting polling session."
@@ -376,7 +376,7 @@ Partial Public Class MainLayout
                     _QuestionViewModel.setVotingGridSpeakerQueueProperties()
                     IsSpeakerqueueVotingGridInProgress = True
                 Else
-                    InitiazeSpeakerQueueOnMainScreen()
+                    InitializeSpeakerQueueOnMainScreen()
                 End If
             End If
         Catch ex As Exception
@@ -384,7 +384,7 @@ Partial Public Class MainLayout
         End Try
     End Sub
 
-    Private Sub InitiazeSpeakerQueueOnMainScreen()
+    Private Sub InitializeSpeakerQueueOnMainScreen()
         HideLeftMenuForSQOnly()
 
         _SpeakerQueueViewModel = New SpeakerQueueViewModel(_QuestionViewModel.QuestionList(_currentQuestionIndex), MyHardwarePollingManager,
@@ -420,14 +420,14 @@ Partial Public Class MainLayout
                     _QuestionViewModel.setVotingGridSpeakerQueueProperties()
                     IsSpeakerqueueVotingGridInProgress = True
                 Else
-                    InitiazeOnlineSpeakerQueueOnMainScreen(ElectionControl)
+                    InitializeOnlineSpeakerQueueOnMainScreen(ElectionControl)
                 End If
             End If
         Catch ex As Exception
             HandleException(ex, "MainLayout.StartSpeakerQueueFor_OnlineQuestion", True)
         End Try
     End Sub
-    Private Sub InitiazeOnlineSpeakerQueueOnMainScreen(ElectionControl As ElectionAppUserControl)
+    Private Sub InitializeOnlineSpeakerQueueOnMainScreen(ElectionControl As ElectionAppUserControl)
         HideLeftMenuForSQOnly()
         If Not IsNothing(_QuestionViewModel.QuestionList(_currentQuestionIndex)) Then
             _SpeakerQueueViewModel = New SpeakerQueueViewModel(_QuestionViewModel.QuestionList(_currentQuestionIndex), ElectionControl,

@@ -268,10 +268,10 @@ Optional ByVal PropertyName As String = "")
     ''' Commands built with a typed lambda expect an ElectionQuestion as the command parameter. The
     ''' other handlers ignore it or take it as Object.
     ''' </summary>
-    Private _EeditQuestionCmd As ICommand = New RelayCommand(Sub(i As ElectionQuestion) EditQuestion_Handler(i))
+    Private _EditQuestionCmd As ICommand = New RelayCommand(Sub(i As ElectionQuestion) EditQuestion_Handler(i))
     Public ReadOnly Property EditQuestionCommand As ICommand
         Get
-            Return _EeditQuestionCmd
+            Return _EditQuestionCmd
         End Get
     End Property
 
