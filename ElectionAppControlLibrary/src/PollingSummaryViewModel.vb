@@ -317,12 +317,12 @@ Public Class PollingSummaryViewModel
             If Not String.IsNullOrEmpty(ThresholdValue) Then
                 ' The getter appends "%", so it is trimmed off again before parsing. Val reads
                 ' only the leading number, so text like "abc" counts as 0.
-                Dim val2 As Double = Val(ThresholdValue.TrimEnd("%"c))
+                Dim thresholdPercent As Double = Val(ThresholdValue.TrimEnd("%"c))
                 ' Warning levels are 2 from 3% up, 1 from 1% up to below 3%, and 0 below 1%. For
                 ' example, "2.5" gives 1 and "0.9" gives 0.
-                If val2 >= 3 Then
+                If thresholdPercent >= 3 Then
                     ThresholdWarning = 2
-                ElseIf val2 >= 1 Then
+                ElseIf thresholdPercent >= 1 Then
                     ThresholdWarning = 1
                 Else
                     ThresholdWarning = 0

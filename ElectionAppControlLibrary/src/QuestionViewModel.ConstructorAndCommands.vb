@@ -181,13 +181,13 @@ Optional ByVal PropertyName As String = "")
                 ' Each item's selection flag is captured before the two replacements and written
                 ' back afterwards. Each item therefore ends up with the flag it had, even if a
                 ' bound list alters the flags while the items are being replaced.
-                Dim itema As Boolean = _questionList(swapedWithIndex).IsSelected
-                Dim itemb As Boolean = _questionList(swapedToIndex).IsSelected
+                Dim withItemSelected As Boolean = _questionList(swapedWithIndex).IsSelected
+                Dim toItemSelected As Boolean = _questionList(swapedToIndex).IsSelected
                 Dim temp As ElectionQuestion = _questionList(swapedWithIndex)
                 _questionList(swapedWithIndex) = _questionList(swapedToIndex)
                 _questionList(swapedToIndex) = temp
-                _questionList(swapedWithIndex).IsSelected = itemb
-                _questionList(swapedToIndex).IsSelected = itema
+                _questionList(swapedWithIndex).IsSelected = toItemSelected
+                _questionList(swapedToIndex).IsSelected = withItemSelected
 
             End If
             ' This renumbers the questions even when one slot held Nothing and no swap took place.
