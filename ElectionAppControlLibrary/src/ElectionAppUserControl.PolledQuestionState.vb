@@ -392,10 +392,10 @@ Partial Public Class ElectionAppUserControl
         Return sortDelegate
     End Function
 
-    Private Sub SaveParticipantsInfo(targerSessionKey As String, Optional participantsSnapshot As List(Of GridParticipant) = Nothing)
+    Private Sub SaveParticipantsInfo(targetSessionKey As String, Optional participantsSnapshot As List(Of GridParticipant) = Nothing)
         Try
             If _MyLocalPollService Is Nothing Then Return
-            Dim currentParticipants As BindingList(Of PollModels.Participant) = _MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, targerSessionKey)
+            Dim currentParticipants As BindingList(Of PollModels.Participant) = _MyLocalPollService.GetPollingSessionParticipants(MyLocalCredential, targetSessionKey)
             Dim newParticipants As New List(Of PollModels.Participant)()
             ' A snapshot taken by the caller is used if given. Otherwise the current grid
             ' participants are copied.
@@ -420,7 +420,7 @@ Partial Public Class ElectionAppUserControl
 
             ' The service is called only when at least one participant was built above.
             If newParticipants.Any() Then
-                _MyLocalPollService.RegisterParticipantsToPollingSession(MyLocalCredential, currentParticipants.ToList(), newParticipants, targerSessionKey)
+                _MyLocalPollService.RegisterParticipantsToPollingSession(MyLocalCredential, currentParticipants.ToList(), newParticipants, targetSessionKey)
             End If
         Catch ex As Exception
             HandleException(ex, "SaveParticipantsInfo()", False)

@@ -172,7 +172,7 @@ Partial Public Class ElectionAppUserControl
         Return _MyLocalPollService IsNot Nothing
     End Function
 
-    Public Sub SetPollingSession(ByVal pollSession As Session, localCredientials As Credential, Optional PolledCount As Integer = 0)
+    Public Sub SetPollingSession(ByVal pollSession As Session, localCredentials As Credential, Optional PolledCount As Integer = 0)
         Try
 
             _MyPollingSession = pollSession

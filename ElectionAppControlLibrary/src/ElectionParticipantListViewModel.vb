@@ -160,9 +160,9 @@ Public Class ElectionParticipantListViewModel
         Return weight
     End Function
 
-    Public Sub setListItemSource(manageCloumnsMetaData As GlobalListMetaDataGetViewModel)
-        ManageColumnsData = manageCloumnsMetaData.GlobalListMetaData
-        GlobalListId = manageCloumnsMetaData.GlobalListId
+    Public Sub setListItemSource(manageColumnsMetaData As GlobalListMetaDataGetViewModel)
+        ManageColumnsData = manageColumnsMetaData.GlobalListMetaData
+        GlobalListId = manageColumnsMetaData.GlobalListId
     End Sub
 
     Public Property ManageColumnsData() As List(Of GlobalListMetaDataGetHelperViewModel)

@@ -49,9 +49,9 @@ Partial Public Class MainLayout
     ''' This function set the column data received from Event Handler to the 
     ''' Column Manager List Item Source
     ''' </summary>
-    ''' <param name="manageCloumnsMetaData"></param>
-    Public Sub setColumnManagerSource(manageCloumnsMetaData As CloudVoteAPIViewModels.ViewModels.ParticipantList.GlobalListMetaDataGetViewModel)
-        ElectionParticipantListViewModel.setListItemSource(manageCloumnsMetaData)
+    ''' <param name="manageColumnsMetaData"></param>
+    Public Sub setColumnManagerSource(manageColumnsMetaData As CloudVoteAPIViewModels.ViewModels.ParticipantList.GlobalListMetaDataGetViewModel)
+        ElectionParticipantListViewModel.setListItemSource(manageColumnsMetaData)
     End Sub
 
     Public Sub SetOfflineSupport(status As Boolean)
