@@ -159,7 +159,6 @@ Public Class ModeratorViewModel
         Dim pollHubService As New PollingHubService
 
         Dim invitationViewModel As ModeratorsSendInvitationViewModel = New ModeratorsSendInvitationViewModel()
-        Dim modeeratorlist As New List(Of Integer)
         ' Only the Ids of selected moderators are sent; with nothing selected an empty list is
         ' passed.
         invitationViewModel.ModeratorIdList = ModeratorList.Where(Function(x) x.IsSelected).Select(Function(t) t.Id).ToList()
