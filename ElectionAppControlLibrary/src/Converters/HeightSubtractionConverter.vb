@@ -13,8 +13,8 @@ Public Class HeightSubtractionConverter
         End If
 
         ' Late-bound subtraction, e.g. 300 and 40 give 260. Results below zero are clamped to 0.
-        Dim additionHeight = value - parameter
-        Return If(additionHeight >= 0, additionHeight, 0)
+        Dim remainingHeight = value - parameter
+        Return If(remainingHeight >= 0, remainingHeight, 0)
 
     End Function
 

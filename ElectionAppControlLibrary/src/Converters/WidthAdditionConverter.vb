@@ -13,8 +13,8 @@ Public Class WidthAdditionConverter
         End If
 
         ' Late-bound subtraction, e.g. 150 and 20 give 130. Results below zero are clamped to 0.
-        Dim additionWidth = value - parameter
-        Return If(additionWidth >= 0, additionWidth, 0)
+        Dim remainingWidth = value - parameter
+        Return If(remainingWidth >= 0, remainingWidth, 0)
 
     End Function
 
