@@ -1964,11 +1964,9 @@ Public Class ElectionParticipantListViewModel
     ''' </summary>
     Private Function SortOfflineParticipant(participants As ObservableCollection(Of GridParticipant))
         If SortOfflineDir = ListSortDirection.Ascending Then
-            Dim temp = participants.OrderBy(Function(t) t.GetType().GetProperty(SortOfflineBy).GetValue(t, Nothing)).ToList()
-            ParticipantList = New ObservableCollection(Of GridParticipant)(temp)
+            ParticipantList = New ObservableCollection(Of GridParticipant)(participants.OrderBy(Function(t) t.GetType().GetProperty(SortOfflineBy).GetValue(t, Nothing)).ToList())
         Else
-            Dim temp = participants.OrderByDescending(Function(t) t.GetType().GetProperty(SortOfflineBy).GetValue(t, Nothing)).ToList()
-            ParticipantList = New ObservableCollection(Of GridParticipant)(temp)
+            ParticipantList = New ObservableCollection(Of GridParticipant)(participants.OrderByDescending(Function(t) t.GetType().GetProperty(SortOfflineBy).GetValue(t, Nothing)).ToList())
         End If
         FilteredParticipants.Filter = AddressOf Filter
     End Function
@@ -1988,8 +1986,7 @@ Public Class ElectionParticipantListViewModel
             group.HeaderText = c.Key
             group.GroupItems = New ObservableCollection(Of GridParticipant)
             ' Membership is tested against the value of column col only.
-            Dim temp = lst.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
-            For Each t In temp
+            For Each t In lst.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
                 group.GroupItems.Add(t)
             Next
             source.Add(group)
@@ -2015,8 +2012,7 @@ Public Class ElectionParticipantListViewModel
                 .GroupItems = New ObservableCollection(Of GridParticipant)
                 }
 
-            Dim temp = participantList.Where(Function(p) p.Category = c.Key)
-            For Each t In temp
+            For Each t In participantList.Where(Function(p) p.Category = c.Key)
                 group.GroupItems.Add(t)
             Next
             source.Add(group)
@@ -2036,8 +2032,7 @@ Public Class ElectionParticipantListViewModel
             group.HeaderText = c.Key
             group.GroupItems = New ObservableCollection(Of GridParticipant)
 
-            Dim temp = participantList.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
-            For Each t In temp
+            For Each t In participantList.Where(Function(p) p.Descriptors.ContainsKey(col) AndAlso p.Descriptors(col) = c.Key)
                 group.GroupItems.Add(t)
             Next
             source.Add(group)
@@ -2063,8 +2058,7 @@ Public Class ElectionParticipantListViewModel
                 .GroupItems = New ObservableCollection(Of GridParticipant)
                 }
 
-            Dim temp = participants.Where(Function(p) p.Category = c.Key)
-            For Each t In temp
+            For Each t In participants.Where(Function(p) p.Category = c.Key)
                 group.GroupItems.Add(t)
             Next
             source.Add(group)
