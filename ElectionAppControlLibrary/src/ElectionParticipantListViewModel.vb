@@ -1594,21 +1594,21 @@ Public Class ElectionParticipantListViewModel
 
             Dim row As New List(Of String)
             For Each col As DataColumn In ParticipantsData.Columns
-                Dim temp As String = String.Empty
-                If participant.TryGetValue(col.ColumnName, temp) Then
+                Dim cellValue As String = String.Empty
+                If participant.TryGetValue(col.ColumnName, cellValue) Then
                     Dim value As Integer
                     ' Integer values are zero-padded, five digits for numeric columns and Keypad
                     ' ID and three for Weight. For example "42" becomes "00042" and a weight of
                     ' "2" becomes "002". Values with a fraction, such as "1.5", are stored
                     ' unchanged, and D5 never truncates longer numbers.
-                    If Integer.TryParse(temp, value) Then
+                    If Integer.TryParse(cellValue, value) Then
                         If NumericColumns.Contains(col.ColumnName) OrElse col.ColumnName = "Keypad ID" Then
-                            temp = value.ToString("D5")
+                            cellValue = value.ToString("D5")
                         ElseIf col.ColumnName = "Weight" Then
-                            temp = value.ToString("D3")
+                            cellValue = value.ToString("D3")
                         End If
                     End If
-                    row.Add(temp)
+                    row.Add(cellValue)
                 Else
                     row.Add(String.Empty)
                 End If
@@ -1768,7 +1768,7 @@ Public Class ElectionParticipantListViewModel
     Public Function GetParticipantList() As List(Of GridParticipant)
         _LogerTest.LogInformation("GetParticipantList()", "Start")
         Dim participants As New List(Of GridParticipant)
-        Dim temp As String = String.Empty
+        Dim cellValue As String = String.Empty
         If OnlineSession Then
             For Each TempParticipant In currentParticipantList
                 Dim p = New GridParticipant
@@ -1784,14 +1784,14 @@ Public Class ElectionParticipantListViewModel
                 p.LN = FNLN.Item2
                 p.KeypadSerialNumberStr = "Online"
                 For Each col In AllColumns
-                    temp = ""
-                    If TempParticipant.Value.TryGetValue(col, temp) AndAlso (NumericColumns.Contains(col) OrElse col = "Keypad ID") Then
+                    cellValue = ""
+                    If TempParticipant.Value.TryGetValue(col, cellValue) AndAlso (NumericColumns.Contains(col) OrElse col = "Keypad ID") Then
                         ' The "0" string converts to the Char '0'. "42" becomes "0000042", and
                         ' values of seven or more characters are left unchanged. Padding applies
                         ' only to numeric columns and Keypad ID.
-                        temp = If(String.IsNullOrEmpty(temp), "", temp.PadLeft(7, "0"))
+                        cellValue = If(String.IsNullOrEmpty(cellValue), "", cellValue.PadLeft(7, "0"))
                     End If
-                    p.Descriptors(col) = temp
+                    p.Descriptors(col) = cellValue
                 Next
                 participants.Add(p)
             Next
@@ -1851,7 +1851,7 @@ Public Class ElectionParticipantListViewModel
     Public Function GetHybridParticipantList(requiredCols As List(Of String)) As List(Of GridParticipant)
         _LogerTest.LogInformation("GetHybridParticipantList()", "Start")
         Dim participants As New List(Of GridParticipant)
-        Dim temp As String = String.Empty
+        Dim cellValue As String = String.Empty
         Try
             If (Not (requiredCols Is Nothing)) And requiredCols.Count > 0 Then
                 requiredCols.Add("Weight")
@@ -1885,11 +1885,11 @@ Public Class ElectionParticipantListViewModel
                 End If
 
                 For Each col In requiredCols
-                    temp = ""
-                    If TempParticipant.Value.TryGetValue(col, temp) AndAlso (NumericColumns.Contains(col) OrElse col = "Keypad ID") Then
-                        temp = If(String.IsNullOrEmpty(temp), "", temp.PadLeft(7, "0"))
+                    cellValue = ""
+                    If TempParticipant.Value.TryGetValue(col, cellValue) AndAlso (NumericColumns.Contains(col) OrElse col = "Keypad ID") Then
+                        cellValue = If(String.IsNullOrEmpty(cellValue), "", cellValue.PadLeft(7, "0"))
                     End If
-                    p.Descriptors(col) = temp
+                    p.Descriptors(col) = cellValue
                 Next
                 participants.Add(p)
             Next
