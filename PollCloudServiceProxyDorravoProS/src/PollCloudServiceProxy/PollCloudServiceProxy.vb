@@ -991,25 +991,25 @@ Public Class PollCloudServiceProxy
 
     Private Function ToWCFMergedAnswerResponseSummary(ByVal ClientMergedAnswerResponseSummary As OutcomesModels.MergedAnswerResponseSummary) As DorravoProServiceReference.MergedAnswerResponseSummary
 
-        Dim ResultWCFWCFMergedAnswerResponseSummary As New DorravoProServiceReference.MergedAnswerResponseSummary
+        Dim ResultWCFMergedAnswerResponseSummary As New DorravoProServiceReference.MergedAnswerResponseSummary
 
         Try
 
             With ClientMergedAnswerResponseSummary
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerGroupName = .AnswerGroupName
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerIsCorrect = .AnswerIsCorrect
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerLabel = .AnswerLabel
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerOrdinal = .AnswerOrdinal
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerPoints = .AnswerPoints
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerText = .AnswerText
-                ResultWCFWCFMergedAnswerResponseSummary.AnswerWeight = .AnswerWeight
-                ResultWCFWCFMergedAnswerResponseSummary.ResponseCount = .ResponseCount
+                ResultWCFMergedAnswerResponseSummary.AnswerGroupName = .AnswerGroupName
+                ResultWCFMergedAnswerResponseSummary.AnswerIsCorrect = .AnswerIsCorrect
+                ResultWCFMergedAnswerResponseSummary.AnswerLabel = .AnswerLabel
+                ResultWCFMergedAnswerResponseSummary.AnswerOrdinal = .AnswerOrdinal
+                ResultWCFMergedAnswerResponseSummary.AnswerPoints = .AnswerPoints
+                ResultWCFMergedAnswerResponseSummary.AnswerText = .AnswerText
+                ResultWCFMergedAnswerResponseSummary.AnswerWeight = .AnswerWeight
+                ResultWCFMergedAnswerResponseSummary.ResponseCount = .ResponseCount
             End With
         Catch ex As Exception
             HandleException(ex, "ToWCFWCFMergedAnswerResponseSummary()")
         End Try
 
-        Return ResultWCFWCFMergedAnswerResponseSummary
+        Return ResultWCFMergedAnswerResponseSummary
 
     End Function
 
