@@ -127,17 +127,17 @@ Public Class CloudVoteAPIClient
     ''' millisecond. Day 45 at millisecond 7 gives "045007".
     ''' </summary>
     Private Function GenerateNewKey() As String
-        Dim yDClean As String = Now.DayOfYear
+        Dim dayOfYear As String = Now.DayOfYear
         Dim ms As String = Now.Millisecond()
 
-        Select yDClean.Length()
+        Select dayOfYear.Length()
             Case 1
-                yDClean = "00" & yDClean
+                dayOfYear = "00" & dayOfYear
             Case 2
-                yDClean = "0" & yDClean
+                dayOfYear = "0" & dayOfYear
             Case 3
             Case Else
-                yDClean = "000"
+                dayOfYear = "000"
         End Select
 
         Select ms.Length()
@@ -150,7 +150,7 @@ Public Class CloudVoteAPIClient
                 ms = "000"
         End Select
 
-        Return yDClean & ms
+        Return dayOfYear & ms
 
     End Function
 
@@ -2093,7 +2093,7 @@ Public Class CloudVoteAPIClient
 
     Public Function IsServerUpdated() As Boolean
         Dim APIResponse As New Dictionary(Of String, Object)
-        Dim serverData As Boolean = False
+        Dim serverUpdated As Boolean = False
         Try
             Using client As New ProxyAwareHttpClient(_IsAutoProxy, New HttpClientHandler, _proxyAddress, _Proxyport, _Proxyusername, _Proxypasswd, True)
                 client.BaseAddress = New Uri(_ApiBaseUri)
@@ -2102,7 +2102,7 @@ Public Class CloudVoteAPIClient
                 Dim response As HttpResponseMessage = client.GetAsync("api/values/latest").Result
                 APIResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
                 If IsValidResponse(APIResponse) Then
-                    serverData = JsonConvert.DeserializeObject(Of ServerStatus)(APIResponse("data").ToString).isUpdated
+                    serverUpdated = JsonConvert.DeserializeObject(Of ServerStatus)(APIResponse("data").ToString).isUpdated
                 End If
             End Using
         Catch ex As Exception
@@ -2110,7 +2110,7 @@ Public Class CloudVoteAPIClient
             _Loger.LogException("IsServerUpdated", ex)
         End Try
 
-        Return serverData
+        Return serverUpdated
     End Function
     Public Function GetSystemGeneratedTags() As List(Of MelreTor.ViewModels.Tag.TagGetViewModel)
         Dim APIResponse As Dictionary(Of String, Object)
@@ -2547,7 +2547,7 @@ Public Class CloudVoteAPIClient
 #Region "Build Management Methods"
     Public Function GetEZVoteConnectBuildByBuildNumber(ByVal buildNumber As String) As EZVoteConnectBuildViewModel
         Dim APIResponse As Dictionary(Of String, Object) = Nothing
-        Dim EZVCBvM As EZVoteConnectBuildViewModel = Nothing
+        Dim build As EZVoteConnectBuildViewModel = Nothing
 
         Try
             Using client As New ProxyAwareHttpClient(_IsAutoProxy, New HttpClientHandler, _proxyAddress, _Proxyport, _Proxyusername, _Proxypasswd, True)
@@ -2564,7 +2564,7 @@ Public Class CloudVoteAPIClient
                 response = client.GetAsync("api/ezvoteconnect/build/by/buildnumber/" & buildNumber).Result
                 APIResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
                 If IsValidResponse(APIResponse) Then
-                    EZVCBvM = JsonConvert.DeserializeObject(Of EZVoteConnectBuildViewModel)(APIResponse("data").ToString)
+                    build = JsonConvert.DeserializeObject(Of EZVoteConnectBuildViewModel)(APIResponse("data").ToString)
                 End If
 
             End Using
@@ -2572,7 +2572,7 @@ Public Class CloudVoteAPIClient
             ' Any failure, including no network, gives Nothing.
             Return Nothing
         End Try
-        Return EZVCBvM
+        Return build
     End Function
     Public Function GetEZVoteConnectLatestBuild() As EZVoteConnectBuildViewModel
         Dim latestEZVCBvm As EZVoteConnectBuildViewModel = Nothing
@@ -2647,7 +2647,7 @@ Public Class CloudVoteAPIClient
         _Loger.LogInformation("UpdateSubscriptionSettings", "started against: " & subscriptionSetting.SubscriptionId.ToString())
 
 
-        Dim SubsribtionSetUpdateRes As Dictionary(Of String, Object)
+        Dim settingsUpdateResponse As Dictionary(Of String, Object)
 
         Dim ret As Boolean = False
 
@@ -2660,11 +2660,11 @@ Public Class CloudVoteAPIClient
             SetDefaultHeaders(client)
 
             Dim response As HttpResponseMessage = Await client.PutAsJsonAsync("api/subscription/setting/update", subscriptionSetting)
-            SubsribtionSetUpdateRes = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
-            If IsValidResponse(SubsribtionSetUpdateRes) Then
+            settingsUpdateResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
+            If IsValidResponse(settingsUpdateResponse) Then
                 ret = True
             Else
-                _Loger.LogInformation("UpdateTemplateSettings", "No valid response... Message: " & SubsribtionSetUpdateRes("error").ToString)
+                _Loger.LogInformation("UpdateTemplateSettings", "No valid response... Message: " & settingsUpdateResponse("error").ToString)
             End If
             _Loger.LogInformation("UpdateTemplateSettings", "end")
         End Using
