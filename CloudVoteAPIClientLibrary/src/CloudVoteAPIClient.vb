@@ -92,7 +92,6 @@ Public Class CloudVoteAPIClient
     ''' every instance.
     ''' </summary>
     Private Sub SetAPInAppBaseURL()
-        Dim EZVoteProAppDirDirPath As String = String.Empty
         Try
             Dim _serializer As ObjectSerializer = New ObjectSerializer
             Dim settings = _serializer.DeserializeFromFile(Of MelreTor.ViewModels.Subscription.SubscriptionSettingsGetViewModel)(AppConfigXMLFilePath)
