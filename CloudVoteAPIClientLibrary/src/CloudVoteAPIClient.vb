@@ -509,7 +509,7 @@ Public Class CloudVoteAPIClient
     Private Function GetResponsesPerAnswer(ByVal responses As List(Of MelreTor.ViewModels.Polling.ParticipantResponseViewModel)) As BindingList(Of Integer)
 
         Dim ret As BindingList(Of Integer) = New BindingList(Of Integer)
-        Dim cnt As Object = Nothing
+        Dim cnt As Integer
 
         ' Always returns exactly ten entries, even when there are no responses.
         For i As Integer = 0 To 9
@@ -518,7 +518,7 @@ Public Class CloudVoteAPIClient
             ' Bucket i counts responses whose AnswerOrdinal is i + 1, so only ordinals 1 to 10
             ' are counted. Ordinals [1, 1, 3] give 2, 0, 1, then seven zeros.
             cnt = responses.Where(Function(response As MelreTor.ViewModels.Polling.ParticipantResponseViewModel) response.AnswerOrdinal = i + 1).Count()
-            ret.Add(CInt(cnt))
+            ret.Add(cnt)
         Next
 
         Return ret
