@@ -18,8 +18,7 @@ namespace ClassConverter
         {
             // The MessageBackgroundColor field holds the background style name, such as
             // "DarkGlass", not a colour value.
-            var newTemplateSettings =
-                new MelreTor.ViewModels.Template.TemplateSettingGetViewModel
+            return new MelreTor.ViewModels.Template.TemplateSettingGetViewModel
                 {
                     MessageBackgroundColor = GetBackgroundStyleString(templateSettings.BackgroundStyle),
                     ChartLabelType = GetChartLabelTypeString(templateSettings.ChartLabelType),
@@ -49,8 +48,6 @@ namespace ClassConverter
                     KeepAliveTimeoutDays = templateSettings.KeepAliveTimeoutDays,
                     MessageText = templateSettings.PleaseVoteNowMessage
                 };
-
-            return newTemplateSettings;
         }
 
         /// <summary>
@@ -108,7 +105,7 @@ namespace ClassConverter
         {
             // Values pass through unchanged apart from the enum parses and the message text
             // fallback.
-            var newTemplateSettings = new PollModels.TemplateSettings
+            return new PollModels.TemplateSettings
             {
                 BackgroundStyle = GetBackgroundStyleEnum(templateSettings.MessageBackgroundColor),
                 ChartLabelType = GetChartLabelTypeEnum(templateSettings.ChartLabelType),
@@ -138,8 +135,6 @@ namespace ClassConverter
                 PleaseVoteNowMessage = string.IsNullOrEmpty(templateSettings.MessageText) ? "Please Vote Now" : templateSettings.MessageText,
                 LastModifiedDateTime = templateSettings.LastModifiedDate
             };
-
-            return newTemplateSettings;
         }
 
         /// <summary>
