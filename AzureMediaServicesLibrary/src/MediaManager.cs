@@ -44,9 +44,7 @@ namespace AzureMediaServicesLibrary
 
             // The job is only submitted, not awaited, so this output asset is returned before
             // encoding finishes.
-            var TargetEncodedOutputAsset = myJob.OutputMediaAssets[0];
-
-            return TargetEncodedOutputAsset;
+            return myJob.OutputMediaAssets[0];
         }
 
         // Adaptive 1080p encoding is not supported; always returns null.
@@ -71,28 +69,20 @@ namespace AzureMediaServicesLibrary
         // Gets an IAsset based on an Id
         private IAsset GetAsset(string TargetAssetID)
         {
-            IAsset TargetAsset = null;
-
             // Returns null when no asset has this id.
-            TargetAsset = (from item in MyCloudMediaContext.Assets
+            return (from item in MyCloudMediaContext.Assets
                      where item.Id == TargetAssetID
                      select item).FirstOrDefault();
-
-            return TargetAsset;
         }
 
         // Gets an IAsset based on an Asset Name
         private IAsset GetAssetByName(string TargetAssetName)
         {
-            IAsset TargetAsset = null;
-
             // When several assets share the name, the first one returned by the query is used;
             // null when none match.
-            TargetAsset = (from item in MyCloudMediaContext.Assets
+            return (from item in MyCloudMediaContext.Assets
                            where item.Name == TargetAssetName
                            select item).FirstOrDefault();
-
-            return TargetAsset;
         }
 
         // Get Url to asset on AzureMedia Service
@@ -147,10 +137,7 @@ namespace AzureMediaServicesLibrary
         public string GetAssetPublishUrlUsingAssetName(string TargetAssetName)
         {
             // Lookup Asset By Name
-            IAsset TargetAsset = null;
-            TargetAsset = GetAssetByName(TargetAssetName);
-
-            return GetAssetPublishUrl(TargetAsset);
+            return GetAssetPublishUrl(GetAssetByName(TargetAssetName));
         }
 
         // Download Asset To File
