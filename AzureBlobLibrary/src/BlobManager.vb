@@ -370,7 +370,6 @@ Public Class BlobManager
             End If
             BlobFile = TargetContainer.GetBlobReference(BlobPath)
             Try
-                Dim BlobRQ As New BlobRequestOptions()
                 BlobFile.DownloadToFile(FilePath)
             Catch ex As Exception
                 Throw New Exception("DownloadToFile(" & FilePath & ") BlobName=" & BlobPath, ex)
