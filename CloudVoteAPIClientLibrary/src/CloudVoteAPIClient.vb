@@ -2238,8 +2238,7 @@ Public Class CloudVoteAPIClient
     End Function
 
     Public Function UpdatGlobalListColumnData(updateModel As CloudVoteAPIViewModels.ViewModels.ParticipantList.GlobalListMetaDataUpdateViewModel) As Boolean
-        Dim APIResponse As Dictionary(Of String, Object) = Post("api/participant/management/globaList/metaData/update", updateModel)
-        Return IsValidResponse(APIResponse)
+        Return IsValidResponse(Post("api/participant/management/globaList/metaData/update", updateModel))
     End Function
 
     Public Function GetParticipantGroup(id As Integer) As DorravoCoreAPI.ViewModels.ParticipantList.GetParticipantListViewModel
@@ -2268,8 +2267,7 @@ Public Class CloudVoteAPIClient
             Dim viewModel As New List(Of DorravoCoreAPI.ViewModels.ParticipantManagement.ParticipantDataAddViewModel)
             ' Each participant gets one new GUID that is shared by all of its fields, so the
             ' server can group the fields back into one person.
-            Dim uKey = System.Guid.NewGuid()
-            Dim uid As String = uKey.ToString()
+            Dim uid As String = System.Guid.NewGuid().ToString()
             For Each field In participant
                 viewModel.Add(New DorravoCoreAPI.ViewModels.ParticipantManagement.ParticipantDataAddViewModel With {.Key = field.Key, .Value = field.Value, .WeightedResponse = 1.0, .ParticipantUniqueId = uid})
             Next
@@ -2288,13 +2286,11 @@ Public Class CloudVoteAPIClient
     End Function
 
     Public Function CreateParticipantGroup(group As DorravoCoreAPI.ViewModels.ParticipantManagement.ParticipantGroupAddViewModel) As Boolean
-        Dim APIResponse As Dictionary(Of String, Object) = Post("api/participant/management/participantGroup/create", group)
-        Return IsValidResponse(APIResponse)
+        Return IsValidResponse(Post("api/participant/management/participantGroup/create", group))
     End Function
 
     Public Function AddParticipantsToGroup(gpavm As DorravoCoreAPI.ViewModels.ParticipantManagement.GroupParticipantAddViewModel) As Boolean
-        Dim APIResponse As Dictionary(Of String, Object) = Post("api/participant/management/participantGroup/participant/add", gpavm)
-        Return IsValidResponse(APIResponse)
+        Return IsValidResponse(Post("api/participant/management/participantGroup/participant/add", gpavm))
     End Function
 
     Public Function AdhocSlide(ByVal slide As MelreTor.ViewModels.Template.SlideViewModel) As MelreTor.ViewModels.Template.SlideGetViewModel
@@ -2357,8 +2353,7 @@ Public Class CloudVoteAPIClient
         Next
 
 
-        Dim result As Dictionary(Of String, Object) = Post("api/participant/management/participantGroup/metaData/update", updateViewModel)
-        Return IsValidResponse(result)
+        Return IsValidResponse(Post("api/participant/management/participantGroup/metaData/update", updateViewModel))
     End Function
 
     Public Function GetJoinedParticipantInfo(ByVal PollingParticipantId As String) As Dictionary(Of String, Object)
