@@ -12,7 +12,7 @@ Imports PollModels
 
 Namespace MelvoZa
 ''' <summary>
-''' Interaction logic for u.xaml
+''' Interaction logic for AppScreen.xaml
 ''' </summary>
 Partial Public Class AppScreen
     Inherits System.Windows.Window
