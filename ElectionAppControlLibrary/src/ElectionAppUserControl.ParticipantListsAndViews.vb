@@ -2,7 +2,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports PollModels
 
-' Members of ElectionAppUserControl that its pieces use and none of them holds.
+' Participant lists, grid type and countdown view of ElectionAppUserControl.
 Partial Public Class ElectionAppUserControl
 
     ''' <summary>
