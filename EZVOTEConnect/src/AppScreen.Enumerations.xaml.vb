@@ -43,7 +43,7 @@ Imports System.Net.Sockets
 
 Namespace MelvoZa
 ''' <summary>
-''' Interaction logic for Connect.xaml. 
+''' Interaction logic for AppScreen.xaml. 
 ''' </summary>
 Partial Public Class AppScreen
     Inherits Window
