@@ -470,10 +470,10 @@ Partial Public Class AppScreen
         UpdateParticipantGrid("", 0)
         ' The long operation popup is hidden 10 seconds later, and the tick handler stops the
         ' timer, so it fires once.
-        Timer1.Interval = TimeSpan.FromSeconds(10)
-        RemoveHandler Timer1.Tick, AddressOf StopSessionTimer_Tick
-        AddHandler Timer1.Tick, AddressOf StopSessionTimer_Tick
-        Timer1.Start()
+        StopSessionTimer.Interval = TimeSpan.FromSeconds(10)
+        RemoveHandler StopSessionTimer.Tick, AddressOf StopSessionTimer_Tick
+        AddHandler StopSessionTimer.Tick, AddressOf StopSessionTimer_Tick
+        StopSessionTimer.Start()
 
     End Sub
 
@@ -501,15 +501,15 @@ Partial Public Class AppScreen
 
         ' Removing the tick handler before adding it keeps a single handler when this runs again
         ' from StopHybridSession_clicked.
-        Timer1.Interval = TimeSpan.FromSeconds(10)
-        RemoveHandler Timer1.Tick, AddressOf StopSessionTimer_Tick
-        AddHandler Timer1.Tick, AddressOf StopSessionTimer_Tick
-        Timer1.Start()
+        StopSessionTimer.Interval = TimeSpan.FromSeconds(10)
+        RemoveHandler StopSessionTimer.Tick, AddressOf StopSessionTimer_Tick
+        AddHandler StopSessionTimer.Tick, AddressOf StopSessionTimer_Tick
+        StopSessionTimer.Start()
     End Sub
 
     Private Sub StopSessionTimer_Tick(ByVal sender As Object, ByVal e As EventArgs)
         HideLongOperationPopup()
-        Timer1.Stop()
+        StopSessionTimer.Stop()
     End Sub
 
     Private Sub StartHybridSession_clicked(participantListId As String, msimv As ModeratorsSendInvitationViewModel, _IsWebProjectorAllowed As Boolean)

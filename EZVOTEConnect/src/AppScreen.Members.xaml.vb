@@ -733,7 +733,7 @@ Partial Public Class AppScreen
     ''' A DispatcherTimer ticks on the dispatcher thread, so its handler can update controls but
     ''' must stay short.
     ''' </summary>
-    Private Timer1 As New DispatcherTimer
+    Private StopSessionTimer As New DispatcherTimer
 
     ''' <summary>
     ''' Declared without an As clause, so it is an Object that starts as Nothing. Comparisons
