@@ -147,7 +147,7 @@ Partial Public Class AppScreen
     End Function
     Private Sub SetElectionsCustomAnswersText()
         Try
-            Dim answerOptionsSettings = _ElectionAppStateManager.GetAnswerOptopnSettings()
+            Dim answerOptionsSettings = _ElectionAppStateManager.GetAnswerOptionSettings()
             ' Defaults apply when nothing is stored or the stored set is empty: three answers with
             ' the third shown but its votes not counted.
             If answerOptionsSettings.AnswerOptions Is Nothing OrElse answerOptionsSettings.AnswerOptions.Count = 0 Then

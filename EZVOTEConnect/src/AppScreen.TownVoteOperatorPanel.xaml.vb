@@ -211,10 +211,10 @@ Partial Public Class AppScreen
         Dim tempList As New List(Of String)
         If Not blockedParticipants Is Nothing Then
             ElectionAppControlLibrary.ElectionAppUserControl.BlockedParticipants = blockedParticipants
-            Me.OperatorPanel.UpdateBlockeParticipants(blockedParticipants)
+            Me.OperatorPanel.UpdateBlockedParticipants(blockedParticipants)
         Else
             ElectionAppControlLibrary.ElectionAppUserControl.BlockedParticipants = tempList
-            Me.OperatorPanel.UpdateBlockeParticipants(tempList)
+            Me.OperatorPanel.UpdateBlockedParticipants(tempList)
         End If
     End Sub
 #End Region 'Commands_Properties

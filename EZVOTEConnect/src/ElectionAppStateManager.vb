@@ -222,7 +222,7 @@ Public Class ElectionAppStateManager
         Return output
     End Function
 
-    Public Function GetAnswerOptopnSettings() As AnswerOptionSettings
+    Public Function GetAnswerOptionSettings() As AnswerOptionSettings
         Dim output As New AnswerOptionSettings
 
         Try

@@ -1238,7 +1238,7 @@ Public Class OperatorPanel
     Private Sub BlockParticipantBtnClick(sender As Object, e As RoutedEventArgs)
         Try
             ' The cell value is set locally before the event, so the grid shows the change at
-            ' once. A later UpdateBlockeParticipants call overwrites it with the full list.
+            ' once. A later UpdateBlockedParticipants call overwrites it with the full list.
             JoinedParticipantDataGrid.CurrentItem.Row("IsParticipantBlocked") = True
             Dim uniqueId = JoinedParticipantDataGrid.CurrentItem.Row("ParticipantUniqueId")
             RaiseEvent BlockParticipant(uniqueId)
@@ -1263,7 +1263,7 @@ Public Class OperatorPanel
     ''' rewritten, and ids missing from the list become False. Index 1 is the id and index 3 is
     ''' IsParticipantGroupBlocked.
     ''' </summary>
-    Public Sub UpdateBlockeGroupParticipants(blockedGroupParticipants As List(Of String))
+    Public Sub UpdateBlockedGroupParticipants(blockedGroupParticipants As List(Of String))
         Try
             For Each row As DataRow In JoinedParticipants.Rows
                 Dim rowItemArray As Object = row.ItemArray.Clone()
@@ -1276,7 +1276,7 @@ Public Class OperatorPanel
                 row.ItemArray = rowItemArray
             Next
         Catch ex As Exception
-            HandleException(ex, NameOf(UpdateBlockeGroupParticipants))
+            HandleException(ex, NameOf(UpdateBlockedGroupParticipants))
         End Try
     End Sub
 
@@ -1284,7 +1284,7 @@ Public Class OperatorPanel
     ''' The list is the complete set of blocked ids. Index 2 is IsParticipantBlocked, and rows not
     ''' in the list are set False.
     ''' </summary>
-    Public Sub UpdateBlockeParticipants(blockedparticipants As List(Of String))
+    Public Sub UpdateBlockedParticipants(blockedparticipants As List(Of String))
         Try
             For Each row As DataRow In JoinedParticipants.Rows
                 Dim rowItemArray As Object = row.ItemArray.Clone()
@@ -1297,7 +1297,7 @@ Public Class OperatorPanel
                 row.ItemArray = rowItemArray
             Next
         Catch ex As Exception
-            HandleException(ex, NameOf(UpdateBlockeParticipants))
+            HandleException(ex, NameOf(UpdateBlockedParticipants))
         End Try
     End Sub
 
