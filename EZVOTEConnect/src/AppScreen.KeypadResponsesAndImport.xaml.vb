@@ -233,7 +233,7 @@ Partial Public Class AppScreen
 
                 Case DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.WebpadsOnly, DorravoCloudVoteEnums.AudienceDeviceTypeEnumeration.BothKeypadsAndWebpads
                     'Step Online 2: Import Template pptx into Cloud 
-                    CreateCloudTemplateFromPptx()
+                    Await CreateCloudTemplateFromPptx()
 
                     Await DisplayTemplateSessionsAsync()
 
@@ -252,7 +252,7 @@ Partial Public Class AppScreen
         End Try
     End Sub
 
-    Private Async Sub CreateCloudTemplateFromPptx()
+    Private Async Function CreateCloudTemplateFromPptx() As Task
         'Enter Online(Cloud) Template information
         'Accept pptx file
         'Convert and store
@@ -272,7 +272,7 @@ Partial Public Class AppScreen
             HandleException(ex, "CreateTemplateFromPPTX()")
 
         End Try
-    End Sub
+    End Function
 
     Private Async Function ImportSessionToDatastore(targetSessionType As PollModels.Session.SessionTypeEnumeration, pptxFullPathName As String, uploadToCloudDatastore As Boolean) As Task(Of String)
         ' Stays empty when the user chooses no file, so callers receive an empty key in that case.
