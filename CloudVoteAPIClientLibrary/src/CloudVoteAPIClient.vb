@@ -1085,12 +1085,12 @@ Public Class CloudVoteAPIClient
             APIResponse = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(response.Content.ReadAsStringAsync().Result)
             If IsValidResponse(APIResponse) Then
                 pds = JsonConvert.DeserializeObject(Of List(Of PollingDataGetInfoViewModel))(APIResponse("data").ToString)
+                For Each res As MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel In pds
+                    ConvertDatePropertiesFromUTCToLocal(res)
+                Next
             End If
         End Using
         ' pds is only filled on a valid response.
-        For Each res As MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel In pds
-            ConvertDatePropertiesFromUTCToLocal(res)
-        Next
         Return pds
     End Function
 
@@ -1210,13 +1210,13 @@ Public Class CloudVoteAPIClient
 
             If IsValidResponse(APIResponse) Then
                 pds = JsonConvert.DeserializeObject(Of List(Of PollingDataGetInfoViewModel))(APIResponse("data").ToString)
+                For Each res As MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel In pds
+                    ConvertDatePropertiesFromUTCToLocal(res)
+                Next
             End If
 
         End Using
         ' pds is only filled on a valid response.
-        For Each res As MelreTor.ViewModels.Polling.PollingDataGetInfoViewModel In pds
-            ConvertDatePropertiesFromUTCToLocal(res)
-        Next
         Return pds
     End Function
 
@@ -1236,13 +1236,13 @@ Public Class CloudVoteAPIClient
 
             If IsValidResponse(APIResponse) Then
                 pds = JsonConvert.DeserializeObject(Of List(Of PollingDataGetViewModel))(APIResponse("data").ToString)
+                For Each res As MelreTor.ViewModels.Polling.PollingDataGetViewModel In pds
+                    ConvertDatePropertiesFromUTCToLocal(res)
+                Next
             End If
 
         End Using
         ' pds is only filled on a valid response.
-        For Each res As MelreTor.ViewModels.Polling.PollingDataGetViewModel In pds
-            ConvertDatePropertiesFromUTCToLocal(res)
-        Next
         Return pds
     End Function
 

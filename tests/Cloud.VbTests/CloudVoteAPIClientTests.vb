@@ -149,5 +149,9 @@ Public Class CloudVoteAPIClientTests
         Dim refused = Assert.Throws(Of Exception)(Function() client.AuthenticateSessionAdminUsingAccessKey("errors@example.org", "wrong"))
         Assert.StartsWith("Unable to authenticate. Please double-check your spelling", refused.Message)
         Assert.Null(client.GetTemplatesInfoByUserId())
+        ' The poll lists, too, give Nothing for the service's error reply instead of failing on it.
+        Assert.Null(client.GetPollsInfoByUserId())
+        Assert.Null(client.GetArchivedPollsInfoByUserId())
+        Assert.Null(client.GetDeletedPollsByUserId())
     End Sub
 End Class
