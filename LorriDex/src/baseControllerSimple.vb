@@ -258,7 +258,7 @@ Public Class BaseControllerSimple
     End Sub
 
     Function EnableBase(portAddress As String) As Boolean
-        _BaseControllerObj.EnableBase(portAddress)
+        Return _BaseControllerObj.EnableBase(portAddress)
     End Function
 
     Sub EnableAllBases()
