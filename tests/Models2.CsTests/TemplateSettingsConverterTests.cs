@@ -44,5 +44,14 @@ namespace Models2.CsTests
             Assert.True(read.KeepAlive);
             Assert.Equal(3, read.KeepAliveTimeoutDays);
         }
+
+        [Fact]
+        public void SlideVoteRulesKeepMustVoteApartFromMultiVote()
+        {
+            var multiVote = new MelreTor.ViewModels.PollingHub.SlideViewModel { IsMultiVote = true }.ToSlideVoteViewModel();
+            Assert.True(multiVote.IsMultiVote);
+            Assert.False(multiVote.IsMustVote);
+            Assert.True(new MelreTor.ViewModels.PollingHub.SlideViewModel { IsMustVote = true }.ToSlideVoteViewModel().IsMustVote);
+        }
     }
 }

@@ -19,6 +19,7 @@ namespace MelreTor.ViewModels.PollingHub
         public string MaxParticipantResponseType;
         public bool AllowRepeatSelection;
         public bool IsMultiVote;
+        public bool IsMustVote;
 
         /// <summary>
         /// Projects the slide's voting settings into the smaller SlideVoteViewModel. The chart and
@@ -32,7 +33,7 @@ namespace MelreTor.ViewModels.PollingHub
                 AllowRepeatSelection=this.AllowRepeatSelection,
                 AnswerOptions=this.AnswerOptions,
                 IsMultiVote=this.IsMultiVote,
-                IsMustVote=this.IsMultiVote,
+                IsMustVote=this.IsMustVote,
                 MaxParticipantResponse=this.MaxParticipantResponse,
                 MaxParticipantResponseType=this.MaxParticipantResponseType
             };
