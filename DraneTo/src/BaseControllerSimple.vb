@@ -275,7 +275,7 @@ Public Class BaseControllerSimple
     End Sub
 
     Public Function EnableBase(ByVal portAddress As String) As Boolean
-        _BaseControllerObj.EnableBase(portAddress)
+        Return _BaseControllerObj.EnableBase(portAddress)
     End Function
 
     ''' <summary>
