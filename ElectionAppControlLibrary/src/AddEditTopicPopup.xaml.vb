@@ -137,17 +137,25 @@ Public Class AddEditTopicPopup : Inherits UserControl : Implements INotifyProper
         CurrentQuestion = question
         PopupTopicText.Text = question.Title
         Dim rule As ElectionAppUserControl.VotingRuleEnum
+        ' rule holds the value of the RadioOptions member (Option1 = session rule) that
+        ' CurrentVotingRuleOption takes. The rule buttons here are not bound, and getVotingRule
+        ' saves whichever is checked, so the stored rule's button is checked as well.
         Select Case question.VotingRule.Rule
             Case ElectionAppUserControl.VotingRuleEnum.SessionRule
                 rule = ElectionAppUserControl.VotingRuleEnum.SimpleMajority
+                SessionRule.IsChecked = True
             Case ElectionAppUserControl.VotingRuleEnum.SimpleMajority
                 rule = ElectionAppUserControl.VotingRuleEnum.TwoByThreeMajority
+                SimpleMajority.IsChecked = True
             Case ElectionAppUserControl.VotingRuleEnum.TwoByThreeMajority
                 rule = ElectionAppUserControl.VotingRuleEnum.Custom
+                two3Majority.IsChecked = True
             Case ElectionAppUserControl.VotingRuleEnum.Custom
                 rule = ElectionAppUserControl.VotingRuleEnum.SessionRule
+                customrule.IsChecked = True
             Case Else
                 rule = ElectionAppUserControl.VotingRuleEnum.SimpleMajority
+                SessionRule.IsChecked = True
         End Select
 
         QuestionsViewModel.CurrentVotingRuleOption = rule
