@@ -92,9 +92,9 @@ Partial Public Class ElectionAppUserControl
             Case "Raw Absolute"
                 ResultsDisplaySelectedIndex = 0
             Case "Weighted Percentage"
-                ResultsDisplaySelectedIndex = 1
+                ResultsDisplaySelectedIndex = 3
             Case "Weighted Absolute"
-                ResultsDisplaySelectedIndex = 0
+                ResultsDisplaySelectedIndex = 2
         End Select
     End Sub
 
