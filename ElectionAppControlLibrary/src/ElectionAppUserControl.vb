@@ -106,9 +106,9 @@ Partial Public Class ElectionAppUserControl
             Case "Raw Absolute"
                 ResultsDisplaySelectedIndex = 3
             Case "Weighted Percentage"
-                ResultsDisplaySelectedIndex = 3
+                ResultsDisplaySelectedIndex = 0
             Case "Weighted Absolute"
-                ResultsDisplaySelectedIndex = 2
+                ResultsDisplaySelectedIndex = 1
 
         End Select
     End Sub
