@@ -13,6 +13,7 @@ Imports OutcomesModels
 Imports System.IO
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
+Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters.Binary
 
 Public Class ReportsDataStore
@@ -402,6 +403,7 @@ Public Class ReportsDataStore
                 ReportStream = IO.File.OpenRead(TargetFileName)
                 Using ReportStream
                     BinaryFormatter = New BinaryFormatter
+                    BinaryFormatter.Binder = New ReportSerializationBinder
                     Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ParticipantResponseSummaryReport)
                     ReportStream.Close()
                 End Using
@@ -545,6 +547,7 @@ Public Class ReportsDataStore
                 ReportStream = IO.File.OpenRead(TargetFileName)
                 Using ReportStream
                     BinaryFormatter = New BinaryFormatter
+                    BinaryFormatter.Binder = New ReportSerializationBinder
                     Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.ResponsesPerAnswerReport)
                     ReportStream.Close()
                 End Using
@@ -689,6 +692,7 @@ Public Class ReportsDataStore
                 ReportStream = IO.File.OpenRead(TargetFileName)
                 Using ReportStream
                     BinaryFormatter = New BinaryFormatter
+                    BinaryFormatter.Binder = New ReportSerializationBinder
                     Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.QuestionComparisonReport)
                     ReportStream.Close()
                 End Using
@@ -831,6 +835,7 @@ Public Class ReportsDataStore
                 ReportStream = IO.File.OpenRead(TargetFileName)
                 Using ReportStream
                     BinaryFormatter = New BinaryFormatter
+                    BinaryFormatter.Binder = New ReportSerializationBinder
                     Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.SessionComparisonReport)
                     ReportStream.Close()
                 End Using
@@ -973,6 +978,7 @@ Public Class ReportsDataStore
                 ReportStream = IO.File.OpenRead(TargetFileName)
                 Using ReportStream
                     BinaryFormatter = New BinaryFormatter
+                    BinaryFormatter.Binder = New ReportSerializationBinder
                     Results = CType(BinaryFormatter.Deserialize(ReportStream), OutcomesModels.MasterQuestionMergeReport)
                     ReportStream.Close()
                 End Using
@@ -1068,4 +1074,56 @@ Public Class ReportsDataStore
 
 #End Region
 
+End Class
+
+''' <summary>
+''' Reads the report files that ReportsDataStore and SessionsDataStore write with a BinaryFormatter (they may come
+''' down from the cloud store). Only the report model types and the framework types they hold are allowed. The
+''' PropertyChanged handler that a report item's BindingList hooked to it is saved along with the item; it is read
+''' back as a handler that does nothing, so no method that a file names is ever bound.
+''' </summary>
+Friend Class ReportSerializationBinder
+    Inherits SerializationBinder
+
+    Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+        If typeName.StartsWith("System.DelegateSerializationHolder") OrElse typeName = "System.Reflection.MemberInfoSerializationHolder" Then Return GetType(SavedPropertyChangedHandler)
+        Dim ResolvedType As Type = Type.GetType(typeName & ", " & assemblyName, False)
+        If ResolvedType Is Nothing OrElse Not IsPermittedType(ResolvedType) Then
+            Throw New SerializationException("Type not permitted in Report file: " & typeName)
+        End If
+        Return ResolvedType
+    End Function
+
+    Private Shared Function IsPermittedType(ByVal TargetType As Type) As Boolean
+        If TargetType.IsArray Then Return IsPermittedType(TargetType.GetElementType())
+        If TargetType.IsGenericType Then
+            Dim Definition As Type = TargetType.GetGenericTypeDefinition()
+            If Definition IsNot GetType(List(Of )) AndAlso Definition IsNot GetType(BindingList(Of )) Then Return False
+            For Each Argument As Type In TargetType.GetGenericArguments()
+                If Not IsPermittedType(Argument) Then Return False
+            Next
+            Return True
+        End If
+        Return TargetType.Assembly Is GetType(ReportBase).Assembly OrElse TargetType.IsPrimitive OrElse TargetType.IsEnum OrElse
+            TargetType Is GetType(String)
+    End Function
+
+    <Serializable()>
+    Private Class SavedPropertyChangedHandler
+        Implements ISerializable, IObjectReference
+
+        Private Sub New(ByVal Info As SerializationInfo, ByVal Context As StreamingContext)
+        End Sub
+
+        Public Sub GetObjectData(ByVal Info As SerializationInfo, ByVal Context As StreamingContext) Implements ISerializable.GetObjectData
+            Throw New NotSupportedException()
+        End Sub
+
+        Public Function GetRealObject(ByVal Context As StreamingContext) As Object Implements IObjectReference.GetRealObject
+            Return New PropertyChangedEventHandler(AddressOf IgnorePropertyChanged)
+        End Function
+
+        Private Shared Sub IgnorePropertyChanged(ByVal Sender As Object, ByVal e As PropertyChangedEventArgs)
+        End Sub
+    End Class
 End Class

@@ -23,6 +23,7 @@ Partial Public Class SessionsDataStore
                 Using sr As Stream = File.OpenRead(TargetFileName)
 
                     Dim bf As Runtime.Serialization.Formatters.Binary.BinaryFormatter = New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    bf.Binder = New ReportSerializationBinder
 
                     ReportObject =
                         CType(bf.Deserialize(sr), Outcomesmodels.ResponsesPerAnswerReport)
@@ -233,6 +234,7 @@ Partial Public Class SessionsDataStore
                 Using sr As Stream = File.OpenRead(TargetFileName)
 
                     Dim bf As Runtime.Serialization.Formatters.Binary.BinaryFormatter = New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    bf.Binder = New ReportSerializationBinder
 
                     ReportObject = CType(bf.Deserialize(sr), OutcomesModels.WeightedCorrectPerSlideBySlideGroupReport)
 

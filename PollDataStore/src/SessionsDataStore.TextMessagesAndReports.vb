@@ -467,6 +467,7 @@ Partial Public Class SessionsDataStore
             If File.Exists(TargetFileName) Then
                 Using Stream As Stream = File.OpenRead(TargetFileName)
                     Dim Serializer As New BinaryFormatter
+                    Serializer.Binder = New ReportSerializationBinder
                     ResultReport = CType(Serializer.Deserialize(Stream), ParticipantResponseSummaryReport)
                 End Using
             End If
