@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Runtime.Serialization
 Imports Microsoft.VisualBasic.FileIO
 
 Public Class ARServiceForFileSystem
@@ -281,6 +282,7 @@ Public Class ARServiceForFileSystem
                 Dim MyResult As ARModels.Session
                 Using MyFileStream As IO.Stream = IO.File.OpenRead(TargetFileName)
                     Dim MyFormatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    MyFormatter.Binder = New SessionSerializationBinder
                     MyResult = MyFormatter.Deserialize(MyFileStream)
                     MyFileStream.Close()
                 End Using
@@ -294,6 +296,36 @@ Public Class ARServiceForFileSystem
             Throw New Exception("Unable to retrieve session. [DeserializeSessionFromFile()] ", ex)
         End Try
     End Function
+
+    ''' <summary>
+    ''' Session files can come from a folder copied in by CopyTemplateSessionFromFolder, so only the
+    ''' session model types and the framework types they hold are read from them.
+    ''' </summary>
+    Private Class SessionSerializationBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim ResolvedType As Type = Type.GetType(typeName & ", " & assemblyName, False)
+            If ResolvedType Is Nothing OrElse Not IsPermittedType(ResolvedType) Then
+                Throw New SerializationException("Type not permitted in session file: " & typeName)
+            End If
+            Return ResolvedType
+        End Function
+
+        Private Shared Function IsPermittedType(ByVal TargetType As Type) As Boolean
+            If TargetType.IsArray Then Return IsPermittedType(TargetType.GetElementType())
+            If TargetType.IsGenericType Then
+                Dim Definition As Type = TargetType.GetGenericTypeDefinition()
+                If Definition IsNot GetType(List(Of )) AndAlso Definition IsNot GetType(BindingList(Of )) Then Return False
+                For Each Argument As Type In TargetType.GetGenericArguments()
+                    If Not IsPermittedType(Argument) Then Return False
+                Next
+                Return True
+            End If
+            Return TargetType.Assembly Is GetType(ARModels.Session).Assembly OrElse TargetType.IsPrimitive OrElse TargetType.IsEnum OrElse
+                TargetType Is GetType(String)
+        End Function
+    End Class
 
 #End Region
 
