@@ -315,9 +315,9 @@ Partial Public Class AppScreen
             Dim existingKeys = New HashSet(Of String)(destParticipants _
                                        .Where(Function(gp) gp.IsOnlineParticipant = True) _
                                        .Select(Function(gp) gp.KeypadSerialNumber))
-            ' Participants already shown online in the active grid are dropped. A target that is
-            ' already there is therefore not found, and nothing below changes.
-            participants.RemoveAll(Function(p) existingKeys.Contains(p.KeypadSerialNumber))
+            ' Participants already shown online in the active grid are dropped, all but the target,
+            ' so its new state is still applied below.
+            participants.RemoveAll(Function(p) existingKeys.Contains(p.KeypadSerialNumber) AndAlso p.ParticipantUniqueId <> ParticipantUniqueId)
 
 
             Dim targetParticipant = participants.FirstOrDefault(Function(p) p.ParticipantUniqueId = ParticipantUniqueId)
