@@ -332,7 +332,7 @@ Partial Public Class MainWindow
             For Each Participant In UniqueParticipants
                 currentOrdinal += 1
                 Dim status = GetParticipantStatus(Participant)
-                If status Then
+                If status AndAlso Participant.Descriptors IsNot Nothing Then
 
                     For Each Desc In Participant.Descriptors
                         MyExportManager.SetParticipantDescriptorValue(currentOrdinal, New KeyValuePair(Of String, String)(Desc.Key, Desc.Value))
