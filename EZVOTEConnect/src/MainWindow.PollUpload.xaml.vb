@@ -144,8 +144,17 @@ Partial Public Class MainWindow
         Try
             _Loger.LogInformation("ExecuteOnSyncPollsLists", "Started")
 
-            ' Status changes run before new uploads, and each list finishes before the next starts
-            ' because every call is awaited.
+            ' An older local copy is deleted before the cloud copy is downloaded, as one poll can
+            ' be queued for both in the same state. Step-by-step view syncs only the selected polls,
+            ' where every other cloud poll would count as cloud-only, so it downloads and deletes
+            ' nothing. Status changes then run before new uploads, and each list finishes before
+            ' the next starts because every call is awaited.
+            If Not _MainWindowViewModelObj.ShowStepByStepView Then
+                DeleteLocalActiveSession(lstDelLAcP, PollModels.Session.SessionTypeEnumeration.Poll)
+                DeleteLocalArchivedSession(lstDelLArP, PollModels.Session.SessionTypeEnumeration.Poll)
+                DownloadActivePolls(lstDownAcP)
+                DownloadArchivedPolls(lstDownArP)
+            End If
             Await UploadPollingSessions(lstUpdSWArP, PollModels.Session.SessionState.Archived)
             Await UploadPollingSessions(lstUpdSWAcP, PollModels.Session.SessionState.Active)
             Await UploadPollingSessions(lstUpAcP, PollModels.Session.SessionState.Active)
