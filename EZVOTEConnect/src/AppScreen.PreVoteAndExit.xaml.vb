@@ -247,7 +247,8 @@ Partial Public Class AppScreen
             '!!!in use when user want to review
             If pvquestion.HasPolled Then
                 CurrentPreVoteVM.Notes = pvquestion.notes
-                If pvquestion.Status = ElectionAppEnums.VotingStatus.NotYetPolled Then CurrentPreVoteVM.result_status = "none" Else CurrentPreVoteVM.result_status = If(pvquestion.Status = ElectionAppEnums.VotingStatus.Failed, "failed", "passed")
+                ' HasPolled leaves only Passed and Failed here.
+                CurrentPreVoteVM.result_status = If(pvquestion.Status = ElectionAppEnums.VotingStatus.Failed, "failed", "passed")
                 ' An already polled question opens for review only. It asks for initials and
                 ' returns before any polling starts.
                 CurrentPreVoteVM.isAlreadyPolled = True
