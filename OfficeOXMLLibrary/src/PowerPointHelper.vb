@@ -188,6 +188,7 @@ Public Class PowerPointHelper
                         ' Ordinals are 1-based positions in the slide list.
                         SlideOrdinal += 1
                         SlideInfo.Ordinal = SlideOrdinal
+                        SlideInfo.SlidePart = SPart
                         SectionInfo.SlidesInfo.Add(SlideInfo)
                     Next
                     SourceSectionInfoList.Add(SectionInfo)

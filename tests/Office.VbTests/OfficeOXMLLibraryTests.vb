@@ -64,6 +64,19 @@ Public Class OfficeOXMLLibraryTests
     End Sub
 
     <Fact>
+    Public Sub SlidesListedWithoutSectionsCarryTheirSlideParts()
+        Dim deckPath = TestFiles.WriteDeck(Path.Combine(TestFiles.NewTempFolder(), "Plain.pptx"), {
+            New TestFiles.DeckSlide With {.Title = "First?", .Items = {"Yes", "No"}},
+            New TestFiles.DeckSlide With {.Title = "Second?", .Items = {"Yes", "No"}}})
+
+        Using document = PresentationDocument.Open(deckPath, False)
+            Dim slides = New PowerPointHelper().GetSlidesInfoFromPowerPointFile(document).Single().SlidesInfo
+
+            Assert.Equal({"First?", "Second?"}, slides.Select(Function(s) PowerPointHelper.GetSlideTitle(s.SlidePart)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WordResponseSummaryHoldsEachQuestionWithItsChartDataTeamsAndTexts()
         Dim folder = TestFiles.NewTempFolder()
         Dim imagePath = Path.Combine(folder, "Slide1.JPG")
