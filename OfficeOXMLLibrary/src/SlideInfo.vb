@@ -58,7 +58,7 @@ Public Class SlideInfo
 
     Private _SlidePart As SlidePart
     ''' <summary>
-    ''' Only GetSectionsInfoFromPowerPointFile sets this.
+    ''' GetSectionsInfoFromPowerPointFile and GetSlidesInfoFromPowerPointFile set this.
     ''' </summary>
     Public Property SlidePart() As SlidePart
         Get
