@@ -280,12 +280,16 @@ Public Class OperatorPanel
                                 _JoinedParticipantIds.Remove(leave)
 
                                 If InActiveParticipants IsNot Nothing AndAlso Not _InactiveParticipantIds.Contains(leave) Then
-                                    Dim inactiveRow = InActiveParticipants.NewRow()
                                     ' The row is copied by position, so the inactive table must
                                     ' have the same columns in the same order as the joined table.
                                     ' InitializeHeaders adds the same header list to both tables,
                                     ' and both use ParticipantTableFixedColumns, which keeps the
-                                    ' fixed columns at matching ordinals.
+                                    ' fixed columns at matching ordinals. Columns that joins added
+                                    ' to the joined table alone are added here in the same order.
+                                    For Each column As DataColumn In JoinedParticipants.Columns
+                                        If Not InActiveParticipants.Columns.Contains(column.ColumnName) Then InActiveParticipants.Columns.Add(column.ColumnName)
+                                    Next
+                                    Dim inactiveRow = InActiveParticipants.NewRow()
                                     inactiveRow.ItemArray = rowValues
                                     InActiveParticipants.Rows.Add(inactiveRow)
                                     _InactiveParticipantIds.Add(leave)
