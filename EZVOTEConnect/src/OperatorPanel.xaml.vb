@@ -541,6 +541,8 @@ Public Class OperatorPanel
             Dim participant = LateParticipantList.FirstOrDefault(Function(x) x.HashString = hashString)
             If participant Is Nothing Then Exit Sub
             participant.IsLocallyApproved = True
+            LateParticipantList.Remove(participant)
+            LateComerNumber.Text = LateParticipantList.Count.ToString()
             RaiseEvent ParticipantApproved(participant)
             Dim approvedParticipantData = String.Join("|", participant.ParticipantData.
                                                             Where(Function(p) Not String.IsNullOrWhiteSpace(p.Value)).
