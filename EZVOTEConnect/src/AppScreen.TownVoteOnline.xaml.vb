@@ -34,9 +34,9 @@ Partial Public Class AppScreen
                 ShowLongOperationPopup("OpenPoll")
                 LongOperationPopupSubtitle.Text = "Creating slide for poll..."
                 Await Task.Run(
-                    Async Sub()
+                    Async Function()
                         Await CreateSlideFromPollOnlineTv(blockedParticipants)
-                    End Sub)
+                    End Function)
                 ' Town-vote settings go to participants only after the slide-creation step has
                 ' returned.
                 TransferTownVoteSettingsToParticipant()
@@ -52,9 +52,9 @@ Partial Public Class AppScreen
             ShowLongOperationPopup("OpenPoll")
             LongOperationPopupSubtitle.Text = "Creating slide for poll..."
             Await Task.Run(
-             Async Sub()
+             Async Function()
                  Await CreateSlideFromPresenterOnlineTV(blockedParticipants)
-             End Sub)
+             End Function)
             TransferTownVoteSettingsToParticipant()
         Catch ex As Exception
             HandleException(ex, "OpenPollHybridTownvote")
@@ -70,9 +70,9 @@ Partial Public Class AppScreen
             ShowLongOperationPopup("OpenPoll")
             LongOperationPopupSubtitle.Text = "Creating slide for poll..."
             Await Task.Run(
-             Async Sub()
+             Async Function()
                  Await CreateSlideFromPresenterOnlineTV(blockedParticipants)
-             End Sub)
+             End Function)
             TransferTownVoteSettingsToParticipant()
         Catch ex As Exception
             HandleException(ex, "OpenPollPreVoteTownvote")
