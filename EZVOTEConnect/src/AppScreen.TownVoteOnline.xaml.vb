@@ -109,9 +109,9 @@ Partial Public Class AppScreen
     Async Sub AddParticipantToGlobalList(ByVal vpvm As PollHubProxyForWPF.ValidateParticipantViewModel)
         Try
             Await Task.Run(
-                Async Sub()
+                Async Function()
                     Await Task.Run(Sub() CommonComponents.CloudVoteApiClientObj.CreateParticipantsInGlobalList(New List(Of Dictionary(Of String, String)) From {vpvm.ParticipantData.ToDictionary(Function(d) d.Key, Function(d) d.Value)}))
-                End Sub
+                End Function
             )
         Catch ex As Exception
             HandleException(ex, "AddParticipantToGlobalList")
@@ -121,9 +121,9 @@ Partial Public Class AppScreen
     Async Sub RejectLateParticipants(ByVal hashString As String)
         Try
             Await Task.Run(
-                Async Sub()
+                Async Function()
                     Await Task.Run(Sub() OperatorPollHubProxy.RemovePollingParticipant(hashString, CommonComponents.MyCloudCredential.JoinAccessKey))
-                End Sub)
+                End Function)
         Catch ex As Exception
             HandleException(ex, "RejectLateParticipants")
         End Try
