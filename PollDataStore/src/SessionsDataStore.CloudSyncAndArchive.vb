@@ -87,12 +87,7 @@ Partial Public Class SessionsDataStore
                                 End If
                                 If intNewSessionKey > 0 Then
                                     pollSession.PostSyncSessionKey = intNewSessionKey
-                                    ' With the default False, SyncStatus stays None even after a
-                                    ' successful upload. Steps 2 to 4 are then skipped and nothing
-                                    ' is saved locally in this call.
-                                    If DoNotKeepLocalReportsData Then
-                                        pollSession.SyncStatus = Session.SyncStatusEnumeration.PreVote
-                                    End If
+                                    pollSession.SyncStatus = Session.SyncStatusEnumeration.PreVote
 
                                     _Loger.LogInformation("MoveSessionToCloudDataStore", "Sessionkey to upload: " & intNewSessionKey)
                                 End If

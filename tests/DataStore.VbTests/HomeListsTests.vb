@@ -138,4 +138,21 @@ Partial Public Class PollServiceTests
             Assert.Equal("second", File.ReadAllText(LocalService.GetTemplateSessionResourcesFolderAbsolutePath(Credential, CStr(templateId), "\") & "\Slide2.JPG"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub UploadedPollIsKeptAsSyncedUnderItsCloudKey()
+        Using cloud As New CloudApiServerFixture()
+            cloud.SetAccount("{""AccessKey"":""upload@example.org"",""Password"":""pw"",""Subscription"":{""SubscriptionKey"":""SUB-8"",""ExpirationDate"":""2030-01-31T00:00:00"",""MaximumParticipants"":250,""AccessKeyNew"":""JOIN8"",""Timezone"":""UTC"",""WebAppIdentifier"":13,""SubscriptionPlanId"":2}}")
+            Dim client As New CloudVoteAPIClient()
+            client.AuthenticateSessionAdminUsingAccessKey("upload@example.org", "pw")
+            Dim polling = NewPolledSession("Uploaded")
+
+            ' MainWindow.UploadPollingSession, with the sync notification turned off.
+            Dim cloudService As New PollService(Repository, "teststorage", "key", GenericDataStore.DataStoreLocationEnumeration.Cloud, "v1", True)
+            cloudService.MovePollingSessionToCloudDrive(Credential, polling.SessionKey, Session.SessionState.Active, True, False)
+
+            Dim cloudKey = CStr(client.GetPollsInfoByUserId().Single().PollingDataId)
+            Assert.True(LocalService.GetPollingSession(Credential, cloudKey).IsSynced)
+        End Using
+    End Sub
 End Class
