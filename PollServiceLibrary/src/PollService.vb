@@ -1949,15 +1949,16 @@ Public Class PollService
                                                             ComparisonPoint.SeriesPoints.Add(SP)
                                                         End If
                                                         ' roll up data into the total comparison point...
-                                                        If oTargetComparison.ComparisonPoints(0).SeriesPoints.Count > iGroupCtr Then
-                                                            ' The same value is also added to index 0, which is
-                                                            ' the "All" point when IncludeTotalComparisonPoint
-                                                            ' is set.
-                                                            oTargetComparison.ComparisonPoints(0).SeriesPoints(iGroupCtr).SeriesPointValueAbsolute += ResponseCount
-                                                        Else
-                                                            Dim SP As New OutcomesModels.SeriesPoint
-                                                            SP.SeriesPointValueAbsolute = ResponseCount
-                                                            oTargetComparison.ComparisonPoints(0).SeriesPoints.Add(SP)
+                                                        If TargetSessionComparisonReportDefinition.IncludeTotalComparisonPoint Then
+                                                            If oTargetComparison.ComparisonPoints(0).SeriesPoints.Count > iGroupCtr Then
+                                                                ' The same value is also added to index 0, the
+                                                                ' "All" point.
+                                                                oTargetComparison.ComparisonPoints(0).SeriesPoints(iGroupCtr).SeriesPointValueAbsolute += ResponseCount
+                                                            Else
+                                                                Dim SP As New OutcomesModels.SeriesPoint
+                                                                SP.SeriesPointValueAbsolute = ResponseCount
+                                                                oTargetComparison.ComparisonPoints(0).SeriesPoints.Add(SP)
+                                                            End If
                                                         End If
                                                     End If
                                                 Next

@@ -119,6 +119,24 @@ Public Class PollServiceTests
     End Sub
 
     <Fact>
+    Public Sub SessionComparisonWithoutATotalPointIsMade()
+        Dim polling = NewPolledSession("Compared")
+        ' The template's slide and its answers make one slide group of one answer group.
+        Dim template = LocalService.GetTemplateSession(Credential, "100001")
+        template.SlideGroups.Add(New SlideGroup With {.SlideGroupID = 1, .AnswerGroups = New ComponentModel.BindingList(Of AnswerGroup) From {New AnswerGroup With {.AnswerGroupID = 1}}})
+        template.Slides(0).SlideGroupID = 1
+        For Each answer In template.Slides(0).Question.Answers
+            answer.AnswerGroupID = 1
+        Next
+        LocalService.PutTemplateSession(Credential, template.SessionKey, template)
+        Dim definition As New OutcomesModels.SessionComparisonReportDefinition With {.TemplateSessionKey = template.SessionKey}
+        definition.ComparisonPointDefinitions.Add(New OutcomesModels.ComparisonPointDefinition With {.ComparisonPointKey = polling.SessionKey, .ComparisonPointLabel = "First"})
+
+        ' No total point is asked for, so no session's counts are rolled up into one.
+        LocalService.CreateSessionComparisonReport(Credential, definition)
+    End Sub
+
+    <Fact>
     Public Sub SessionWithoutSlidesIsMarkedMissingAndLeftOutOfTheHeaders()
         Dim polling = LocalService.CreateAdHocPollingSession(Credential, "EzVote", "Empty")
         Directory.CreateDirectory(LocalService.GetPollingSessionResourcesFolderAbsolutePath(Credential, polling.SessionKey, "\"))
