@@ -41,7 +41,8 @@ Public Class ParticipantValidationManager
 #End Region
 
     ''' <summary>
-    ''' One match in Participants is enough for a duplicate. In LateComers a single match is not
+    ''' One match in Participants is enough for a duplicate, two when includingCurrentParticipant
+    ''' says the participant checked is one of them. In LateComers a single match is not
     ''' reported; only two or more are. Any exception, such as Participants being Nothing, leaves
     ''' retVal True, so the SN is reported as a duplicate.
     ''' </summary>
@@ -49,7 +50,7 @@ Public Class ParticipantValidationManager
         Dim retVal As Boolean = True
         Try
             'This buisiness logic will work in all aspect for "Add Late Comers" or "Edit Participant" 
-            If Participants.Where(Function(pvm) pvm.DisplayParticipantKey.Equals(keypadSnStr, StringComparison.OrdinalIgnoreCase)).Select(Function(pvm) pvm).Count > 0 Then
+            If Participants.Where(Function(pvm) pvm.DisplayParticipantKey.Equals(keypadSnStr, StringComparison.OrdinalIgnoreCase)).Select(Function(pvm) pvm).Count > If(includingCurrentParticipant, 1, 0) Then
                 Return retVal
             Else
                 retVal = False

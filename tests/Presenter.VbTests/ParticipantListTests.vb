@@ -38,6 +38,8 @@ Public Class ParticipantListTests
         ' Already on the list (any case), too short, another prefix, blank.
         Assert.False(validator.IsValidKeypadId("kp1002", False, message))
         Assert.Contains("duplicate", message)
+        ' Unless it is the participant being edited, already on the list once.
+        Assert.True(validator.IsValidKeypadId("kp1002", True, message))
         Assert.False(validator.IsValidKeypadId("KP103", False, message))
         Assert.Equal("Incorrect value for this field. Please scan again, or enter a value as 'KPXXXX'", message)
         Assert.False(validator.IsValidKeypadId("AB1003", False, message))
