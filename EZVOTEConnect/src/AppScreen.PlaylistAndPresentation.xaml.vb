@@ -417,10 +417,13 @@ Partial Public Class AppScreen
                     ' removed. It is matched by reference to the button's DataContext.
                     Dim getParticipantToDelete = _ParticipantViewModels.Where(Function(latecomers) latecomers Is CType(sender, FrameworkElement).DataContext)
                     _DeletedLateComersId.Add(getParticipantToDelete.FirstOrDefault.ParticipantKey)
+                    ' The row's tag is checked as its grid binding checks it, while the row is
+                    ' still on the list.
+                    Dim hadValidationError As Boolean = Not ParticipantViewModel.ParticipantValidationManager.IsValidKeypadTag(getParticipantToDelete.FirstOrDefault.ParticipantTag, True)
                     _ParticipantViewModels.Remove(getParticipantToDelete.FirstOrDefault)
                     ' The bulk path resets this counter to zero, but the single-row path lowers it
-                    ' by one.
-                    _NoOfParticipantsValidationErrors -= 1
+                    ' by one when the deleted row had a validation error.
+                    If hadValidationError Then _NoOfParticipantsValidationErrors -= 1
                 End If
             End If
         Catch ex As Exception
