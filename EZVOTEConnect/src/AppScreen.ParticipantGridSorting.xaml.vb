@@ -406,10 +406,11 @@ Partial Public Class AppScreen
 
 
                     Dim stringValue = String.Empty
-                    If (canonicalStringValues.TryGetValue("Weight", stringValue)) Then
-                        ' CDec parses with the current culture and throws on text it cannot
-                        ' convert. Nothing in this method catches that, so it reaches the caller.
-                        newParticipant.Weight = CDec(stringValue)
+                    Dim weight As Decimal
+                    ' The weight is written with a "." decimal point whatever the local culture.
+                    ' An empty or non-numeric weight is left unset, as a missing one is.
+                    If (canonicalStringValues.TryGetValue("Weight", stringValue)) AndAlso Decimal.TryParse(stringValue, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, weight) Then
+                        newParticipant.Weight = weight
                     End If
 
                     Dim fn = String.Empty
