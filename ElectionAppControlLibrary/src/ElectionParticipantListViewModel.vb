@@ -1775,8 +1775,9 @@ Public Class ElectionParticipantListViewModel
                 p.IsOnlineParticipant = True
                 p.KeypadSerialNumber = TempParticipant.Key
                 Dim weightAsString As String = String.Empty
-                If TempParticipant.Value.TryGetValue("Weight", weightAsString) Then
-                    p.Weight = CDec(weightAsString)
+                Dim weight As Decimal
+                If TempParticipant.Value.TryGetValue("Weight", weightAsString) AndAlso Decimal.TryParse(weightAsString, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, weight) Then
+                    p.Weight = weight
                 End If
                 p.FirstName = GetOnlineParticipantName(TempParticipant.Value)
                 Dim FNLN = GetOnlineParticipantFNAndLN(TempParticipant.Value)
@@ -1863,8 +1864,9 @@ Public Class ElectionParticipantListViewModel
                 p.IsOnlineParticipant = True
                 p.KeypadSerialNumber = TempParticipant.Key
                 Dim weightAsString As String = String.Empty
-                If TempParticipant.Value.TryGetValue("Weight", weightAsString) Then
-                    p.Weight = CDec(weightAsString)
+                Dim weight As Decimal
+                If TempParticipant.Value.TryGetValue("Weight", weightAsString) AndAlso Decimal.TryParse(weightAsString, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, weight) Then
+                    p.Weight = weight
                 End If
                 p.FirstName = GetOnlineParticipantName(TempParticipant.Value)
                 Dim FNLN = GetOnlineParticipantFNAndLN(TempParticipant.Value)
