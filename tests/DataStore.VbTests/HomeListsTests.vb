@@ -115,9 +115,7 @@ Partial Public Class PollServiceTests
     <Fact>
     Public Sub CloudSyncListsTheDownloadedTemplateWithItsImage()
         Using cloud As New CloudApiServerFixture()
-            cloud.SetAccount("{""AccessKey"":""sync@example.org"",""Password"":""pw"",""Subscription"":{""SubscriptionKey"":""SUB-7"",""ExpirationDate"":""2030-01-31T00:00:00"",""MaximumParticipants"":250,""AccessKeyNew"":""JOIN7"",""Timezone"":""UTC"",""WebAppIdentifier"":13,""SubscriptionPlanId"":2}}")
-            Dim client As New CloudVoteAPIClient()
-            client.AuthenticateSessionAdminUsingAccessKey("sync@example.org", "pw")
+            Dim client = SignedInCloudClient(cloud)
             Dim image = Path.Combine(TempRoot, "1.JPG")
             File.WriteAllText(image, "slide")
             ' A slide URL with no query string keeps its whole last segment as the file name.
@@ -142,9 +140,7 @@ Partial Public Class PollServiceTests
     <Fact>
     Public Sub UploadedPollIsKeptAsSyncedUnderItsCloudKey()
         Using cloud As New CloudApiServerFixture()
-            cloud.SetAccount("{""AccessKey"":""upload@example.org"",""Password"":""pw"",""Subscription"":{""SubscriptionKey"":""SUB-8"",""ExpirationDate"":""2030-01-31T00:00:00"",""MaximumParticipants"":250,""AccessKeyNew"":""JOIN8"",""Timezone"":""UTC"",""WebAppIdentifier"":13,""SubscriptionPlanId"":2}}")
-            Dim client As New CloudVoteAPIClient()
-            client.AuthenticateSessionAdminUsingAccessKey("upload@example.org", "pw")
+            Dim client = SignedInCloudClient(cloud)
             Dim polling = NewPolledSession("Uploaded")
 
             ' MainWindow.UploadPollingSession, with the sync notification turned off.
@@ -155,4 +151,12 @@ Partial Public Class PollServiceTests
             Assert.True(LocalService.GetPollingSession(Credential, cloudKey).IsSynced)
         End Using
     End Sub
+
+    ' A client signed in to the cloud API stand-in with a paid account.
+    Private Shared Function SignedInCloudClient(cloud As CloudApiServerFixture) As CloudVoteAPIClient
+        cloud.SetAccount("{""AccessKey"":""sync@example.org"",""Password"":""pw"",""Subscription"":{""SubscriptionKey"":""SUB-7"",""ExpirationDate"":""2030-01-31T00:00:00"",""MaximumParticipants"":250,""AccessKeyNew"":""JOIN7"",""Timezone"":""UTC"",""WebAppIdentifier"":13,""SubscriptionPlanId"":2}}")
+        Dim client As New CloudVoteAPIClient()
+        client.AuthenticateSessionAdminUsingAccessKey("sync@example.org", "pw")
+        Return client
+    End Function
 End Class
