@@ -322,8 +322,10 @@ Partial Public Class MainWindow
         Try
 
             ' AllData fills UniqueParticipants, which the loop below reads, so it must run first.
-            ' Its return value is replaced by True once the remaining steps finish.
+            ' When it fails, False is returned at once; otherwise True once the remaining steps
+            ' finish.
             result = SetupExportManagerData_AllData(TargetPollingSession)
+            If Not result Then Return result
             Dim currentOrdinal As Integer = 0
 
             ' Ordinals start at 1 and walk UniqueParticipants in the same order AllData used. Each
@@ -361,6 +363,8 @@ Partial Public Class MainWindow
 
             Return result
         Catch ex As Exception
+            result = False
+            HandleException("MainWindow.SetupExportManagerData_Voting", ex)
             Return result
         End Try
     End Function
@@ -394,6 +398,7 @@ Partial Public Class MainWindow
         Dim result As Boolean = False
         Try
             result = SetupExportManagerData_AllData(TargetPollingSession)
+            If Not result Then Return result
             Dim currentOrdinal As Integer = 0
 
             ' Every participant gets name descriptors under the fixed labels, regardless of the
@@ -419,6 +424,8 @@ Partial Public Class MainWindow
 
             Return result
         Catch ex As Exception
+            result = False
+            HandleException("MainWindow.SetupExportManagerData_Custom", ex)
             Return result
         End Try
     End Function
