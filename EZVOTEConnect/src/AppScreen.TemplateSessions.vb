@@ -266,7 +266,9 @@ Partial Public Class AppScreen
                 _Loger.LogInformation("Presenter.PopulateTemplateListItemViewModelAndShow", ex.Message)
             End Try
         Catch ex As Exception
-            _Loger.LogInformation("Presenter.PopulateTemplateListItemViewModelAndShow1", ex.Message)
+            HandleException(ex, "PopulateTemplateListItemViewModelAndShow")
+            TemplateListViewerControl.HideLoadingMessage()
+            MsgBox("Problem encountered loading the templates.")
         End Try
     End Function
 
@@ -281,6 +283,8 @@ Partial Public Class AppScreen
             TemplateListViewerControl.SetTitle("")
         Catch ex As Exception
             HandleException(ex, "PopulateTimelineTemplateSessionsAsync")
+            TemplateListViewerControl.HideLoadingMessage()
+            MsgBox("Problem encountered loading the templates.")
         End Try
     End Function
 
