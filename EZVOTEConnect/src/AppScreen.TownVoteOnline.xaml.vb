@@ -100,6 +100,7 @@ Partial Public Class AppScreen
             End If
         Catch ex As Exception
             HandleException(ex, "StartTownvoteOnlineSession")
+            HideLongOperationPopup()
         End Try
     End Sub
 
@@ -217,6 +218,7 @@ Partial Public Class AppScreen
             Me.Dispatcher.Invoke(Sub() HubCreatePollingSession(_ActivePollingTemplateSessionKey, participantListId, msimv, isWebProjectorAllowed))
         Catch ex As Exception
             HandleExceptionOnUiThread(ex, "CreateQuestionTypeSlide")
+            Me.Dispatcher.BeginInvoke(Sub() HideLongOperationPopup())
         End Try
     End Function
 
