@@ -131,11 +131,11 @@ Public Class QuestionReport
                                 tableArray(ExportAtRow - 8, 1) = FormatPercent(filterKeypadSerialList.Count / CommonVariableDeclaration.lstParticipant.Count, DecimalPlaceSetting)
                             End If
                         Else
-                            If VoterCount = 0 Then
+                            ' A zero divisor (no participants, or with IgnoreNonVoters no
+                            ' response on answers 1 to totalChoices) shows 0%, as no responses do.
+                            If VoterCount = 0 OrElse totalForResultCalc = 0 Then
                                 tableArray(ExportAtRow - 8, 1) = "0%"
                             Else
-                                ' Decimal.Divide throws when the divisor is zero. The outer Catch
-                                ' then ends the whole report.
                                 tableArray(ExportAtRow - 8, 1) = FormatPercent(Decimal.Divide(filterKeypadSerialList.Count, totalForResultCalc), DecimalPlaceSetting)
                             End If
                         End If

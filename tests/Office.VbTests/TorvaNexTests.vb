@@ -44,6 +44,32 @@ Public Class TorvaNexTests
         Assert.Contains(csvLines, Function(line) line.StartsWith("Totals,100%,4,"))
     End Sub
 
+    ' A results-by-question export of one question whose answers got 3 and 1 responses.
+    Private Shared Function ResultsByQuestionExporter() As ExportManager
+        Dim exporter As New ExportManager
+        exporter.Initialize(IExportManager.ExportTypeEnumeration.ResultsByQuestion)
+        exporter.SetExportFileType(IExportManager.ExportFileTypeEnumeration.CSV)
+        exporter.SetExportFileOrientation(IExportManager.ExportFileOrientationEnumeration.Portrait)
+        exporter.SetQuestion(1, "Approve the budget?", 0, False, False, "", "", "", "none", False)
+        exporter.SetAnswerText(1, 1, "Yes")
+        exporter.SetAnswerText(1, 2, "No")
+        exporter.SetAnswerKeypadSerialNumbers(1, 1, New List(Of String) From {"K1", "K2", "K3"}, Nothing)
+        exporter.SetAnswerKeypadSerialNumbers(1, 2, New List(Of String) From {"K4"}, Nothing)
+        Return exporter
+    End Function
+
+    <Fact>
+    Public Sub ResultsByQuestionWithoutParticipantsShowsZeroPercentWithTheCounts()
+        Dim reportsFolder = EmptyReportsFolder()
+
+        ResultsByQuestionExporter().Export()
+
+        Dim csvLines = File.ReadAllLines(Directory.GetFiles(reportsFolder, "*.csv").Single())
+        Assert.Contains(csvLines, Function(line) line = ",0%,3,1) Yes")
+        Assert.Contains(csvLines, Function(line) line = ",0%,1,2) No")
+        Assert.Contains(csvLines, Function(line) line.StartsWith("Totals,100%,4,"))
+    End Sub
+
     <Fact>
     Public Sub TimelineExportWritesEachKeypadsTagAndTextUnderTheirHeaders()
         Dim reportsFolder = EmptyReportsFolder()
