@@ -230,7 +230,7 @@ Public Class QuestionReport
             ShowReport()
 
         Catch ex As Exception
-            Console.WriteLine(ex.Message)
+            Throw
         Finally
             If ExportFileFormat.Equals(IExportManager.ExportFileTypeEnumeration.Xlsx) Then
                 ExcelSheet.Application.ScreenUpdating() = True

@@ -71,6 +71,22 @@ Public Class TorvaNexTests
     End Sub
 
     <Fact>
+    Public Sub ResultsByQuestionExportThatFailsReachesTheCaller()
+        Dim reportsFolder = EmptyReportsFolder()
+        ' A file where the reports folder should be, so the report cannot be written.
+        Directory.CreateDirectory(Path.GetDirectoryName(reportsFolder))
+        File.WriteAllText(reportsFolder, "")
+
+        Try
+            Dim exporter = ResultsByQuestionExporter()
+            exporter.SetParticipant(1, "K1", 1D)
+            Assert.Throws(Of IOException)(Sub() exporter.Export())
+        Finally
+            File.Delete(reportsFolder)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TimelineExportWritesEachKeypadsTagAndTextUnderTheirHeaders()
         Dim reportsFolder = EmptyReportsFolder()
 
