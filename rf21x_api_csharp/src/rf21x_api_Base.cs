@@ -45,7 +45,8 @@ namespace rf21x_api_csharp
 
         /// <summary>
         /// This holds the last accepted answer from each keypad, so it can be raised again when
-        /// startMode is Resubmit. It starts empty and is replaced when a polling thread starts in another mode.
+        /// startMode is Resubmit; a question that may not be modified refuses a keypad already
+        /// in it. It starts empty and is replaced when a polling thread starts in another mode.
         /// </summary>
         private static List<EnjoyMessageEventArgs> lstReSubmitMessages = new List<EnjoyMessageEventArgs>();
         private static readonly object reSubmitLock = new object();
@@ -1332,7 +1333,7 @@ namespace rf21x_api_csharp
                                             }
 
                                             // Modifications are not allowed
-                                            if (selectedDevice.isModified == true)
+                                            if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                             {
                                                 break;
                                             }
@@ -1382,7 +1383,7 @@ namespace rf21x_api_csharp
                                             }
 
                                             // Modifications are not allowed
-                                            if (selectedDevice.isModified == true)
+                                            if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                             {
                                                 break;
                                             }
@@ -1441,7 +1442,7 @@ namespace rf21x_api_csharp
                                         }
 
                                         // Modifications are not allowed
-                                        if (selectedDevice.isModified == true)
+                                        if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                         {
                                             break;
                                         }
@@ -1473,7 +1474,7 @@ namespace rf21x_api_csharp
                                         }
 
                                         // Modifications are not allowed
-                                        if (selectedDevice.isModified == true)
+                                        if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                         {
                                             break;
                                         }
@@ -1517,7 +1518,7 @@ namespace rf21x_api_csharp
                                         }
 
                                         // Modifications are not allowed
-                                        if (selectedDevice.isModified == true)
+                                        if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                         {
                                             break;
                                         }
@@ -1592,7 +1593,7 @@ namespace rf21x_api_csharp
                                         }
 
                                         // Modifications are not allowed
-                                        if (selectedDevice.isModified == true)
+                                        if (lstReSubmitMessages.Exists(x => x.KeypadId == objEvMessage.KeypadId))
                                         {
                                             break;
                                         }
