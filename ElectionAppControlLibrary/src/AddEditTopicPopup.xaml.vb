@@ -823,10 +823,12 @@ Public Class AddEditTopicPopup : Inherits UserControl : Implements INotifyProper
     End Sub
 
     ''' <summary>
-    ''' The flag is True only if the save reached one of its raise branches. It is cleared
-    ''' afterwards so a later click cannot reuse it.
+    ''' The flag is True only if this click's save reached one of its raise branches. It is
+    ''' cleared before the save, so a value left by an earlier Save or Update cannot start a vote,
+    ''' and afterwards so a later click cannot reuse it.
     ''' </summary>
     Private Sub VoteNow_Click(sender As Object, e As RoutedEventArgs)
+        IsVoteNowAvailable = False
         AddTopicSaveButton_Click(sender, e)
         If IsVoteNowAvailable Then
             RaiseEvent StartQuickVote()

@@ -75,9 +75,9 @@ Partial Public Class ElectionAppUserControl
     End Function
 
     Public Sub ChangeSessionRule()
-        ' This cycles None to TwoByThreeMajority to SimpleMajority. SimpleMajority has no branch
-        ' and stays as it is.
-        If CurrentTopicVotingRule.Rule = VotingRuleEnum.None Then
+        ' This cycles None to TwoByThreeMajority to SimpleMajority, and SimpleMajority back to
+        ' TwoByThreeMajority. Custom and SessionRule have no branch and stay as they are.
+        If CurrentTopicVotingRule.Rule = VotingRuleEnum.None OrElse CurrentTopicVotingRule.Rule = VotingRuleEnum.SimpleMajority Then
             CurrentTopicVotingRule.Rule = VotingRuleEnum.TwoByThreeMajority
         ElseIf CurrentTopicVotingRule.Rule = VotingRuleEnum.TwoByThreeMajority Then
             CurrentTopicVotingRule.Rule = VotingRuleEnum.SimpleMajority
