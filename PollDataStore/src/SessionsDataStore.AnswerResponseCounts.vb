@@ -260,7 +260,7 @@ Partial Public Class SessionsDataStore
             Dim SortedParticipantResponseFiles As IEnumerable(Of String) = From ParticipantResponseFile As BlobHeader In ParticipantResponseFiles Order By ParticipantResponseFile.BlobName Descending Select ParticipantResponseFile.BlobName
             For Each ParticipantResponseFile As String In SortedParticipantResponseFiles
 
-                Dim ParticipantResponse As Response
+                Dim ParticipantResponse As Response = DeserializeResponseFromFile(DownloadFileFromCloudDataStore(ParticipantResponseFile, ParticipantResponsePollPath))
 
                 Select Case TargetResponseCollectionType
                     Case Slide.ResponseCollectionTypeEnumeration.Anonymous
@@ -344,7 +344,7 @@ Partial Public Class SessionsDataStore
 
             For Each ParticipantResponseFile As String In SortedParticipantResponseFiles
 
-                Dim ParticipantResponse As Response
+                Dim ParticipantResponse As Response = DeserializeResponseFromFile(DownloadFileFromCloudDataStore(ParticipantResponseFile, ParticipantResponsePollPath))
 
                 Select Case TargetResponseCollectionType
                     Case Slide.ResponseCollectionTypeEnumeration.Anonymous
