@@ -130,10 +130,10 @@ Partial Public Class SessionsDataStore
 
                         End If
 
-                        ' intNewSessionKey is 0 unless step 1 succeeded in this call. A session
-                        ' that was already synced before this call is passed here with key 0.
+                        ' A synced session lives under its cloud key, whether it was renamed in
+                        ' this call or in an earlier one.
                         If pollSession.IsSynced AndAlso Not keepLocalReports Then
-                            UpdateSessionState(TargetSubscriptionKey, TargetAppID, intNewSessionKey, TargetSessionType, state, Session.SessionState.SoftDeleted)
+                            UpdateSessionState(TargetSubscriptionKey, TargetAppID, pollSession.PostSyncSessionKey, TargetSessionType, state, Session.SessionState.SoftDeleted)
                         End If
 
                     Case Session.SessionTypeEnumeration.MasterSession
@@ -256,7 +256,7 @@ Partial Public Class SessionsDataStore
                     End If
 
                     '-- save template session and all assets in temp folder
-                    _Repo.SaveSession(TargetSubscriptionKey, TargetAppID, targetSessionKey, pollSession, DateTime.Now, Session.SessionState.Active)
+                    _Repo.SaveSession(TargetSubscriptionKey, TargetAppID, targetSessionKey, pollSession, DateTime.Now, State)
 
                     '-- download remaining assets
                     DownloadSlideImages(pollSession, responseFolderTEMP)

@@ -152,6 +152,39 @@ Partial Public Class PollServiceTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SyncedPollIsMovedToSoftDeletedWhenLocalReportsAreNotKept()
+        ' A poll that an earlier upload already synced and renamed to its cloud key.
+        Dim polling = LocalService.GetPollingSession(Credential, NewPolledSession("Synced earlier").SessionKey)
+        polling.IsSynced = True
+        polling.SyncStatus = Session.SyncStatusEnumeration.PostVote
+        polling.PostSyncSessionKey = polling.SessionKey
+        LocalService.PutPollingSession(Credential, polling.SessionKey, polling)
+
+        Dim cloudService As New PollService(Repository, "teststorage", "key", GenericDataStore.DataStoreLocationEnumeration.Cloud, "v1", True)
+        cloudService.MovePollingSessionToCloudDrive(Credential, polling.SessionKey, Session.SessionState.Active, False)
+
+        Assert.Contains(polling.SessionKey, LocalService.GetSessionList(Credential, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.SoftDeleted))
+        Assert.DoesNotContain(polling.SessionKey, LocalService.GetSessionList(Credential, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active))
+    End Sub
+
+    <Fact>
+    Public Sub PollDownloadedAsArchivedIsListedAsArchived()
+        Using cloud As New CloudApiServerFixture()
+            Dim client = SignedInCloudClient(cloud)
+            Dim cloudService As New PollService(Repository, "teststorage", "key", GenericDataStore.DataStoreLocationEnumeration.Cloud, "v1", True)
+            cloudService.MovePollingSessionToCloudDrive(Credential, NewPolledSession("Archived in the cloud").SessionKey, Session.SessionState.Active, True)
+            Dim cloudKey = CStr(client.GetPollsInfoByUserId().Single().PollingDataId)
+
+            ' MainWindow.PollSync DownloadArchivedPolls, into a computer that does not hold the poll yet.
+            Dim otherComputer As New Credential With {.SubscriptionKey = CStr(Threading.Interlocked.Increment(_LastSubscription)), .WebAppID = Credential.WebAppID}
+            cloudService.MoveSessionFromCloudDrive(otherComputer, cloudKey, Session.SessionTypeEnumeration.Polling, Session.SessionState.Archived)
+
+            Assert.Equal({cloudKey}, LocalService.GetSessionList(otherComputer, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Archived))
+            Assert.Empty(LocalService.GetSessionList(otherComputer, Session.SessionTypeEnumeration.PollingSession, Session.SessionState.Active))
+        End Using
+    End Sub
+
     ' A client signed in to the cloud API stand-in with a paid account.
     Private Shared Function SignedInCloudClient(cloud As CloudApiServerFixture) As CloudVoteAPIClient
         cloud.SetAccount("{""AccessKey"":""sync@example.org"",""Password"":""pw"",""Subscription"":{""SubscriptionKey"":""SUB-7"",""ExpirationDate"":""2030-01-31T00:00:00"",""MaximumParticipants"":250,""AccessKeyNew"":""JOIN7"",""Timezone"":""UTC"",""WebAppIdentifier"":13,""SubscriptionPlanId"":2}}")
