@@ -1447,6 +1447,7 @@ Public Class PollService
                                                 targetSessionKey,
                                                 targetResponse,
                                                 state)
+            removeStatus = True
         Catch ex As Exception
 
         End Try
@@ -1470,6 +1471,7 @@ Public Class PollService
                                                 targetSessionKey,
                                                 targetKeypadId,
                                                 state)
+            removeStatus = True
         Catch ex As Exception
 
         End Try

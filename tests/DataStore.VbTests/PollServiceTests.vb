@@ -137,6 +137,17 @@ Public Class PollServiceTests
     End Sub
 
     <Fact>
+    Public Sub RemovedResponsesAreGoneAndTheRemovalReportsSuccess()
+        Dim polling = NewPolledSession("Removed")
+        Dim responses = Function() LocalService.GetPollResponsesFromDataStore(Credential.SubscriptionKey, Credential.WebAppID, polling.SessionKey, 1,
+                                                                             Slide.ResponseCollectionTypeEnumeration.AllResponses, False)
+
+        Assert.True(LocalService.RemoveResponses(Credential.SubscriptionKey, Credential.WebAppID, polling.SessionKey, "0000001", Session.SessionState.Active))
+        Assert.True(LocalService.RemoveResponse(Credential.SubscriptionKey, Credential.WebAppID, polling.SessionKey, responses().Single(Function(r) r.ParticipantKey = "0000002"), Session.SessionState.Active))
+        Assert.Equal({"0000003"}, responses().Select(Function(r) r.ParticipantKey))
+    End Sub
+
+    <Fact>
     Public Sub SessionWithoutSlidesIsMarkedMissingAndLeftOutOfTheHeaders()
         Dim polling = LocalService.CreateAdHocPollingSession(Credential, "EzVote", "Empty")
         Directory.CreateDirectory(LocalService.GetPollingSessionResourcesFolderAbsolutePath(Credential, polling.SessionKey, "\"))
