@@ -184,16 +184,15 @@ Public Class CloudVoteAPIClient
 
             If APIResponse IsNot Nothing Then
                 _Loger.LogInformation("GetSubscriptionDetailsByUserId", "response values count: " & APIResponse.Count)
+                ' Every envelope value is logged to help trace subscription loading during
+                ' sign-in.
+                For Each str As Object In APIResponse.Values
+                    _Loger.LogInformation("GetSubscriptionDetailsByUserId", "response value: " & Convert.ToString(str))
+                Next
             Else
                 _Loger.LogInformation("GetSubscriptionDetailsByUserId", "response is nothing: ")
             End If
 
-
-            ' Every envelope value is logged to help trace subscription loading during
-            ' sign-in.
-            For Each str As Object In APIResponse.Values
-                _Loger.LogInformation("GetSubscriptionDetailsByUserId", "response value: " & str.ToString)
-            Next
 
             If IsValidResponse(APIResponse) Then
                 _Loger.LogInformation("GetSubscriptionDetailsByUserId", "Is valid response")

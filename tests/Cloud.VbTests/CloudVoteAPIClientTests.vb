@@ -1,8 +1,11 @@
 Imports System.IO.Compression
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports CloudVoteAPIClientLibrary
 Imports DorravoCoreAPI.ViewModels.ParticipantManagement
 Imports MelreTor.ViewModels.Polling
+Imports MelreTor.ViewModels.Setting
 Imports MelreTor.ViewModels.Subscription
 Imports MelreTor.ViewModels.Template
 
@@ -32,6 +35,14 @@ Public Class CloudVoteAPIClientTests
         Return New TemplateUploadViewModel With {.TemplateName = name,
             .Slides = New List(Of SlideViewModel) From {New SlideViewModel With {.SlideOrdinal = 1, .IsMustVote = True, .Questions = New List(Of QuestionViewModel) From {question}}},
             .TemplateMetaData = New List(Of TemplateMetaDataViewModel) From {New TemplateMetaDataViewModel With {.MetaDataKey = "Room", .MetaDataValue = "A1"}}}
+    End Function
+
+    ''' <summary>A client with the shared base address pointed at url, through appConfig.xml as the fixture does.</summary>
+    Private Shared Function ClientAt(url As String) As CloudVoteAPIClient
+        Dim settings As New SubscriptionSettingsGetViewModel With {.Settings = New List(Of SettingGetViewModel) From {
+            New SettingGetViewModel With {.Key = "MelreTorBaseURL", .Value = url}, New SettingGetViewModel With {.Key = "DorravoWebAppURL", .Value = url}}}
+        Call New ObjectSerializer().SerializeToFile(settings, AppDomain.CurrentDomain.BaseDirectory & "appConfig.xml")
+        Return New CloudVoteAPIClient()
     End Function
 
     ''' <summary>The code an authenticator app shows for the shared key now (RFC 6238).</summary>
@@ -153,5 +164,35 @@ Public Class CloudVoteAPIClientTests
         Assert.Null(client.GetPollsInfoByUserId())
         Assert.Null(client.GetArchivedPollsInfoByUserId())
         Assert.Null(client.GetDeletedPollsByUserId())
+    End Sub
+
+    <Fact>
+    Public Sub SubscriptionReplyWithANullFieldOrNoBodyIsReadWithoutFailing()
+        PaidSignIn("envelope@example.org")
+        ' A server of the test's own answers the subscription call as the service may: with a null
+        ' error field, then with an empty body.
+        Dim port As New TcpListener(IPAddress.Loopback, 0)
+        port.Start()
+        Dim url = "http://127.0.0.1:" & CType(port.LocalEndpoint, IPEndPoint).Port
+        port.Stop()
+        Dim listener As New HttpListener()
+        listener.Prefixes.Add(url & "/")
+        listener.Start()
+        Task.Run(Sub()
+                     For Each reply In {"{""status"":""Success"",""message"":""Success"",""data"":" & Subscription & ",""error"":null}", ""}
+                         Dim context = listener.GetContext()
+                         Dim body = Text.Encoding.UTF8.GetBytes(reply)
+                         context.Response.OutputStream.Write(body, 0, body.Length)
+                         context.Response.Close()
+                     Next
+                 End Sub)
+        Try
+            Dim client = ClientAt(url)
+            Assert.Equal("SUB-1", client.GetSubscription("").SubscriptionKey)
+            Assert.Null(client.GetSubscription(""))
+        Finally
+            ClientAt(_server.Url)
+            listener.Close()
+        End Try
     End Sub
 End Class
