@@ -32,9 +32,14 @@ Public Class CloudApiServerFixture
                 End Try
             Next
         End Using
+        PointClientsAt(Url)
+    End Sub
+
+    ''' <summary>Points the clients made from now on at url, through appConfig.xml.</summary>
+    Public Shared Sub PointClientsAt(url As String)
         Dim settings As New SubscriptionSettingsGetViewModel With {.Settings = New List(Of SettingGetViewModel) From {
-            New SettingGetViewModel With {.Key = "MelreTorBaseURL", .Value = Url},
-            New SettingGetViewModel With {.Key = "DorravoWebAppURL", .Value = Url}}}
+            New SettingGetViewModel With {.Key = "MelreTorBaseURL", .Value = url},
+            New SettingGetViewModel With {.Key = "DorravoWebAppURL", .Value = url}}}
         Call New ObjectSerializer().SerializeToFile(settings, AppDomain.CurrentDomain.BaseDirectory & "appConfig.xml")
     End Sub
 

@@ -5,7 +5,6 @@ Imports System.Security.Cryptography
 Imports CloudVoteAPIClientLibrary
 Imports DorravoCoreAPI.ViewModels.ParticipantManagement
 Imports MelreTor.ViewModels.Polling
-Imports MelreTor.ViewModels.Setting
 Imports MelreTor.ViewModels.Subscription
 Imports MelreTor.ViewModels.Template
 
@@ -35,14 +34,6 @@ Public Class CloudVoteAPIClientTests
         Return New TemplateUploadViewModel With {.TemplateName = name,
             .Slides = New List(Of SlideViewModel) From {New SlideViewModel With {.SlideOrdinal = 1, .IsMustVote = True, .Questions = New List(Of QuestionViewModel) From {question}}},
             .TemplateMetaData = New List(Of TemplateMetaDataViewModel) From {New TemplateMetaDataViewModel With {.MetaDataKey = "Room", .MetaDataValue = "A1"}}}
-    End Function
-
-    ''' <summary>A client with the shared base address pointed at url, through appConfig.xml as the fixture does.</summary>
-    Private Shared Function ClientAt(url As String) As CloudVoteAPIClient
-        Dim settings As New SubscriptionSettingsGetViewModel With {.Settings = New List(Of SettingGetViewModel) From {
-            New SettingGetViewModel With {.Key = "MelreTorBaseURL", .Value = url}, New SettingGetViewModel With {.Key = "DorravoWebAppURL", .Value = url}}}
-        Call New ObjectSerializer().SerializeToFile(settings, AppDomain.CurrentDomain.BaseDirectory & "appConfig.xml")
-        Return New CloudVoteAPIClient()
     End Function
 
     ''' <summary>The code an authenticator app shows for the shared key now (RFC 6238).</summary>
@@ -187,11 +178,12 @@ Public Class CloudVoteAPIClientTests
                      Next
                  End Sub)
         Try
-            Dim client = ClientAt(url)
+            CloudApiServerFixture.PointClientsAt(url)
+            Dim client As New CloudVoteAPIClient()
             Assert.Equal("SUB-1", client.GetSubscription("").SubscriptionKey)
             Assert.Null(client.GetSubscription(""))
         Finally
-            ClientAt(_server.Url)
+            CloudApiServerFixture.PointClientsAt(_server.Url)
             listener.Close()
         End Try
     End Sub
