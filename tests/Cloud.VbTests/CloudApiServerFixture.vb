@@ -18,10 +18,7 @@ Public Class CloudApiServerFixture
     Public Sub New()
         ' The client logs under local application data: keep that in a temp folder.
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")))
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Url = "http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        Url = FreeLoopbackUrl()
         _server = Process.Start(New ProcessStartInfo("dotnet", """" & CloudApiServerPath.Dll & """ --urls " & Url & " --test-hooks") With {.UseShellExecute = False})
         Using http As New HttpClient()
             For attempt = 1 To 150
@@ -34,6 +31,14 @@ Public Class CloudApiServerFixture
         End Using
         PointClientsAt(Url)
     End Sub
+
+    ''' <summary>An http address on a loopback port that nothing listens on.</summary>
+    Public Shared Function FreeLoopbackUrl() As String
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        FreeLoopbackUrl = "http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port
+        listener.Stop()
+    End Function
 
     ''' <summary>Points the clients made from now on at url, through appConfig.xml.</summary>
     Public Shared Sub PointClientsAt(url As String)

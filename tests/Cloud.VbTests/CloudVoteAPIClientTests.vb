@@ -1,6 +1,5 @@
 Imports System.IO.Compression
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Security.Cryptography
 Imports CloudVoteAPIClientLibrary
 Imports DorravoCoreAPI.ViewModels.ParticipantManagement
@@ -162,10 +161,7 @@ Public Class CloudVoteAPIClientTests
         PaidSignIn("envelope@example.org")
         ' A server of the test's own answers the subscription call as the service may: with a null
         ' error field, then with an empty body.
-        Dim port As New TcpListener(IPAddress.Loopback, 0)
-        port.Start()
-        Dim url = "http://127.0.0.1:" & CType(port.LocalEndpoint, IPEndPoint).Port
-        port.Stop()
+        Dim url = CloudApiServerFixture.FreeLoopbackUrl()
         Dim listener As New HttpListener()
         listener.Prefixes.Add(url & "/")
         listener.Start()
